@@ -1,0 +1,4 @@
+Namespace Inventor
+    Public Class ApprenticeServerComponent
+    End Class
+End Namespace
