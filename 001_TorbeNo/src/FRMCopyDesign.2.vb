@@ -18,7 +18,7 @@ Partial Public Class FRMCopyDesign
     Private iAssemblyList As New ArrayList
     Private NotMigratedDrawingList As New ArrayList
     Private libraryList As New List(Of (String, String))
-    Private workgroupList As New List(Of (String, String))
+    Private workgroupList As New List(Of (wgName As String, wgPath As String))
     Private oContenCenterLibs As New ArrayList
     Private Arr(1, 1) As String
     Private bUpdateNewDesign As Boolean = True

@@ -8,13 +8,6 @@ Imports System.Runtime.InteropServices
 Partial Public Class FRMCopyDesign
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' PreserveSig False turns a failing HRESULT into an exception.
-    ''' </summary>
-    <DllImport("oleaut32.dll", EntryPoint:="OleSavePictureFile", ExactSpelling:=True, SetLastError:=True, PreserveSig:=False)>
-    Public Shared Sub OleSavePictureFile(ByVal Picture As stdole.IPictureDisp, <MarshalAs(UnmanagedType.BStr)> ByVal filename As String)
-    End Sub
-
     Function FlushToDocument(ByVal oPropertiesDoc As Inventor.ApprenticeServerDocument, ByVal strPropSet As String, ByVal strPropID As Integer, ByVal oValue As String) As Inventor.Property
 
         Dim oProperty As Inventor.Property

@@ -109,7 +109,7 @@ Public Class frmDrawings
         Try
             Dim aDoc As ApprenticeServerDocument
             aDoc = apprenticeServer.Open(currentrow)
-            Dim pPictDisp As IPictureDisp
+            Dim pPictDisp As Inventor.IPictureDisp
             pPictDisp = aDoc.Thumbnail
 
             ' The thumbnail handle is wrapped as a metafile. Any failure while opening or

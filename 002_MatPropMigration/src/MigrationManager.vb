@@ -113,7 +113,7 @@ Public Class MigrationManager
                 Case Windows.Forms.DialogResult.Yes
                     Dim frm As New frmMigration() With {
                         .IV = IV,
-                        .oDrawingMig = False,
+                        .oDrawingMig = True,
                         .CommonFilesPath = CommonFilesPath
                     }
                     frm.StartMigrationForm()

@@ -530,7 +530,7 @@ Public Class StandardAddInServer
         ' existing.
         If gi_EldeVoMigration Is Nothing Then
             Dim ass1 As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationExist))
-            gi_EldeVoMigration = ass1.CreateInstance("EldeVoMigration.MigrationManager")
+            gi_EldeVoMigration = ass1.CreateInstance("MatPropMigration.MigrationManager")
         End If
         gi_EldeVoMigration.IV = g_inventorApplication
         gi_EldeVoMigration.CommonFilesPath = commonDir
@@ -554,7 +554,7 @@ Public Class StandardAddInServer
 
         ' Each call loads the library again and creates a new BrowserNodes instance.
         Dim ass1 As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationExist))
-        Dim g_browserNodes = ass1.CreateInstance("EldeVoMigration.BrowserNodes")
+        Dim g_browserNodes = ass1.CreateInstance("MatPropMigration.BrowserNodes")
         g_browserNodes.RenameBrowserNodes(g_inventorApplication)
 
     End Sub

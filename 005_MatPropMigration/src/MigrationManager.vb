@@ -115,7 +115,7 @@ Public Class MigrationManager
                 Case DialogResult.Yes
                     Dim frmDrawing As New frmMigration With {
                         .IV = IV,
-                        .oDrawingMig = False,
+                        .oDrawingMig = True,
                         .CommonFilesPath = CommonFilesPath
                     }
                     frmDrawing.StartMigrationForm()

@@ -458,7 +458,7 @@ Namespace InventorTorbeNoCore
         Function MigratedFiles() As Integer
             If gi_EldeVoMigration Is Nothing Then
                 Dim assembly = Reflection.Assembly.Load(IO.File.ReadAllBytes(EldeVoMigrationExist))
-                gi_EldeVoMigration = assembly.CreateInstance("EldeVoMigration.MigrationManager")
+                gi_EldeVoMigration = assembly.CreateInstance("MatPropMigration.MigrationManager")
             End If
 
             gi_EldeVoMigration.IV = g_inventorApplication
@@ -482,7 +482,7 @@ Namespace InventorTorbeNoCore
         Sub RenameBrowserNodes()
             If gi_BrowserNodes Is Nothing Then
                 Dim assembly = Reflection.Assembly.Load(IO.File.ReadAllBytes(EldeVoMigrationExist))
-                gi_BrowserNodes = assembly.CreateInstance("EldeVoMigration.BrowserNodes")
+                gi_BrowserNodes = assembly.CreateInstance("MatPropMigration.BrowserNodes")
             End If
             gi_BrowserNodes.IV = g_inventorApplication
             gi_BrowserNodes.RenameBrowserNodes()

@@ -1,4 +1,0 @@
-Namespace Inventor
-    Public Class ApprenticeServerComponent
-    End Class
-End Namespace
