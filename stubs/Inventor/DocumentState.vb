@@ -7,9 +7,13 @@
 '   SavedVersion=28.0                                  (host major.minor that saved it; older needs migrating)
 '   Flags=iPartFactory,iPartMember,iAssemblyFactory,iAssemblyMember,ContentMember   (those that apply)
 '   Sketches=2
-'   Reference=Parts/Plate.ipt                          (a referenced document, relative to this file's folder)
-'   Occurrence=Plate:1|Parts/Plate.ipt|False           (name | referenced file | suppressed)
-'   OLE=Link|Docs/Notes.txt                            (linked or embedded OLE file: Link or Embed)
+'   Reference=Parts/Plate.ipt|/full/Parts/Plate.ipt    (a referenced document: path relative to this file's
+'                                                       folder, and optionally the full path it had when saved;
+'                                                       when neither exists, the same relative path is looked for
+'                                                       from the folders of the documents already open, as the
+'                                                       host searches its known locations)
+'   Occurrence=Plate:1|Parts/Plate.ipt|False           (name | referenced file as in its Reference line | suppressed)
+'   OLE=Link|../Docs/Notes.txt|/full/Docs/Notes.txt    (linked or embedded OLE file: Link or Embed, then as Reference)
 '   PropertySet={GUID}|Name                            (followed by its properties)
 '   Property=29|Description|Welded frame               (prop id | name | value; "\\", "\n", "\r" escaped)
 '   Thumbnail=<base64 PNG>
@@ -59,7 +63,7 @@ Namespace Inventor
         End Function
 
         ''' <summary>Reads a stand-in document; owner (may be Nothing) receives the descriptors and property sets.</summary>
-        Friend Shared Function Read(fullPath As String, owner As Document) As DocState
+        Friend Shared Function Read(fullPath As String, owner As Document, Optional knownFolders As IEnumerable(Of String) = Nothing) As DocState
             If Not System.IO.File.Exists(fullPath) Then Throw New System.IO.FileNotFoundException("File not found: " & fullPath, fullPath)
             Dim lines() As String = System.IO.File.ReadAllLines(fullPath, System.Text.Encoding.UTF8)
             If lines.Length = 0 OrElse lines(0) <> Header Then Throw New System.IO.InvalidDataException("Not a document of this host: " & fullPath)
@@ -67,6 +71,7 @@ Namespace Inventor
             Dim st As New DocState
             st.Sets = New PropertySets(owner)
             Dim currentSet As PropertySet = Nothing
+            Dim written As New Dictionary(Of String, FileDescriptor)(StringComparer.Ordinal)
             For i As Integer = 1 To lines.Length - 1
                 Dim line As String = lines(i)
                 Dim eq As Integer = line.IndexOf("="c)
@@ -89,19 +94,22 @@ Namespace Inventor
                     Case "Sketches"
                         st.Sketches = CInt(value.Trim())
                     Case "Reference"
-                        st.FindOrAddRef(Resolve(folder, value), owner)
+                        Dim p() As String = value.Split(New Char() {"|"c}, 2)
+                        written(p(0)) = st.FindOrAddRef(ResolveWritten(folder, p(0), If(p.Length > 1, p(1), Nothing), knownFolders), owner)
                     Case "Occurrence"
                         Dim p() As String = value.Split("|"c)
+                        Dim fd As FileDescriptor = Nothing
+                        If Not written.TryGetValue(p(1), fd) Then fd = st.FindOrAddRef(Resolve(folder, p(1)), owner)
                         Dim occ As New OccurrenceData With {
                             .Name = p(0),
-                            .Descriptor = st.FindOrAddRef(Resolve(folder, p(1)), owner),
+                            .Descriptor = fd,
                             .Suppressed = p.Length > 2 AndAlso String.Equals(p(2).Trim(), "True", StringComparison.OrdinalIgnoreCase)}
                         st.Occs.Add(occ)
                     Case "OLE"
-                        Dim p() As String = value.Split(New Char() {"|"c}, 2)
+                        Dim p() As String = value.Split(New Char() {"|"c}, 3)
                         st.Oles.Add(New OleData With {
                             .Linked = Not String.Equals(p(0).Trim(), "Embed", StringComparison.OrdinalIgnoreCase),
-                            .Descriptor = New FileDescriptor(owner, Resolve(folder, p(1)))})
+                            .Descriptor = New FileDescriptor(owner, ResolveWritten(folder, p(1), If(p.Length > 2, p(2), Nothing), knownFolders))})
                     Case "PropertySet"
                         Dim p() As String = value.Split(New Char() {"|"c}, 2)
                         currentSet = st.Sets.AddSet(p(1), p(0).Trim())
@@ -136,6 +144,23 @@ Namespace Inventor
             Next
         End Sub
 
+        ''' <summary>
+        ''' The relative path when that file exists, else the full path saved with it when that one
+        ''' exists, else the relative path from a known folder where it exists; else (missing) the relative path.
+        ''' </summary>
+        Private Shared Function ResolveWritten(folder As String, relative As String, saved As String, knownFolders As IEnumerable(Of String)) As String
+            Dim r As String = Resolve(folder, relative)
+            If System.IO.File.Exists(r) Then Return r
+            If Not String.IsNullOrEmpty(saved) AndAlso System.IO.File.Exists(Normalise(saved)) Then Return Normalise(saved)
+            If knownFolders IsNot Nothing AndAlso Not relative.Trim().Replace("\"c, "/"c).StartsWith("/") Then
+                For Each known As String In knownFolders
+                    Dim candidate As String = Resolve(known, relative)
+                    If System.IO.File.Exists(candidate) Then Return candidate
+                Next
+            End If
+            Return r
+        End Function
+
         Private Function FindOrAddRef(fullPath As String, owner As Document) As FileDescriptor
             For Each fd As FileDescriptor In Refs
                 If fd.Path = fullPath Then Return fd
@@ -162,13 +187,14 @@ Namespace Inventor
             If Flags.Count > 0 Then sb.Append("Flags=").Append(String.Join(",", Flags)).Append(vbLf)
             If Sketches > 0 Then sb.Append("Sketches=").Append(Sketches).Append(vbLf)
             For Each fd As FileDescriptor In Refs
-                sb.Append("Reference=").Append(MakeRelative(folder, Mapped(fd.Path, remap))).Append(vbLf)
+                Dim target As String = Mapped(fd.Path, remap)
+                sb.Append("Reference=").Append(MakeRelative(folder, target)).Append("|").Append(target).Append(vbLf)
             Next
             For Each occ As OccurrenceData In Occs
                 sb.Append("Occurrence=").Append(occ.Name).Append("|").Append(MakeRelative(folder, Mapped(occ.Descriptor.Path, remap))).Append("|").Append(If(occ.Suppressed, "True", "False")).Append(vbLf)
             Next
             For Each ole As OleData In Oles
-                sb.Append("OLE=").Append(If(ole.Linked, "Link", "Embed")).Append("|").Append(MakeRelative(folder, ole.Descriptor.Path)).Append(vbLf)
+                sb.Append("OLE=").Append(If(ole.Linked, "Link", "Embed")).Append("|").Append(MakeRelative(folder, ole.Descriptor.Path)).Append("|").Append(ole.Descriptor.Path).Append(vbLf)
             Next
             For Each ps As PropertySet In Sets.List
                 sb.Append("PropertySet=").Append(ps.InternalName).Append("|").Append(ps.Name).Append(vbLf)

@@ -74,6 +74,8 @@ Namespace Inventor
     Friend Class DocumentSession
 
         Friend ReadOnly OpenDocs As New Dictionary(Of String, Document)(StringComparer.Ordinal)
+        ''' <summary>Folders of the documents opened so far, first seen first: where references are looked for when not found.</summary>
+        Friend ReadOnly KnownFolders As New List(Of String)
         Private ReadOnly _create As Func(Of DocumentTypeEnum, Document)
 
         Friend Sub New(create As Func(Of DocumentTypeEnum, Document))
@@ -88,10 +90,11 @@ Namespace Inventor
                 doc.RefreshIfChanged()
                 Return doc
             End If
-            Dim st As DocState = DocState.Read(full, Nothing)
+            Dim st As DocState = DocState.Read(full, Nothing, KnownFolders)
             doc = _create(st.Kind)
             doc.Attach(Me, full, st)
             OpenDocs(full) = doc
+            If Not KnownFolders.Contains(FolderOf(full)) Then KnownFolders.Add(FolderOf(full))
             Return doc
         End Function
 
@@ -155,7 +158,7 @@ Namespace Inventor
             Dim info As New System.IO.FileInfo(_path)
             If Not info.Exists Then Return
             If info.LastWriteTimeUtc <> State.Stamp OrElse info.Length <> State.Length Then
-                Attach(Session, _path, DocState.Read(_path, Nothing))
+                Attach(Session, _path, DocState.Read(_path, Nothing, Session.KnownFolders))
             End If
         End Sub
 
@@ -295,7 +298,7 @@ Namespace Inventor
 
         ''' <summary>Writes the property sets into the file on disk, leaving the rest of the file as it is there.</summary>
         Friend Sub FlushProperties()
-            Dim disk As DocState = DocState.Read(_path, Nothing)
+            Dim disk As DocState = DocState.Read(_path, Nothing, Session.KnownFolders)
             disk.Sets = State.Sets
             disk.Write(_path, disk.Major, disk.Minor, Nothing)
             If Not ReferencesDirty Then

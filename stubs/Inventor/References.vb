@@ -116,14 +116,6 @@ Namespace Inventor
             End Get
         End Property
 
-        ''' <summary>The referenced document, opened through the same server; Nothing when missing.</summary>
-        Public ReadOnly Property ReferencedDocument As Object
-            Get
-                If _fd.Owner Is Nothing Then Return Nothing
-                Return _fd.Owner.Session.TryGet(_fd.Path)
-            End Get
-        End Property
-
     End Class
 
     Public Class DocumentDescriptors

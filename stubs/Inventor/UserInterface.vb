@@ -260,7 +260,7 @@ Namespace Inventor
         End Property
 
         Public Function AddButton(ButtonDefinition As ButtonDefinition, Optional UseLargeIcon As Boolean = False, Optional ShowText As Boolean = True, Optional TargetControlInternalName As String = "", Optional InsertBeforeTargetControl As Boolean = False) As CommandControl
-            Dim control As New CommandControl(Me, ButtonDefinition, UseLargeIcon, ShowText)
+            Dim control As New CommandControl(Me, ButtonDefinition)
             Dim at As Integer = List.Count
             For i As Integer = 0 To List.Count - 1
                 If List(i).InternalName = TargetControlInternalName Then at = If(InsertBeforeTargetControl, i, i + 1)
@@ -280,25 +280,15 @@ Namespace Inventor
 
         Private ReadOnly _parent As CommandControls
         Private ReadOnly _definition As ButtonDefinition
-        Private ReadOnly _largeIcon As Boolean
-        Private ReadOnly _showText As Boolean
 
-        Friend Sub New(parent As CommandControls, definition As ButtonDefinition, largeIcon As Boolean, showText As Boolean)
+        Friend Sub New(parent As CommandControls, definition As ButtonDefinition)
             _parent = parent
             _definition = definition
-            _largeIcon = largeIcon
-            _showText = showText
         End Sub
 
         Public ReadOnly Property InternalName As String
             Get
                 Return _definition.InternalName
-            End Get
-        End Property
-
-        Public ReadOnly Property ControlDefinition As ButtonDefinition
-            Get
-                Return _definition
             End Get
         End Property
 
@@ -350,7 +340,7 @@ Namespace Inventor
             For Each d As ButtonDefinition In List
                 If d.InternalName = InternalName Then Throw New ArgumentException("The control definition " & InternalName & " exists.")
             Next
-            Dim definition As New ButtonDefinition(Me, DisplayName, InternalName, DescriptionText, ToolTipText, StandardIcon, LargeIcon)
+            Dim definition As New ButtonDefinition(Me, InternalName)
             List.Add(definition)
             Return definition
         End Function
@@ -376,30 +366,14 @@ Namespace Inventor
         Public Event OnHelp(Context As NameValueMap, ByRef HandlingCode As HandlingCodeEnum)
 
         Private ReadOnly _parent As ControlDefinitions
-        Private ReadOnly _displayName As String
         Private ReadOnly _internalName As String
-        Private ReadOnly _description As String
-        Private ReadOnly _toolTip As String
-        Private ReadOnly _standardIcon As Object
-        Private ReadOnly _largeIcon As Object
         Private ReadOnly _progressiveToolTip As New ProgressiveToolTip()
         Friend ReadOnly Controls As New List(Of CommandControl)
 
-        Friend Sub New(parent As ControlDefinitions, displayName As String, internalName As String, description As String, toolTip As String, standardIcon As Object, largeIcon As Object)
+        Friend Sub New(parent As ControlDefinitions, internalName As String)
             _parent = parent
-            _displayName = displayName
             _internalName = internalName
-            _description = description
-            _toolTip = toolTip
-            _standardIcon = standardIcon
-            _largeIcon = largeIcon
         End Sub
-
-        Public ReadOnly Property DisplayName As String
-            Get
-                Return _displayName
-            End Get
-        End Property
 
         Public ReadOnly Property InternalName As String
             Get

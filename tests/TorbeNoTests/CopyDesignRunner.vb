@@ -1,6 +1,10 @@
 ' Starts the real build/Addins/CopyDesign.exe under Mono on an X display, as the add-in starts it
 ' (13 quoted positional arguments, empty ones as <EMPTY>), and watches it from outside with xdotool
 ' and import. Reused by every CopyDesign.exe test.
+
+' The tests share one display and find windows by name, so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Module CopyDesignRunner
 
     Private _display As String
@@ -38,8 +42,48 @@ Public Module CopyDesignRunner
     End Function
 
     ''' <summary>
+    ''' The 13 arguments the add-in sends for the sample design copied to folder: the top assembly,
+    ''' migration "0", licence "False" (the licence stand-in refuses), the project file, the project's
+    ''' content-centre folder, the content-centre libraries folder, no ignore list, the workspace, the
+    ''' design data folder, a library list file ("name;path" lines, as the add-in writes it), the
+    ''' project name, no workgroups and vault type "0".
+    ''' </summary>
+    Public Function SampleArgs(folder As String) As String()
+        Dim libraryList As String = Path.Combine(NewTempDir(), "LibraryList.lst")
+        File.WriteAllText(libraryList, "Library;" & Path.Combine(folder, "Library") & vbCrLf)
+        Return {Path.Combine(folder, "Frame.iam"), "0", "False", Path.Combine(folder, "Sample.ipj"),
+                Path.Combine(folder, "Content Center Files"), Path.Combine(folder, "Content Center Libraries"), "",
+                folder, Path.Combine(folder, "Design Data"), libraryList, "Sample", "", "0"}
+    End Function
+
+    ''' <summary>
+    ''' Fills the program's user.config in home with the defaults of its settings. Mono's settings
+    ''' provider writes every setting a run did not change as an empty value on My.Settings.Save, and
+    ''' reads it back empty: on a new user.config the start's Lite branch saves, the sort direction
+    ''' then reads "" and Enum.Parse throws. A filled user.config keeps its values.
+    ''' </summary>
+    Public Sub SeedUserSettings(home As String)
+        Dim settingsType As Type = Reflection.Assembly.LoadFrom(ExePath()).GetType("TorbeNo.My.MySettings")
+        Dim values As New Text.StringBuilder
+        For Each p As Reflection.PropertyInfo In settingsType.GetProperties()
+            Dim d = CType(Attribute.GetCustomAttribute(p, GetType(Configuration.DefaultSettingValueAttribute)), Configuration.DefaultSettingValueAttribute)
+            If d IsNot Nothing Then values.AppendFormat("<setting name=""{0}"" serializeAs=""String""><value>{1}</value></setting>", p.Name, Security.SecurityElement.Escape(d.Value))
+        Next
+        Dim hash As Byte() = Security.Cryptography.SHA1.Create().ComputeHash(Text.Encoding.UTF8.GetBytes("file://" & ExePath()))
+        Dim dir As String = Path.Combine(home, ".local", "share", "CopyDesign", "CopyDesign.exe_Url_" & BitConverter.ToString(hash).Replace("-", "").ToLowerInvariant())
+        Directory.CreateDirectory(dir)
+        Dim section As String = "System.Configuration.{0}, System, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089"
+        File.WriteAllText(Path.Combine(dir, "user.config"),
+            "<?xml version=""1.0"" encoding=""utf-8""?><configuration><configSections>" &
+            "<sectionGroup name=""userSettings"" type=""" & String.Format(section, "UserSettingsGroup") & """>" &
+            "<section name=""TorbeNo.My.MySettings"" type=""" & String.Format(section, "ClientSettingsSection") & """ requirePermission=""false"" />" &
+            "</sectionGroup></configSections><userSettings><TorbeNo.My.MySettings>" & values.ToString() &
+            "</TorbeNo.My.MySettings></userSettings></configuration>")
+    End Sub
+
+    ''' <summary>
     ''' The X display: DISPLAY from the environment (xvfb-run -a dotnet test), else an Xvfb of its
-    ''' own on a free display number, ended when the test process ends.
+    ''' own on a free display number, ended after the test process.
     ''' </summary>
     Public Function Display() As String
         If _display IsNot Nothing Then Return _display
@@ -49,8 +93,10 @@ Public Module CopyDesignRunner
             Do While File.Exists("/tmp/.X" & n & "-lock")
                 n += 1
             Loop
-            _xvfb = Process.Start(New ProcessStartInfo("Xvfb", ":" & n & " -screen 0 1280x1024x24 -nolisten tcp") With {.UseShellExecute = False})
-            AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() If Not _xvfb.HasExited Then _xvfb.Kill()
+            ' A shell keeps the Xvfb and ends it once the test process is gone.
+            Dim script As String = "Xvfb :" & n & " -screen 0 1280x1024x24 -nolisten tcp & x=$!; while kill -0 " &
+                Process.GetCurrentProcess().Id & " 2>/dev/null; do sleep 1; done; kill $x"
+            _xvfb = Process.Start(New ProcessStartInfo("sh", "-c """ & script & """") With {.UseShellExecute = False})
             _display = ":" & n
             Threading.Thread.Sleep(1500)
         End If
@@ -66,11 +112,14 @@ Public Module CopyDesignRunner
 
     ''' <summary>
     ''' Starts CopyDesign.exe from build/Addins with MONO_IOMAP=all on the display. home (default: a
-    ''' new temp folder) is the program's HOME and TMPDIR, so its user settings and temp files stay
-    ''' apart from other runs.
+    ''' new temp folder with seeded settings) is the program's HOME and TMPDIR, so its user settings
+    ''' and temp files stay apart from other runs.
     ''' </summary>
     Public Function StartCopyDesign(args As String(), Optional home As String = Nothing) As Process
-        If home Is Nothing Then home = NewTempDir()
+        If home Is Nothing Then
+            home = NewTempDir()
+            SeedUserSettings(home)
+        End If
         Dim psi As New ProcessStartInfo("mono", Quote(ExePath()) & " " & String.Join(" ", args.Select(AddressOf Quote))) With {
             .UseShellExecute = False,
             .WorkingDirectory = Path.GetDirectoryName(ExePath())}
@@ -121,11 +170,11 @@ Public Module CopyDesignRunner
         Xdo("mousemove --window " & window & " " & x & " " & y & " click 1")
     End Sub
 
-    ''' <summary>Closes the main window with its Cancel button (bottom right, 85x26, 8 from the right edge, 23 above the status bar).</summary>
+    ''' <summary>Closes the main window with its Cancel button (bottom right, above the status bar).</summary>
     Public Sub Close(window As String)
-        Dim geometry As String = Xdo("getwindowgeometry --shell " & window)
-        Dim w As Integer = CInt(geometry.Split(ControlChars.Lf).First(Function(l) l.StartsWith("WIDTH=")).Substring(6))
-        Dim h As Integer = CInt(geometry.Split(ControlChars.Lf).First(Function(l) l.StartsWith("HEIGHT=")).Substring(7))
+        Dim geometry As String() = Xdo("getwindowgeometry --shell " & window).Split(ControlChars.Lf)
+        Dim w As Integer = CInt(geometry.First(Function(l) l.StartsWith("WIDTH=")).Substring(6))
+        Dim h As Integer = CInt(geometry.First(Function(l) l.StartsWith("HEIGHT=")).Substring(7))
         Click(window, w - 50, h - 36)
     End Sub
 

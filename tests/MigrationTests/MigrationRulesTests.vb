@@ -1,0 +1,69 @@
+' The rules the migration jobs rest on, for both versions, through frmMigration as MigrationManager
+' starts it (StartMigrationForm), without showing it: which files are listed, once each, how
+' read-only files are marked, and how failed saves become migrateStatus 1 and 2.
+Public Class MigrationRulesTests
+
+    Private Shared Function Rows(form As Object) As List(Of ListViewItem)
+        Return CType(Member(form, "ListView1"), ListView).Items.Cast(Of ListViewItem)().ToList()
+    End Function
+
+    Private Shared Sub SearchDrawings(form As Object)
+        Dim flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        form.GetType().GetMethod("btnFindDrawings_Click", flags).Invoke(form, {Nothing, EventArgs.Empty})
+    End Sub
+
+    <Theory>
+    <InlineData("EldeVoMigration.dll")>
+    <InlineData("EldeVoMigrationCore.dll")>
+    Public Sub ListsOldFilesButNotLibraryOrContentCentrePartsAndMarksReadOnlyOnes(dll As String)
+        Dim folder As String = NewDesign("Frame.iam=27.0", "Parts/Plate.ipt=27.0", "Parts/Cover.ipt=27.0", "Library/Bolt.ipt=27.0", "Content Center Files/Nut M8.ipt=27.0")
+        File.SetAttributes(Path.Combine(folder, "Parts/Cover.ipt"), FileAttributes.ReadOnly)
+        Dim form As Object = NewForm(dll, OpenHost(folder))
+        Dim list As List(Of ListViewItem) = Rows(form)
+        Assert.Equal({"Frame.iam", "Plate.ipt", "Cover.ipt"}, list.Select(Function(r) Path.GetFileName(r.Text)))
+        Assert.Equal({False, False, True}, list.Select(Function(r) r.ForeColor = Color.Red AndAlso r.SubItems(1).ForeColor = Color.Red))
+        Assert.Equal("2023", list(2).SubItems(1).Text)
+        Assert.Equal(2, list(2).ImageIndex)
+        Assert.NotNull(CType(Member(form, "picWarning"), PictureBox).Image)
+    End Sub
+
+    <Theory>
+    <InlineData("EldeVoMigration.dll")>
+    <InlineData("EldeVoMigrationCore.dll")>
+    Public Sub APresentationOfTwoDrawingsIsListedOnce(dll As String)
+        Dim folder As String = NewDesign("Sub/Arm.ipt=27.0", "Frame.idw=27.0", "Frame.ipn=27.0", "Parts/Plate.idw=27.0")
+        File.AppendAllText(Path.Combine(folder, "Parts/Plate.idw"), "Reference=../Frame.ipn" & vbLf)
+        Dim form As Object = NewForm(dll, OpenHost(folder))
+        SearchDrawings(form)
+        Assert.Equal({"Arm.ipt", "Frame.idw", "Frame.ipn", "Plate.idw"}, Rows(form).Select(Function(r) Path.GetFileName(r.Text)))
+        Assert.Equal({1, 5, 6, 5}, Rows(form).Select(Function(r) r.ImageIndex))
+    End Sub
+
+    <Theory>
+    <InlineData("EldeVoMigration.dll")>
+    <InlineData("EldeVoMigrationCore.dll")>
+    Public Sub FailedSavesGiveStatusOneForDrawingsAndTwoForModelsWithSketches(dll As String)
+        ' A read-only drawing fails to save: status 1.
+        Dim folder As String = NewDesign("Sub/Arm.ipt=27.0", "Frame.idw=27.0")
+        File.SetAttributes(Path.Combine(folder, "Frame.idw"), FileAttributes.ReadOnly)
+        Dim form As Object = NewForm(dll, OpenHost(folder))
+        SearchDrawings(form)
+        Migrate(form)
+        Assert.Equal(1, CInt(Member(form, "migrateStatus")))
+        Assert.Equal(Color.Gray, Rows(form)(0).ForeColor)
+        ' A read-only part with a sketch fails to save: status 2.
+        folder = NewDesign("Sub/Arm.ipt=27.0", "Frame.idw=27.0")
+        File.SetAttributes(Path.Combine(folder, "Sub/Arm.ipt"), FileAttributes.ReadOnly)
+        form = NewForm(dll, OpenHost(folder))
+        SearchDrawings(form)
+        Migrate(form)
+        Assert.Equal(2, CInt(Member(form, "migrateStatus")))
+        ' A read-only part without sketches fails without counting: status 0.
+        folder = NewDesign("Parts/PlateDerived.ipt=27.0")
+        File.SetAttributes(Path.Combine(folder, "Parts/PlateDerived.ipt"), FileAttributes.ReadOnly)
+        form = NewForm(dll, OpenHost(folder))
+        Migrate(form)
+        Assert.Equal(0, CInt(Member(form, "migrateStatus")))
+    End Sub
+
+End Class
