@@ -270,7 +270,7 @@ Partial Public Class FRMCopyDesign
                 Dim sourceFound As Boolean = False
                 If workgroupList.Count > 0 Then
                     Dim sWorkgroupPath As String = Nothing
-                    For ig = 1 To workgroupList.Count
+                    For ig = 0 To workgroupList.Count - 1
                         Dim localPath As Boolean = False '.\ logical
                         sWorkgroupName = Nothing
                         ' ".\"-relative workgroup paths are resolved against the project file's

@@ -185,12 +185,12 @@ Partial Public Class FRMCopyDesign
 
         TargetFolder = TargetFolder + "\referenced OLE files\"
 
-        For Each row As String In AllPartsList ' go through all files 
+        For Each row As String In AllCopiedList ' go through all copied files ("copy;original name")
             Dim oPartDoc As Inventor.ApprenticeServerDocument
             Dim OleHoldingPath As String
 
             Try
-                oPartDoc = apprenticeServer.Open(row)
+                oPartDoc = apprenticeServer.Open(row.Split(";"c)(0))
             Catch ex As Exception
                 Continue For
             End Try
@@ -246,6 +246,8 @@ Partial Public Class FRMCopyDesign
                         oCount2 += 1
                         Try 'change the reference 
                             oFile.FileDescriptor.ReplaceReference(OleHoldingPath & Path.GetFileName(oFile.FullFileName))
+                            apprenticeServer.FileSaveAs.AddFileToSave(oPartDoc, oPartDoc.FullFileName)
+                            apprenticeServer.FileSaveAs.ExecuteSave()
                         Catch ex As Exception
                             CreateLogFile("      - Set reference:  " & OleHoldingPath & Path.GetFileName(oFile.FullFileName), LogFile)
                         End Try
