@@ -38,7 +38,7 @@ Partial Public Class FRMCopyDesign
     ''' </summary>
     Sub SetButtons()
         ' Assigning the "Source Path" placeholder below raises TextChanged again. Setting bSP
-        ' first makes that nested call do nothing.
+        ' first makes that nested call do nothing; it is cleared again right after.
         If bSP = False Then
             If txtDirectoryPath.Text = "" Then
                 ' In migration mode "2", an empty path is refilled from the saved NewDesignDir
@@ -48,6 +48,7 @@ Partial Public Class FRMCopyDesign
                 Else
                     bSP = True
                     txtDirectoryPath.Text = "Source Path"
+                    bSP = False
                     btnClearPath.Enabled = False
                     txtDirectoryPath.ForeColor = Color.Gray
                     My.Settings.NewDesignDir = ""

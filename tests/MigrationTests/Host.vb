@@ -4,6 +4,31 @@
 Module Host
 
     Public ReadOnly Root As String = FindRoot()
+    Private ReadOnly Display As String = StartDisplay()
+
+    ''' <summary>
+    ''' An X display of this test process's own (Xvfb), set as DISPLAY before any window is made, so
+    ''' that clicks by window name meet only these tests' dialogs, not other test processes' windows.
+    ''' The first window opens this process's connection; the server ends when the process ends.
+    ''' </summary>
+    Private Function StartDisplay() As String
+        For n As Integer = 70 To 99
+            If File.Exists("/tmp/.X" & n & "-lock") Then Continue For
+            Dim server As Process = Process.Start(New ProcessStartInfo("Xvfb", ":" & n & " -screen 0 1280x1024x24 -nolisten tcp -terminate") With {
+                .UseShellExecute = False, .RedirectStandardError = True})
+            For wait As Integer = 1 To 50
+                If server.HasExited OrElse File.Exists("/tmp/.X11-unix/X" & n) Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            If server.HasExited Then Continue For
+            Environment.SetEnvironmentVariable("DISPLAY", ":" & n)
+            Using first As New Form()
+                first.Handle.ToString()
+            End Using
+            Return ":" & n
+        Next
+        Return Environment.GetEnvironmentVariable("DISPLAY")
+    End Function
 
     Private Function FindRoot() As String
         Dim folder As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
@@ -24,7 +49,8 @@ Module Host
         Next
         For Each pair As String In savedVersions
             Dim parts() As String = pair.Split("="c)
-            Edit(Path.Combine(folder, parts(0)), "SavedVersion=28.0", "SavedVersion=" & parts(1))
+            Dim file As String = Path.Combine(folder, parts(0))
+            IO.File.WriteAllText(file, Text.RegularExpressions.Regex.Replace(IO.File.ReadAllText(file), "SavedVersion=.*", "SavedVersion=" & parts(1)))
         Next
         Return folder
     End Function
@@ -98,7 +124,12 @@ Module Host
                 For Each [step] As String In steps
                     Dim name As String = [step].Split("@"c)(0)
                     Dim at As String = If([step].Contains("@"), [step].Split("@"c)(1).Replace(",", " "), "10 10")
-                    Dim window As String = Xdotool("search --sync --onlyvisible --name ""^" & name & "$""").Split(ControlChars.Lf)(0)
+                    Dim window As String = ""
+                    For attempt As Integer = 1 To 60
+                        window = Xdotool("search --onlyvisible --name ""^" & name & "$""").Split(ControlChars.Lf)(0)
+                        If window <> "" Then Exit For
+                        Threading.Thread.Sleep(500)
+                    Next
                     If window = "" Then
                         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                             f.BeginInvoke(Sub() f.Close())
@@ -112,7 +143,7 @@ Module Host
     End Function
 
     Private Function Xdotool(arguments As String) As String
-        Dim psi As New ProcessStartInfo("timeout", "30 xdotool " & arguments) With {
+        Dim psi As New ProcessStartInfo("timeout", "10 xdotool " & arguments) With {
             .UseShellExecute = False, .RedirectStandardOutput = True}
         Using p As Process = Process.Start(psi)
             Dim output As String = p.StandardOutput.ReadToEnd()

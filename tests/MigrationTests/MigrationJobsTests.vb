@@ -42,7 +42,7 @@ Public Class MigrationJobsTests
     <InlineData("EldeVoMigration.dll")>
     <InlineData("EldeVoMigrationCore.dll")>
     Public Sub CheckMigrationMigratesTheNotMigratedDrawingsList(dll As String)
-        Dim folder As String = NewDesign("Frame.idw=27.0")
+        Dim folder As String = NewDesign("Sub/Arm.ipt=28.0", "Frame.idw=27.0")
         Dim list As String = Path.Combine(folder, "NotMigratedDrawings.txt")
         File.WriteAllText(list, Path.Combine(folder, "Frame.idw") & vbLf)
         Dim manager As Object = NewManager(dll, OpenHost(folder))

@@ -20,10 +20,11 @@ Public Class MigrationRulesTests
         File.SetAttributes(Path.Combine(folder, "Parts/Cover.ipt"), FileAttributes.ReadOnly)
         Dim form As Object = NewForm(dll, OpenHost(folder))
         Dim list As List(Of ListViewItem) = Rows(form)
-        Assert.Equal({"Frame.iam", "Plate.ipt", "Cover.ipt"}, list.Select(Function(r) Path.GetFileName(r.Text)))
-        Assert.Equal({False, False, True}, list.Select(Function(r) r.ForeColor = Color.Red AndAlso r.SubItems(1).ForeColor = Color.Red))
-        Assert.Equal("2023", list(2).SubItems(1).Text)
-        Assert.Equal(2, list(2).ImageIndex)
+        ' The sample's Sub/Arm.ipt is saved in the older release as well.
+        Assert.Equal({"Frame.iam", "Arm.ipt", "Plate.ipt", "Cover.ipt"}, list.Select(Function(r) Path.GetFileName(r.Text)))
+        Assert.Equal({False, False, False, True}, list.Select(Function(r) r.ForeColor = Color.Red AndAlso r.SubItems(1).ForeColor = Color.Red))
+        Assert.Equal("2023", list(3).SubItems(1).Text)
+        Assert.Equal(2, list(3).ImageIndex)
         Assert.NotNull(CType(Member(form, "picWarning"), PictureBox).Image)
     End Sub
 
