@@ -26,8 +26,7 @@ Public Class CopyJobsTests
         File.WriteAllText(config, content)
         _program = StartCopyDesign(args, home)
         _window = WaitForWindow("Frame\.iam.*\[Lite Version\]")
-        If _window Is Nothing OrElse WaitForWindow("^Ready$") Is Nothing Then Screenshot("/tmp/3a/fail-" & Date.Now.ToString("HHmmss") & ".png")
-        Assert.True(_window IsNot Nothing AndAlso WaitForWindow("^Ready$") IsNot Nothing, "the program did not get ready")
+        Assert.True(_window IsNot Nothing AndAlso WaitForWindow("^Ready$") IsNot Nothing, "the program did not get ready" & If(_program.HasExited, " (exit code " & _program.ExitCode & ")", ""))
     End Sub
 
     Private Sub ClickNamed(name As String)

@@ -168,12 +168,50 @@ Public Class RenameJobsTests
         Next
         ClickAt(UndoX, UndoY)
         TypeAt(PrefixX, PrefixY, "X-")
+        TypeAt(PrefixX, SuffixY, "-V")
         ClickNamed("Rename")
         CopyAndFinish()
 
-        Assert.True(File.Exists(Path.Combine(design, "X-Frame.iam")))
-        Assert.Single(Found(design, "X-Plate.ipt"))
-        Assert.Single(Found(design, "X-Arm.ipt"))
+        Assert.True(File.Exists(Path.Combine(design, "X-Frame-V.iam")))
+        Assert.Single(Found(design, "X-Plate-V.ipt"))
+        Assert.Single(Found(design, "X-Arm-V.ipt"))
+    End Sub
+
+    ' Job 4: with two new-name cells selected, the rename touches only those rows (and the design name).
+    <Fact>
+    Public Sub RenameLimitedToSelectedCells()
+        Dim design As String = CopySample()
+        Start(SampleArgs(design))
+        ClickAt(UndoX, UndoY)
+        ClickAt(NewNameX, ArmRowY)
+        Xdo("keydown ctrl")
+        ClickAt(NewNameX, ArmRowY + 22)
+        Xdo("keyup ctrl")
+        TypeAt(PrefixX, PrefixY, "S-")
+        TypeAt(PrefixX, SuffixY, "-T")
+        ClickNamed("Rename")
+        CopyAndFinish()
+
+        Dim subfolder As String = Path.Combine(design, "S-Frame-T")
+        For Each name As String In {"S-Arm-T.ipt", "S-Plate-T.ipt", "Bracket.iam", "Cover.ipt", "PlateDerived.ipt"}
+            Assert.True(File.Exists(Path.Combine(subfolder, name)), name & " not copied")
+        Next
+    End Sub
+
+    ' Job 4 in Lite: a name typed into the grid is refused (the new-name column is read-only).
+    <Fact>
+    Public Sub TypedNameIsLockedInLite()
+        Dim design As String = CopySample()
+        Start(SampleArgs(design))
+        Xdo("mousemove --window " & _window & " " & NewNameX & " " & ArmRowY & " click --repeat 2 1")
+        Threading.Thread.Sleep(700)
+        Xdo("type -- ""Typed""")
+        Xdo("key Return")
+        Threading.Thread.Sleep(700)
+        CopyAndFinish()
+
+        Assert.True(File.Exists(Path.Combine(design, "Frame_CPY", "Arm_CPY.ipt")))
+        Assert.Empty(Found(design, "*Typed*"))
     End Sub
 
     ' Job 5: Keep Folders on, a folder prefix/suffix rename and its undo; the copy lands in no renamed folder.
@@ -197,6 +235,20 @@ Public Class RenameJobsTests
         Next
         Assert.Empty(Directory.GetDirectories(out, "P-*", SearchOption.AllDirectories))
         Assert.Contains("   Keep folder hierarchy", File.ReadAllText(Path.Combine(out, "Frame-Logfile.txt")))
+    End Sub
+
+    ' Job 5: a folder find/replace without a replace text is refused with a message.
+    <Fact>
+    Public Sub FolderFindReplaceNeedsAReplaceText()
+        Dim design As String = CopySample()
+        Start(SampleArgs(design), settings:={"NewDesignDir=" & NewTempDir()})
+        ClickNamed("Keep Folders")
+        ClickAt(FoldersTabX, TabY)
+        ClickNamed("Find/Replace")
+        TypeAt(PrefixX, PrefixY, "Sub")
+        ClickNamed("Rename")
+
+        Assert.True(WaitForWindow("^CopyDesign$", 20) IsNot Nothing, "no message about the replace text")
     End Sub
 
     ' Job 6: an ignore-list row from the add-in is unchecked, and so are the files it references.
@@ -267,18 +319,19 @@ Public Class RenameJobsTests
         Start(args, settings:={"CopyDrawings=True"})
         ClickAt(UndoX, UndoY)
         TypeAt(PrefixX, PrefixY, "N-")
+        TypeAt(PrefixX, SuffixY, "-1")
         ClickNamed("Rename")
         CopyAndFinish()
 
         Assert.Equal("False", Setting("CopyDrawings"))
-        Assert.True(File.Exists(Path.Combine(design, "N-Frame", "N-Plate.ipt")))
+        Assert.True(File.Exists(Path.Combine(design, "N-Frame-1", "N-Plate-1.ipt")))
         Assert.Equal(3, Found(design, "*.idw").Length)
-        Dim log As String = File.ReadAllText(Path.Combine(design, "N-Frame-Logfile.txt"))
+        Dim log As String = File.ReadAllText(Path.Combine(design, "N-Frame-1-Logfile.txt"))
         Assert.Contains("***WARNING 2: Not all drawing files are migrated", log)
         Assert.DoesNotContain("   Copy drawings", log)
     End Sub
 
-    ' Job 14, state "2": no _CPY rename, C:\Temp proposed and saved; a copy to a chosen folder keeps the source names.
+    ' Job 14, state "2": no _CPY rename, C:\Temp proposed and saved, no clearing back to the source; a copy to a chosen folder keeps the source names.
     <Fact>
     Public Sub MigrationState2KeepsTheNames()
         Dim design As String = CopySample()
@@ -288,6 +341,7 @@ Public Class RenameJobsTests
         Start(args)
         Assert.Equal("C:\Temp", Setting("NewDesignDir"))
         Browse(out)
+        ClickAt(ClearX, PathY)
         CopyAndFinish()
 
         For Each name As String In {"Frame.iam", "Bracket.iam", "Arm.ipt", "Plate.ipt", "Cover.ipt", "PlateDerived.ipt"}
