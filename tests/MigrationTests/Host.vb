@@ -9,23 +9,20 @@ Module Host
     ''' <summary>
     ''' An X display of this test process's own (Xvfb), set as DISPLAY before any window is made, so
     ''' that clicks by window name meet only these tests' dialogs, not other test processes' windows.
-    ''' The first window opens this process's connection; the server ends when the process ends.
+    ''' The server is stopped by its shell once this process has ended.
     ''' </summary>
     Private Function StartDisplay() As String
         For n As Integer = 70 To 99
             If File.Exists("/tmp/.X" & n & "-lock") Then Continue For
-            Dim server As Process = Process.Start(New ProcessStartInfo("Xvfb", ":" & n & " -screen 0 1280x1024x24 -nolisten tcp -terminate") With {
-                .UseShellExecute = False, .RedirectStandardError = True})
+            Process.Start(New ProcessStartInfo("sh", "-c ""Xvfb :" & n & " -screen 0 1280x1024x24 -nolisten tcp & x=$!; while kill -0 $PPID 2>/dev/null; do sleep 1; done; kill $x""") With {
+                .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
             For wait As Integer = 1 To 50
-                If server.HasExited OrElse File.Exists("/tmp/.X11-unix/X" & n) Then Exit For
+                If File.Exists("/tmp/.X11-unix/X" & n) Then
+                    Environment.SetEnvironmentVariable("DISPLAY", ":" & n)
+                    Return ":" & n
+                End If
                 Threading.Thread.Sleep(100)
             Next
-            If server.HasExited Then Continue For
-            Environment.SetEnvironmentVariable("DISPLAY", ":" & n)
-            Using first As New Form()
-                first.Handle.ToString()
-            End Using
-            Return ":" & n
         Next
         Return Environment.GetEnvironmentVariable("DISPLAY")
     End Function
