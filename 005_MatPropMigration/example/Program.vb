@@ -4,6 +4,10 @@
 Module Program
 
     Sub Main(args As String())
+        If args.Length < 3 Then
+            Console.WriteLine("Usage: MigrationExample.exe <design.iam> <project.ipj> <common-files folder>")
+            Return
+        End If
         Dim app As New Inventor.Application()
         app.DesignProjectManager.DesignProjects.AddExisting(args(1)).Activate()
         app.Documents.Open(args(0))

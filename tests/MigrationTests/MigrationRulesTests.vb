@@ -16,11 +16,10 @@ Public Class MigrationRulesTests
     <InlineData("EldeVoMigration.dll")>
     <InlineData("EldeVoMigrationCore.dll")>
     Public Sub ListsOldFilesButNotLibraryOrContentCentrePartsAndMarksReadOnlyOnes(dll As String)
-        Dim folder As String = NewDesign("Frame.iam=27.0", "Parts/Plate.ipt=27.0", "Parts/Cover.ipt=27.0", "Library/Bolt.ipt=27.0", "Content Center Files/Nut M8.ipt=27.0")
+        Dim folder As String = NewDesign("Frame.iam=27.0", "Sub/Arm.ipt=27.0", "Parts/Plate.ipt=27.0", "Parts/Cover.ipt=27.0", "Library/Bolt.ipt=27.0", "Content Center Files/Nut M8.ipt=27.0")
         File.SetAttributes(Path.Combine(folder, "Parts/Cover.ipt"), FileAttributes.ReadOnly)
         Dim form As Object = NewForm(dll, OpenHost(folder))
         Dim list As List(Of ListViewItem) = Rows(form)
-        ' The sample's Sub/Arm.ipt is saved in the older release as well.
         Assert.Equal({"Frame.iam", "Arm.ipt", "Plate.ipt", "Cover.ipt"}, list.Select(Function(r) Path.GetFileName(r.Text)))
         Assert.Equal({False, False, False, True}, list.Select(Function(r) r.ForeColor = Color.Red AndAlso r.SubItems(1).ForeColor = Color.Red))
         Assert.Equal("2023", list(3).SubItems(1).Text)
@@ -51,7 +50,7 @@ Public Class MigrationRulesTests
         SearchDrawings(form)
         Migrate(form)
         Assert.Equal(1, CInt(Member(form, "migrateStatus")))
-        Assert.Equal(Color.Gray, Rows(form)(0).ForeColor)
+        Assert.Equal({Color.Gray.Name, "Inventor 2024"}, {Rows(form)(0).ForeColor.Name, Rows(form)(0).SubItems(1).Text})
         ' A read-only part with a sketch fails to save: status 2.
         folder = NewDesign("Sub/Arm.ipt=27.0", "Frame.idw=27.0")
         File.SetAttributes(Path.Combine(folder, "Sub/Arm.ipt"), FileAttributes.ReadOnly)
