@@ -11,11 +11,9 @@ Namespace Inventor
     End Enum
 
     Public Class Application
+        Inherits DocumentServer
 
-        Friend ReadOnly Session As DocumentSession
         Private ReadOnly _documents As Documents
-        Private ReadOnly _projects As New DesignProjectManager()
-        Private ReadOnly _fileManager As New FileManager()
         Private ReadOnly _uiManager As New UserInterfaceManager()
         Private ReadOnly _commandManager As New CommandManager()
         Private ReadOnly _addIns As New ApplicationAddIns()
@@ -25,7 +23,7 @@ Namespace Inventor
         Friend Active As Document
 
         Public Sub New()
-            Session = New DocumentSession(
+            MyBase.New(
                 Function(kind As DocumentTypeEnum) As Document
                     Select Case kind
                         Case DocumentTypeEnum.kAssemblyDocumentObject : Return New AssemblyDocument()
@@ -39,12 +37,6 @@ Namespace Inventor
             _locations = New FileLocations(Me)
             _ccOptions = New ContentCenterOptions(Me)
         End Sub
-
-        Public ReadOnly Property SoftwareVersion As SoftwareVersion
-            Get
-                Return New SoftwareVersion(HostVersion.Major, HostVersion.Minor)
-            End Get
-        End Property
 
         Public ReadOnly Property Documents As Documents
             Get
@@ -71,18 +63,6 @@ Namespace Inventor
         Public ReadOnly Property FileLocations As FileLocations
             Get
                 Return _locations
-            End Get
-        End Property
-
-        Public ReadOnly Property FileManager As FileManager
-            Get
-                Return _fileManager
-            End Get
-        End Property
-
-        Public ReadOnly Property DesignProjectManager As DesignProjectManager
-            Get
-                Return _projects
             End Get
         End Property
 

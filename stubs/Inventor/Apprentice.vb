@@ -3,42 +3,26 @@
 Namespace Inventor
 
     Public Class ApprenticeServerComponent
+        Inherits DocumentServer
 
-        Friend ReadOnly Session As New DocumentSession(
-            Function(kind As DocumentTypeEnum) As Document
-                If kind = DocumentTypeEnum.kDrawingDocumentObject Then Return New ApprenticeServerDrawingDocument()
-                Return New ApprenticeServerDocument()
-            End Function)
         Private ReadOnly _fileSaveAs As New FileSaveAs()
-        Private ReadOnly _fileManager As New FileManager()
-        Private ReadOnly _projects As New DesignProjectManager()
+
+        Public Sub New()
+            MyBase.New(
+                Function(kind As DocumentTypeEnum) As Document
+                    If kind = DocumentTypeEnum.kDrawingDocumentObject Then Return New ApprenticeServerDrawingDocument()
+                    Return New ApprenticeServerDocument()
+                End Function)
+        End Sub
 
         ''' <summary>Opens a stand-in document (the already open one when the path is open).</summary>
         Public Function Open(FullDocumentName As String) As ApprenticeServerDocument
             Return CType(Session.OpenDocument(FullDocumentName), ApprenticeServerDocument)
         End Function
 
-        Public ReadOnly Property SoftwareVersion As SoftwareVersion
-            Get
-                Return New SoftwareVersion(HostVersion.Major, HostVersion.Minor)
-            End Get
-        End Property
-
         Public ReadOnly Property FileSaveAs As FileSaveAs
             Get
                 Return _fileSaveAs
-            End Get
-        End Property
-
-        Public ReadOnly Property FileManager As FileManager
-            Get
-                Return _fileManager
-            End Get
-        End Property
-
-        Public ReadOnly Property DesignProjectManager As DesignProjectManager
-            Get
-                Return _projects
             End Get
         End Property
 

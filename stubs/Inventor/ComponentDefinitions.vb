@@ -146,54 +146,22 @@ Namespace Inventor
     End Class
 
     Public Class ComponentOccurrencesEnumerator
-        Implements IEnumerable
-
-        Private ReadOnly _list As List(Of ComponentOccurrence)
+        Inherits IndexedCollection(Of ComponentOccurrence)
 
         Friend Sub New(list As List(Of ComponentOccurrence))
-            _list = list
+            MyBase.New(list)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Integer) As ComponentOccurrence
-            Get
-                Return _list(Index - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
-        End Function
 
     End Class
 
     Public Class ComponentOccurrences
-        Implements IEnumerable
-
-        Private ReadOnly _list As New List(Of ComponentOccurrence)
+        Inherits IndexedCollection(Of ComponentOccurrence)
 
         Friend Sub New(doc As Document, parent As ComponentOccurrence)
             For Each d As OccurrenceData In doc.State.Occs
-                _list.Add(New ComponentOccurrence(d, doc, parent))
+                List.Add(New ComponentOccurrence(d, doc, parent))
             Next
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Integer) As ComponentOccurrence
-            Get
-                Return _list(Index - 1)
-            End Get
-        End Property
 
         ''' <summary>Occurrences at every depth that reference the given document (or file name).</summary>
         Public Function AllReferencedOccurrences([Object] As Object) As ComponentOccurrencesEnumerator
@@ -204,7 +172,7 @@ Namespace Inventor
                 target = Normalise(CStr([Object]))
             End If
             Dim result As New List(Of ComponentOccurrence)
-            Walk(_list, Sub(o) If o.FilePath = target Then result.Add(o))
+            Walk(List, Sub(o) If o.FilePath = target Then result.Add(o))
             Return New ComponentOccurrencesEnumerator(result)
         End Function
 
@@ -212,7 +180,7 @@ Namespace Inventor
         Public ReadOnly Property AllLeafOccurrences As ComponentOccurrencesEnumerator
             Get
                 Dim result As New List(Of ComponentOccurrence)
-                Walk(_list, Sub(o) If o.SubOccurrences.Count = 0 Then result.Add(o))
+                Walk(List, Sub(o) If o.SubOccurrences.Count = 0 Then result.Add(o))
                 Return New ComponentOccurrencesEnumerator(result)
             End Get
         End Property
@@ -223,10 +191,6 @@ Namespace Inventor
                 Walk(o.SubOccurrences, visit)
             Next
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
-        End Function
 
     End Class
 

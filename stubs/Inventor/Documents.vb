@@ -3,6 +3,7 @@
 ' same open document. Application documents (Document, AssemblyDocument, PartDocument,
 ' DrawingDocument, PresentationDocument) and Apprentice documents (ApprenticeServerDocument,
 ' ApprenticeServerDrawingDocument) share the Document base.
+' The Application and the ApprenticeServerComponent share the DocumentServer base (their open documents).
 Namespace Inventor
 
     Public Enum DocumentTypeEnum
@@ -117,6 +118,37 @@ Namespace Inventor
             Forget(doc)
             OpenDocs(newPath) = doc
         End Sub
+
+    End Class
+
+    ''' <summary>What the application and the Apprentice server share: their open documents (made by create), software version, file manager and design projects.</summary>
+    Public MustInherit Class DocumentServer
+
+        Friend ReadOnly Session As DocumentSession
+        Private ReadOnly _fileManager As New FileManager()
+        Private ReadOnly _projects As New DesignProjectManager()
+
+        Friend Sub New(create As Func(Of DocumentTypeEnum, Document))
+            Session = New DocumentSession(create)
+        End Sub
+
+        Public ReadOnly Property SoftwareVersion As SoftwareVersion
+            Get
+                Return New SoftwareVersion(HostVersion.Major, HostVersion.Minor)
+            End Get
+        End Property
+
+        Public ReadOnly Property FileManager As FileManager
+            Get
+                Return _fileManager
+            End Get
+        End Property
+
+        Public ReadOnly Property DesignProjectManager As DesignProjectManager
+            Get
+                Return _projects
+            End Get
+        End Property
 
     End Class
 
@@ -376,29 +408,11 @@ Namespace Inventor
     End Class
 
     Public Class DocumentsEnumerator
-        Implements IEnumerable
-
-        Friend ReadOnly List As List(Of Document)
+        Inherits IndexedCollection(Of Document)
 
         Friend Sub New(list As List(Of Document))
-            Me.List = list
+            MyBase.New(list)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Integer) As Document
-            Get
-                Return List(Index - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return New List(Of Document)(List).GetEnumerator()
-        End Function
 
     End Class
 

@@ -264,11 +264,10 @@ Namespace Inventor
     End Class
 
     Public Class ProjectPaths
-        Implements IEnumerable
+        Inherits IndexedCollection(Of ProjectPath)
 
         Private ReadOnly _project As DesignProject
         Private ReadOnly _element As String
-        Private ReadOnly _list As New List(Of ProjectPath)
 
         Friend Sub New(project As DesignProject, element As String)
             _project = project
@@ -276,28 +275,14 @@ Namespace Inventor
             Dim e As XElement = project.Load().Root.Element(element)
             If e IsNot Nothing Then
                 For Each p As XElement In e.Elements("Path")
-                    _list.Add(New ProjectPath(project, If(p.Attribute("Name")?.Value, ""), project.PathOf(p.Value.Trim())))
+                    List.Add(New ProjectPath(project, If(p.Attribute("Name")?.Value, ""), project.PathOf(p.Value.Trim())))
                 Next
             End If
         End Sub
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Integer) As ProjectPath
-            Get
-                Return _list(Index - 1)
-            End Get
-        End Property
-
         ''' <summary>Adds a named path and writes it to the project file; a name in use is refused.</summary>
         Public Function Add(Name As String, Path As String) As ProjectPath
-            For Each p As ProjectPath In _list
-                If p.Name = Name Then Throw New ArgumentException("The name " & Name & " is in use.")
-            Next
+            If List.Exists(Function(p) p.Name = Name) Then Throw New ArgumentException("The name " & Name & " is in use.")
             Dim doc As XDocument = _project.Load()
             Dim e As XElement = doc.Root.Element(_element)
             If e Is Nothing Then
@@ -307,12 +292,8 @@ Namespace Inventor
             e.Add(New XElement("Path", New XAttribute("Name", Name), _project.Written(Path)))
             _project.Store(doc)
             Dim added As New ProjectPath(_project, Name, _project.PathOf(_project.Written(Path)))
-            _list.Add(added)
+            List.Add(added)
             Return added
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
         End Function
 
     End Class

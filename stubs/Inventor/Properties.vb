@@ -18,20 +18,13 @@ Namespace Inventor
     End Enum
 
     Public Class PropertySets
-        Implements IEnumerable
+        Inherits HostCollection(Of PropertySet)
 
         Friend Owner As Document
-        Friend ReadOnly List As New List(Of PropertySet)
 
         Friend Sub New(owner As Document)
             Me.Owner = owner
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
 
         Default Public ReadOnly Property Item(Index As Object) As PropertySet
             Get
@@ -40,9 +33,7 @@ Namespace Inventor
                     If found Is Nothing Then Throw New ArgumentException("No property set named " & CStr(Index))
                     Return found
                 End If
-                Dim i As Integer = CInt(Index)
-                If i < 1 OrElse i > List.Count Then Throw New ArgumentException("No property set at index " & i)
-                Return List(i - 1)
+                Return At(CInt(Index), "property set")
             End Get
         End Property
 
@@ -79,17 +70,12 @@ Namespace Inventor
             If Owner IsNot Nothing Then Owner.PropertiesDirty = True
         End Sub
 
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return New List(Of PropertySet)(List).GetEnumerator()
-        End Function
-
     End Class
 
     Public Class PropertySet
-        Implements IEnumerable
+        Inherits HostCollection(Of [Property])
 
         Friend ReadOnly Parent As PropertySets
-        Friend ReadOnly List As New List(Of [Property])
         Private ReadOnly _name As String
         Private ReadOnly _internalName As String
 
@@ -117,23 +103,10 @@ Namespace Inventor
             End Get
         End Property
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
         Default Public ReadOnly Property Item(Index As Object) As [Property]
             Get
-                If TypeOf Index Is String Then
-                    For Each p As [Property] In List
-                        If p.Name = CStr(Index) Then Return p
-                    Next
-                    Throw New ArgumentException("No property named " & CStr(Index))
-                End If
-                Dim i As Integer = CInt(Index)
-                If i < 1 OrElse i > List.Count Then Throw New ArgumentException("No property at index " & i)
-                Return List(i - 1)
+                If TypeOf Index Is String Then Return Named(List, CStr(Index), Function(p) p.Name, "property named")
+                Return At(CInt(Index), "property")
             End Get
         End Property
 
@@ -169,16 +142,10 @@ Namespace Inventor
                 id = CInt(PropId)
                 If FindById(id) IsNot Nothing Then Throw New ArgumentException("A property with id " & id & " exists.")
             End If
-            For Each p As [Property] In List
-                If n <> "" AndAlso p.Name = n Then Throw New ArgumentException("A property named " & n & " exists.")
-            Next
+            If n <> "" AndAlso List.Exists(Function(p) p.Name = n) Then Throw New ArgumentException("A property named " & n & " exists.")
             Dim added As [Property] = AddProperty(id, n, PropValue, PropertyKind.Stored)
             Parent.Changed()
             Return added
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return New List(Of [Property])(List).GetEnumerator()
         End Function
 
     End Class

@@ -41,29 +41,11 @@ Namespace Inventor
     End Class
 
     Public Class FileDescriptorsEnumerator
-        Implements IEnumerable
-
-        Private ReadOnly _list As List(Of FileDescriptor)
+        Inherits IndexedCollection(Of FileDescriptor)
 
         Friend Sub New(list As List(Of FileDescriptor))
-            _list = New List(Of FileDescriptor)(list)
+            MyBase.New(list)
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Integer) As FileDescriptor
-            Get
-                Return _list(Index - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
-        End Function
 
     End Class
 
@@ -119,31 +101,13 @@ Namespace Inventor
     End Class
 
     Public Class DocumentDescriptors
-        Implements IEnumerable
-
-        Private ReadOnly _list As New List(Of DocumentDescriptor)
+        Inherits IndexedCollection(Of DocumentDescriptor)
 
         Friend Sub New(refs As List(Of FileDescriptor))
             For Each fd As FileDescriptor In refs
-                _list.Add(New DocumentDescriptor(fd))
+                List.Add(New DocumentDescriptor(fd))
             Next
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(Index As Integer) As DocumentDescriptor
-            Get
-                Return _list(Index - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
-        End Function
 
     End Class
 
@@ -182,25 +146,13 @@ Namespace Inventor
     End Class
 
     Public Class ReferencedOLEFileDescriptors
-        Implements IEnumerable
-
-        Private ReadOnly _list As New List(Of ReferencedOLEFileDescriptor)
+        Inherits HostCollection(Of ReferencedOLEFileDescriptor)
 
         Friend Sub New(oles As List(Of OleData))
             For Each o As OleData In oles
-                _list.Add(New ReferencedOLEFileDescriptor(o))
+                List.Add(New ReferencedOLEFileDescriptor(o))
             Next
         End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
-        End Function
 
     End Class
 

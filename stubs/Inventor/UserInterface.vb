@@ -70,10 +70,7 @@ Namespace Inventor
 
         Default Public ReadOnly Property Item(Index As Object) As Ribbon
             Get
-                For Each r As Ribbon In _list
-                    If r.InternalName = CStr(Index) Then Return r
-                Next
-                Throw New ArgumentException("No ribbon " & CStr(Index))
+                Return Named(_list, CStr(Index), Function(r) r.InternalName, "ribbon")
             End Get
         End Property
 
@@ -114,22 +111,13 @@ Namespace Inventor
     End Class
 
     Public Class RibbonTabs
-        Implements IEnumerable
-
-        Friend ReadOnly List As New List(Of RibbonTab)
+        Inherits HostCollection(Of RibbonTab)
 
         Default Public ReadOnly Property Item(Index As Object) As RibbonTab
             Get
-                For Each t As RibbonTab In List
-                    If t.InternalName = CStr(Index) Then Return t
-                Next
-                Throw New ArgumentException("No ribbon tab " & CStr(Index))
+                Return Named(List, CStr(Index), Function(t) t.InternalName, "ribbon tab")
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return New List(Of RibbonTab)(List).GetEnumerator()
-        End Function
 
     End Class
 
@@ -157,46 +145,25 @@ Namespace Inventor
     End Class
 
     Public Class RibbonPanels
-        Implements IEnumerable
-
-        Friend ReadOnly List As New List(Of RibbonPanel)
+        Inherits HostCollection(Of RibbonPanel)
 
         ''' <summary>The panel with this internal name; an absent panel is refused.</summary>
         Default Public ReadOnly Property Item(Index As Object) As RibbonPanel
             Get
-                For Each p As RibbonPanel In List
-                    If p.InternalName = CStr(Index) Then Return p
-                Next
-                Throw New ArgumentException("No ribbon panel " & CStr(Index))
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
+                Return Named(List, CStr(Index), Function(p) p.InternalName, "ribbon panel")
             End Get
         End Property
 
         Public Function Add(DisplayName As String, InternalName As String, ClientId As String, Optional TargetPanelInternalName As String = "", Optional InsertBeforeTargetPanel As Boolean = False) As RibbonPanel
-            For Each p As RibbonPanel In List
-                If p.InternalName = InternalName Then Throw New ArgumentException("The panel " & InternalName & " exists.")
-            Next
+            If List.Exists(Function(p) p.InternalName = InternalName) Then Throw New ArgumentException("The panel " & InternalName & " exists.")
             Dim panel As New RibbonPanel(Me, DisplayName, InternalName, ClientId)
-            Dim at As Integer = List.Count
-            For i As Integer = 0 To List.Count - 1
-                If List(i).InternalName = TargetPanelInternalName Then at = If(InsertBeforeTargetPanel, i, i + 1)
-            Next
-            List.Insert(at, panel)
+            Insert(panel, Function(p) p.InternalName, TargetPanelInternalName, InsertBeforeTargetPanel)
             Return panel
         End Function
 
         Friend Sub RemoveAddInPanels()
             List.RemoveAll(Function(p) p.ClientId <> "")
         End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return New List(Of RibbonPanel)(List).GetEnumerator()
-        End Function
 
     End Class
 
@@ -249,29 +216,13 @@ Namespace Inventor
     End Class
 
     Public Class CommandControls
-        Implements IEnumerable
-
-        Friend ReadOnly List As New List(Of CommandControl)
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
+        Inherits HostCollection(Of CommandControl)
 
         Public Function AddButton(ButtonDefinition As ButtonDefinition, Optional UseLargeIcon As Boolean = False, Optional ShowText As Boolean = True, Optional TargetControlInternalName As String = "", Optional InsertBeforeTargetControl As Boolean = False) As CommandControl
             Dim control As New CommandControl(Me, ButtonDefinition)
-            Dim at As Integer = List.Count
-            For i As Integer = 0 To List.Count - 1
-                If List(i).InternalName = TargetControlInternalName Then at = If(InsertBeforeTargetControl, i, i + 1)
-            Next
-            List.Insert(at, control)
+            Insert(control, Function(c) c.InternalName, TargetControlInternalName, InsertBeforeTargetControl)
             ButtonDefinition.Controls.Add(control)
             Return control
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return New List(Of CommandControl)(List).GetEnumerator()
         End Function
 
     End Class
@@ -312,41 +263,22 @@ Namespace Inventor
     End Class
 
     Public Class ControlDefinitions
-        Implements IEnumerable
-
-        Friend ReadOnly List As New List(Of ButtonDefinition)
+        Inherits HostCollection(Of ButtonDefinition)
 
         ''' <summary>The definition with this internal name (host side: to click its button), or at a 1-based index.</summary>
         Default Public ReadOnly Property Item(Index As Object) As ButtonDefinition
             Get
-                If TypeOf Index Is String Then
-                    For Each d As ButtonDefinition In List
-                        If d.InternalName = CStr(Index) Then Return d
-                    Next
-                    Throw New ArgumentException("No control definition " & CStr(Index))
-                End If
+                If TypeOf Index Is String Then Return Named(List, CStr(Index), Function(d) d.InternalName, "control definition")
                 Return List(CInt(Index) - 1)
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
             End Get
         End Property
 
         ''' <summary>Defines a button; an internal name in use is refused.</summary>
         Public Function AddButtonDefinition(DisplayName As String, InternalName As String, Classification As CommandTypesEnum, Optional ClientId As Object = Nothing, Optional DescriptionText As String = "", Optional ToolTipText As String = "", Optional StandardIcon As Object = Nothing, Optional LargeIcon As Object = Nothing, Optional ButtonDisplay As ButtonDisplayEnum = ButtonDisplayEnum.kDisplayTextInLearningMode) As ButtonDefinition
-            For Each d As ButtonDefinition In List
-                If d.InternalName = InternalName Then Throw New ArgumentException("The control definition " & InternalName & " exists.")
-            Next
+            If List.Exists(Function(d) d.InternalName = InternalName) Then Throw New ArgumentException("The control definition " & InternalName & " exists.")
             Dim definition As New ButtonDefinition(Me, InternalName)
             List.Add(definition)
             Return definition
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return New List(Of ButtonDefinition)(List).GetEnumerator()
         End Function
 
     End Class
