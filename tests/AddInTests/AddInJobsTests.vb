@@ -8,26 +8,37 @@ Public Class AddInJobsTests
     <InlineData("InventorTorbeNoCore.dll")>
     Sub CopyDesignChecksMigrationAndSuppressedFiles(dll As String)
         ' With Sub/Arm.ipt saved in the current release nothing needs migrating (state 0, no question asked).
-        Dim addIn As Object = NewAddIn(dll, OpenSample(Sub(folder) File.WriteAllText(Path.Combine(folder, "Sub", "Arm.ipt"),
-            File.ReadAllText(Path.Combine(folder, "Sub", "Arm.ipt")).Replace("SavedVersion=27.0", "SavedVersion=28.0"))))
+        ' Suppressed leaf occurrences: Arm:2 in Sub/Bracket.iam and, made so here, Cover:1 at the top.
+        Dim addIn As Object = NewAddIn(dll, OpenSample(Sub(folder)
+                                                           Edit(Path.Combine(folder, "Sub", "Arm.ipt"), "SavedVersion=27.0", "SavedVersion=28.0")
+                                                           Edit(Path.Combine(folder, "Frame.iam"), "Cover:1|Parts/Cover.ipt|False", "Cover:1|Parts/Cover.ipt|True")
+                                                       End Sub))
         Assert.Equal(0, addIn.MigratedFiles())
         Assert.Null(Field(addIn, "ignoreList"))
-        ' Arm:2 in Sub/Bracket.iam is suppressed.
-        Assert.Equal(1, addIn.SuppressedFiles())
+        Assert.Equal(2, addIn.SuppressedFiles())
     End Sub
 
+    ' Through the add-in as the Copy Design button calls it: BrowserNodes of its migration DLL (job 21).
     <Theory>
     <InlineData("InventorTorbeNo.dll")>
     <InlineData("InventorTorbeNoCore.dll")>
     Sub RenameBrowserNodesNamesOccurrencesAfterTheirFiles(dll As String)
-        Dim app As Inventor.Application = OpenSample(Sub(folder) File.WriteAllText(Path.Combine(folder, "Frame.iam"),
-            File.ReadAllText(Path.Combine(folder, "Frame.iam")).Replace("Occurrence=Plate:2|", "Occurrence=Right plate|")))
+        Dim top As String = Nothing, before As Byte() = Nothing
+        Dim app As Inventor.Application = OpenSample(Sub(folder)
+                                                         top = Path.Combine(folder, "Frame.iam")
+                                                         Edit(top, "Plate:1|", "OldPlate:1|")
+                                                         Edit(top, "Plate:2|", "OldPlate:7|")
+                                                         Edit(top, "Cover:1|", "Lid:1|")
+                                                         before = File.ReadAllBytes(top)
+                                                     End Sub)
         NewAddIn(dll, app).RenameBrowserNodes()
         Dim names As New List(Of String)
         For Each occurrence As Inventor.ComponentOccurrence In CType(app.ActiveDocument, Inventor.AssemblyDocument).ComponentDefinition.Occurrences
             names.Add(occurrence.Name)
         Next
         Assert.Equal({"Bracket:1", "Plate:1", "Plate:2", "Cover:1", "PlateDerived:1", "Bolt:1", "Bolt:2", "Nut M8:1"}, names)
+        ' The names change in the open document only; the file is not saved.
+        Assert.Equal(before, File.ReadAllBytes(top))
     End Sub
 
     <Theory>

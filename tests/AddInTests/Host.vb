@@ -24,6 +24,10 @@ Module Host
         Return app
     End Function
 
+    Sub Edit(file As String, find As String, replacement As String)
+        IO.File.WriteAllText(file, IO.File.ReadAllText(file).Replace(find, replacement))
+    End Sub
+
     ''' <summary>The add-in's StandardAddInServer, with g_inventorApplication set as its Activate sets it first.</summary>
     Function NewAddIn(dll As String, Optional app As Inventor.Application = Nothing) As Object
         Dim asm As Reflection.Assembly = Reflection.Assembly.LoadFrom(Path.Combine(Root, "build", "Addins", dll))

@@ -52,10 +52,6 @@ Module Host
         Return folder
     End Function
 
-    Sub Edit(file As String, find As String, replacement As String)
-        IO.File.WriteAllText(file, IO.File.ReadAllText(file).Replace(find, replacement))
-    End Sub
-
     Function SavedVersion(file As String) As String
         Return IO.File.ReadAllLines(file).First(Function(l) l.StartsWith("SavedVersion=")).Substring(13)
     End Function

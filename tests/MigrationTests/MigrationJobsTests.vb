@@ -1,6 +1,7 @@
-' One test a job of the migration library (jobs 18-21 of shared/scope.md), for both versions, through
-' MigrationManager and BrowserNodes as add-ins 003 (EldeVoMigration.dll) and 004
-' (EldeVoMigrationCore.dll) call them. The dialogs are driven with xdotool (run under xvfb-run).
+' One test a job of the migration library (jobs 18 and 19 of shared/scope.md), for both versions, through
+' MigrationManager as add-ins 003 (EldeVoMigration.dll) and 004 (EldeVoMigrationCore.dll) call it. The
+' dialogs are driven with xdotool (run under xvfb-run). Jobs 20 and 21 (CheckSuppressing, BrowserNodes)
+' are tested through the add-ins themselves (AddInTests).
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class MigrationJobsTests
@@ -67,41 +68,6 @@ Public Class MigrationJobsTests
         Next
         ' Only a drawing beside its model, with the model's name, is found.
         Assert.Equal("27.0", SavedVersion(Path.Combine(folder, "Drawings/Bracket-Detail.idw")))
-    End Sub
-
-    <Theory>
-    <InlineData("EldeVoMigration.dll")>
-    <InlineData("EldeVoMigrationCore.dll")>
-    Public Sub CheckSuppressingCountsSuppressedLeafOccurrences(dll As String)
-        Dim folder As String = NewDesign()
-        ' The sample suppresses Arm:2 inside Bracket.iam; Cover:1 is suppressed at the top.
-        Edit(Path.Combine(folder, "Frame.iam"), "Cover:1|Parts/Cover.ipt|False", "Cover:1|Parts/Cover.ipt|True")
-        Dim manager As Object = NewManager(dll, OpenHost(folder))
-        Assert.Equal(2, CInt(manager.CheckSuppressing()))
-    End Sub
-
-    <Theory>
-    <InlineData("EldeVoMigration.dll")>
-    <InlineData("EldeVoMigrationCore.dll")>
-    Public Sub RenameBrowserNodesNamesOccurrencesAfterTheirFiles(dll As String)
-        Dim folder As String = NewDesign()
-        Dim top As String = Path.Combine(folder, "Frame.iam")
-        Edit(top, "Plate:1|", "OldPlate:1|")
-        Edit(top, "Plate:2|", "OldPlate:7|")
-        Edit(top, "Cover:1|", "Lid:1|")
-        Dim before() As Byte = File.ReadAllBytes(top)
-        Dim app As Inventor.Application = OpenHost(folder)
-        Dim nodes As Object = Create(dll, "BrowserNodes")
-        If dll = "EldeVoMigration.dll" Then
-            nodes.RenameBrowserNodes(app)
-        Else
-            nodes.IV = app
-            nodes.RenameBrowserNodes()
-        End If
-        Dim occurrences = CType(app.ActiveEditDocument, Inventor.AssemblyDocument).ComponentDefinition.Occurrences
-        Assert.Equal({"Bracket:1", "Plate:1", "Plate:2", "Cover:1", "PlateDerived:1", "Bolt:1", "Bolt:2", "Nut M8:1"},
-                     occurrences.Cast(Of Inventor.ComponentOccurrence).Select(Function(o) o.Name))
-        Assert.Equal(before, File.ReadAllBytes(top))
     End Sub
 
 End Class

@@ -7,6 +7,10 @@
 
 Public Module CopyDesignRunner
 
+    ' Points in the main window (its own coordinates) of controls that show no text of their own.
+    Public Const PrefixX As Integer = 362, PrefixY As Integer = 184, SuffixY As Integer = 212
+    Public Const UndoX As Integer = 483, UndoY As Integer = 221, NewNameX As Integer = 460
+
     Private _display As String
     Private _xvfb As Process
 
@@ -60,14 +64,16 @@ Public Module CopyDesignRunner
     ''' Fills the program's user.config in home with the defaults of its settings. Mono's settings
     ''' provider writes every setting a run did not change as an empty value on My.Settings.Save, and
     ''' reads it back empty: on a new user.config the start's Lite branch saves, the sort direction
-    ''' then reads "" and Enum.Parse throws. A filled user.config keeps its values.
+    ''' then reads "" and Enum.Parse throws. A filled user.config keeps its values. A "Name=Value" override
+    ''' replaces the default of that setting.
     ''' </summary>
-    Public Sub SeedUserSettings(home As String)
+    Public Sub SeedUserSettings(home As String, ParamArray changes() As String)
+        Dim changed As Dictionary(Of String, String) = changes.Select(Function(o) o.Split(New Char() {"="c}, 2)).ToDictionary(Function(o) o(0), Function(o) o(1))
         Dim settingsType As Type = Reflection.Assembly.LoadFrom(ExePath()).GetType("TorbeNo.My.MySettings")
         Dim values As New Text.StringBuilder
         For Each p As Reflection.PropertyInfo In settingsType.GetProperties()
             Dim d = CType(Attribute.GetCustomAttribute(p, GetType(Configuration.DefaultSettingValueAttribute)), Configuration.DefaultSettingValueAttribute)
-            If d IsNot Nothing Then values.AppendFormat("<setting name=""{0}"" serializeAs=""String""><value>{1}</value></setting>", p.Name, Security.SecurityElement.Escape(d.Value))
+            If d IsNot Nothing Then values.AppendFormat("<setting name=""{0}"" serializeAs=""String""><value>{1}</value></setting>", p.Name, Security.SecurityElement.Escape(If(changed.ContainsKey(p.Name), changed(p.Name), d.Value)))
         Next
         Dim hash As Byte() = Security.Cryptography.SHA1.Create().ComputeHash(Text.Encoding.UTF8.GetBytes("file://" & ExePath()))
         Dim dir As String = Path.Combine(home, ".local", "share", "CopyDesign", "CopyDesign.exe_Url_" & BitConverter.ToString(hash).Replace("-", "").ToLowerInvariant())
@@ -80,6 +86,15 @@ Public Module CopyDesignRunner
             "</sectionGroup></configSections><userSettings><TorbeNo.My.MySettings>" & values.ToString() &
             "</TorbeNo.My.MySettings></userSettings></configuration>")
     End Sub
+
+    Public Function UserConfig(home As String) As String
+        Return Directory.GetFiles(home, "user.config", SearchOption.AllDirectories)(0)
+    End Function
+
+    ''' <summary>The value of a user setting as the program saved it in home.</summary>
+    Public Function Setting(home As String, name As String) As String
+        Return Text.RegularExpressions.Regex.Match(File.ReadAllText(UserConfig(home)), "<setting name=""" & name & """ serializeAs=""String"">\s*<value>([^<]*)</value>").Groups(1).Value
+    End Function
 
     ''' <summary>
     ''' The X display: DISPLAY from the environment (xvfb-run -a dotnet test), else an Xvfb of its
@@ -98,7 +113,10 @@ Public Module CopyDesignRunner
                 Process.GetCurrentProcess().Id & " 2>/dev/null; do sleep 1; done; kill $x"
             _xvfb = Process.Start(New ProcessStartInfo("sh", "-c """ & script & """") With {.UseShellExecute = False})
             _display = ":" & n
-            Threading.Thread.Sleep(1500)
+            Dim until As Date = Date.Now.AddSeconds(10)
+            Do Until File.Exists("/tmp/.X11-unix/X" & n) OrElse Date.Now > until
+                Threading.Thread.Sleep(100)
+            Loop
         End If
         Return _display
     End Function
@@ -154,13 +172,19 @@ Public Module CopyDesignRunner
         Return Nothing
     End Function
 
-    Public Function WindowName(window As String) As String
-        Return Xdo("getwindowname " & window)
+    ''' <summary>Waits until no visible window's name matches the regular expression; False if one is still there.</summary>
+    Public Function WaitGone(name As String, Optional timeoutSeconds As Integer = 20) As Boolean
+        Dim until As Date = Date.Now.AddSeconds(timeoutSeconds)
+        Do While Xdo("search --onlyvisible --name """ & name & """") <> ""
+            If Date.Now > until Then Return False
+            Threading.Thread.Sleep(250)
+        Loop
+        Return True
     End Function
 
-    ''' <summary>Saves a screenshot of the whole display as a PNG file.</summary>
-    Public Sub Screenshot(file As String)
-        Dim psi As New ProcessStartInfo("import", "-window root """ & file & """") With {.UseShellExecute = False}
+    ''' <summary>Runs ImageMagick's import on one window, with options, into target (a file or format:file).</summary>
+    Public Sub Capture(window As String, options As String, target As String)
+        Dim psi As New ProcessStartInfo("import", "-window " & window & " " & options & " """ & target & """") With {.UseShellExecute = False}
         psi.EnvironmentVariables("DISPLAY") = Display()
         Process.Start(psi).WaitForExit()
     End Sub
@@ -169,6 +193,69 @@ Public Module CopyDesignRunner
     Public Sub Click(window As String, x As Integer, y As Integer)
         Xdo("mousemove --window " & window & " " & x & " " & y & " click 1")
     End Sub
+
+    ''' <summary>Clicks at x, y in the window and gives the program time to answer.</summary>
+    Public Sub ClickAt(window As String, x As Integer, y As Integer)
+        Click(window, x, y)
+        Threading.Thread.Sleep(700)
+    End Sub
+
+    ''' <summary>Clicks the control whose window is named name (its text), once it is there.</summary>
+    Public Sub ClickNamed(name As String)
+        Dim control As String = WaitForWindow("^" & Text.RegularExpressions.Regex.Escape(name) & "$", 60)
+        Assert.True(control IsNot Nothing, "no window named " & name)
+        ClickAt(control, 8, 8)
+    End Sub
+
+    ''' <summary>Replaces the text of the box at x, y with value.</summary>
+    Public Sub TypeAt(window As String, x As Integer, y As Integer, value As String)
+        ClickAt(window, x, y)
+        Xdo("key ctrl+a")
+        Xdo("type -- """ & value & """")
+        Threading.Thread.Sleep(700)
+    End Sub
+
+    ''' <summary>Types the prefix and the suffix (or find text) of the rename panel, those not Nothing, and clicks Rename.</summary>
+    Public Sub RenameWith(window As String, prefix As String, Optional suffix As String = Nothing)
+        If prefix IsNot Nothing Then TypeAt(window, PrefixX, PrefixY, prefix)
+        If suffix IsNot Nothing Then TypeAt(window, PrefixX, SuffixY, suffix)
+        ClickNamed("Rename")
+    End Sub
+
+    ''' <summary>Copy, then No on the finish message ("View log file?"); the Cancel button reads Done afterwards.</summary>
+    Public Sub CopyAndFinish()
+        ClickNamed("Copy")
+        Assert.True(WaitForWindow("^View log file\?$|^No$", 120) IsNot Nothing, "no finish message")
+        ClickNamed("No")
+        Assert.True(WaitForWindow("^Done$", 20) IsNot Nothing, "Cancel did not turn into Done")
+    End Sub
+
+    ''' <summary>Asserts that each named file is in folder.</summary>
+    Public Sub AssertCopied(folder As String, ParamArray names() As String)
+        For Each name As String In names
+            Assert.True(File.Exists(Path.Combine(folder, name)), name & " not copied")
+        Next
+    End Sub
+
+    ''' <summary>Full paths a stand-in document refers to in its lines starting with key ("...|full path" as the server saves them).</summary>
+    Public Function Refs(file As String, Optional key As String = "Reference=") As String()
+        Return IO.File.ReadAllLines(file).Where(Function(l) l.StartsWith(key)).Select(Function(l) l.Split("|"c).Last()).ToArray()
+    End Function
+
+    ''' <summary>Waits until the preview's temp file in home holds the thumbnail stored in the stand-in document file.</summary>
+    Public Function PreviewShows(home As String, file As String) As Boolean
+        Dim expected As Byte() = Convert.FromBase64String(IO.File.ReadAllLines(file).First(Function(l) l.StartsWith("Thumbnail=")).Substring(10))
+        Dim preview As String = Path.Combine(home, "PartThumbnail.wmf")
+        Dim until As Date = Date.Now.AddSeconds(20)
+        Do Until Date.Now > until
+            Try
+                If IO.File.ReadAllBytes(preview).SequenceEqual(expected) Then Return True
+            Catch ex As IOException
+            End Try
+            Threading.Thread.Sleep(250)
+        Loop
+        Return False
+    End Function
 
     ''' <summary>Closes the main window with its Cancel button (bottom right, above the status bar).</summary>
     Public Sub Close(window As String)
@@ -179,3 +266,51 @@ Public Module CopyDesignRunner
     End Sub
 
 End Module
+
+''' <summary>
+''' A test of CopyDesign.exe: one run of the program at a time on user settings of its own, ended
+''' (and waited for, so none of its windows meets the next test) after the test.
+''' </summary>
+Public MustInherit Class ProgramTest
+    Implements IDisposable
+
+    Protected Program As Process
+    Protected Window As String
+    Protected Home As String
+
+    ''' <summary>Starts the program with the default user settings changed by "Name=Value" items, without waiting.</summary>
+    Protected Sub Launch(args As String(), ParamArray settings() As String)
+        Home = NewTempDir()
+        SeedUserSettings(Home, settings)
+        Program = StartCopyDesign(args, Home)
+    End Sub
+
+    ''' <summary>Launch, then waits until the main window is ready.</summary>
+    Protected Sub Start(args As String(), ParamArray settings() As String)
+        Launch(args, settings)
+        WaitReady()
+    End Sub
+
+    ''' <summary>Starts the program again with args on the same user settings (Home).</summary>
+    Protected Sub Restart(args As String())
+        If Program IsNot Nothing Then Program.Dispose()
+        Program = StartCopyDesign(args, Home)
+        WaitReady()
+    End Sub
+
+    ''' <summary>Waits for the main window, its "Ready" and the end of the wait window.</summary>
+    Protected Sub WaitReady()
+        Window = WaitForWindow("Frame\.iam.*\[Lite Version\]")
+        Assert.True(Window IsNot Nothing AndAlso WaitForWindow("^Ready$") IsNot Nothing AndAlso WaitGone("^Please wait$"),
+                    "the program did not get ready" & If(Program.HasExited, " (exit code " & Program.ExitCode & ")", ""))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Program IsNot Nothing Then
+            If Not Program.HasExited Then Program.Kill()
+            Program.WaitForExit(15000)
+            Program.Dispose()
+        End If
+    End Sub
+
+End Class

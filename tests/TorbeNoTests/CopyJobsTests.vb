@@ -1,74 +1,15 @@
 ' The copy jobs of CopyDesign.exe (scope jobs 2, 3, 7, 8 and 9), run through the real exe on a copy of
 ' the sample design in the refused (Lite) state, and checked by reading the written stand-in documents.
 Public Class CopyJobsTests
-    Implements IDisposable
+    Inherits ProgramTest
 
     ' Points in the main window (its own coordinates) of controls that show no text of their own.
-    Private Const PrefixX As Integer = 362, PrefixY As Integer = 184, SuffixY As Integer = 212
-    Private Const UndoX As Integer = 483, UndoY As Integer = 221
     Private Const MainDrawingX As Integer = 543, MainDrawingY As Integer = 41
-    Private Const PlateRowY As Integer = 374, FileNameX As Integer = 209, NewNameX As Integer = 460
-
-    Private _program As Process
-    Private _window As String
-
-    ''' <summary>Starts the program on the design with the default user settings changed by "Name=Value" items; waits for "Ready".</summary>
-    Private Sub Start(args As String(), ParamArray settings() As String)
-        Dim home As String = NewTempDir()
-        SeedUserSettings(home)
-        Dim config As String = Directory.GetFiles(home, "user.config", SearchOption.AllDirectories)(0)
-        Dim content As String = File.ReadAllText(config)
-        For Each setting As String In settings
-            Dim nameValue() As String = setting.Split(New Char() {"="c}, 2)
-            content = System.Text.RegularExpressions.Regex.Replace(content, "(<setting name=""" & nameValue(0) & """ serializeAs=""String""><value>)[^<]*(</value>)",
-                                                         "${1}" & Security.SecurityElement.Escape(nameValue(1)) & "${2}")
-        Next
-        File.WriteAllText(config, content)
-        _program = StartCopyDesign(args, home)
-        _window = WaitForWindow("Frame\.iam.*\[Lite Version\]")
-        Assert.True(_window IsNot Nothing AndAlso WaitForWindow("^Ready$") IsNot Nothing, "the program did not get ready" & If(_program.HasExited, " (exit code " & _program.ExitCode & ")", ""))
-    End Sub
-
-    Private Sub ClickNamed(name As String)
-        Dim control As String = WaitForWindow("^" & System.Text.RegularExpressions.Regex.Escape(name) & "$", 60)
-        Assert.True(control IsNot Nothing, "no window named " & name)
-        Click(control, 10, 10)
-        Threading.Thread.Sleep(700)
-    End Sub
-
-    Private Sub TypeAt(x As Integer, y As Integer, value As String)
-        Click(_window, x, y)
-        Threading.Thread.Sleep(700)
-        Xdo("key ctrl+a")
-        Xdo("type -- """ & value & """")
-        Threading.Thread.Sleep(700)
-    End Sub
-
-    ''' <summary>Copy, then No on the finish message ("View log file?"); the Cancel button reads Done afterwards.</summary>
-    Private Sub CopyAndFinish()
-        ClickNamed("Copy")
-        Assert.True(WaitForWindow("^View log file\?$|^No$", 120) IsNot Nothing, "no finish message")
-        ClickNamed("No")
-        Assert.True(WaitForWindow("^Done$", 20) IsNot Nothing, "Cancel did not turn into Done")
-    End Sub
-
-    ''' <summary>Full paths a stand-in document refers to in its lines starting with key ("...|full path" as the server saves them).</summary>
-    Private Shared Function Refs(file As String, Optional key As String = "Reference=") As String()
-        Return System.IO.File.ReadAllLines(file).Where(Function(l) l.StartsWith(key)).Select(Function(l) l.Split("|"c).Last()).ToArray()
-    End Function
+    Private Const PlateRowY As Integer = 374, FileNameX As Integer = 209
 
     Private Shared Function Prop(file As String, name As String) As String
         Return System.IO.File.ReadAllLines(file).Where(Function(l) l.StartsWith("Property=") AndAlso l.Split("|"c)(1) = name).Select(Function(l) l.Split(New Char() {"|"c}, 3)(2)).FirstOrDefault()
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If _program IsNot Nothing Then
-            ' Closed with its Cancel/Done button where it still answers, so no dying window meets the next test.
-            If Not _program.HasExited AndAlso _window IsNot Nothing Then Close(_window)
-            If Not _program.WaitForExit(15000) Then _program.Kill()
-            _program.Dispose()
-        End If
-    End Sub
 
     ' Job 2: copy to another existing folder with a prefix and suffix rename.
     <Fact>
@@ -76,14 +17,10 @@ Public Class CopyJobsTests
         Dim design As String = CopySample()
         Dim out As String = NewTempDir()
         Start(SampleArgs(design), "NewDesignDir=" & out)
-        TypeAt(PrefixX, PrefixY, "P-")
-        TypeAt(PrefixX, SuffixY, "-S")
-        ClickNamed("Rename")
+        RenameWith(Window, "P-", "-S")
         CopyAndFinish()
 
-        For Each name As String In {"Frame.iam", "Bracket.iam", "Arm.ipt", "Plate.ipt", "Cover.ipt", "PlateDerived.ipt"}
-            Assert.True(File.Exists(Path.Combine(out, "P-" & Path.GetFileNameWithoutExtension(name) & "-S" & Path.GetExtension(name))), name & " not copied")
-        Next
+        AssertCopied(out, "P-Frame-S.iam", "P-Bracket-S.iam", "P-Arm-S.ipt", "P-Plate-S.ipt", "P-Cover-S.ipt", "P-PlateDerived-S.ipt")
         Assert.Equal({Path.Combine(out, "P-Bracket-S.iam"), Path.Combine(out, "P-Plate-S.ipt"), Path.Combine(out, "P-Cover-S.ipt"),
                       Path.Combine(out, "P-PlateDerived-S.ipt"), Path.Combine(design, "Library", "Bolt.ipt"), Path.Combine(design, "Content Center Files", "Nut M8.ipt")},
                      Refs(Path.Combine(out, "P-Frame-S.iam")))
@@ -130,20 +67,16 @@ Public Class CopyJobsTests
     Public Sub DuplicateNewNameInTheSourceFolderIsRefused()
         Dim design As String = CopySample()
         Start(SampleArgs(design))
-        Click(_window, UndoX, UndoY)
-        Threading.Thread.Sleep(700)
+        ClickAt(Window, UndoX, UndoY)
         ' Two cells of the Plate row selected: the rename then applies to that row only.
-        Click(_window, FileNameX, PlateRowY)
-        Xdo("keydown shift mousemove --window " & _window & " " & NewNameX & " " & PlateRowY & " click 1 keyup shift")
-        TypeAt(PrefixX, SuffixY, "Derived")
-        ClickNamed("Rename")
+        Click(Window, FileNameX, PlateRowY)
+        Xdo("keydown shift mousemove --window " & Window & " " & NewNameX & " " & PlateRowY & " click 1 keyup shift")
+        RenameWith(Window, Nothing, "Derived")
         ClickNamed("Copy")
         Assert.True(WaitForWindow("^OK$", 30) IsNot Nothing, "no duplicate-name message")
         ' The new-name cells of the grid's rows hold red text.
         Dim pixels As String = Path.Combine(NewTempDir(), "grid.txt")
-        Dim psi As New ProcessStartInfo("import", "-window " & _window & " -crop 250x110+340+320 -depth 8 txt:""" & pixels & """") With {.UseShellExecute = False}
-        psi.EnvironmentVariables("DISPLAY") = Display()
-        Process.Start(psi).WaitForExit()
+        Capture(Window, "-crop 250x110+340+320 -depth 8", "txt:" & pixels)
         Assert.Contains("#FF0000", File.ReadAllText(pixels))
         ClickNamed("OK")
 
@@ -157,8 +90,7 @@ Public Class CopyJobsTests
         Dim design As String = CopySample()
         Dim out As String = NewTempDir()
         Start(SampleArgs(design), "NewDesignDir=" & out, "CopyDrawings=True")
-        TypeAt(PrefixX, PrefixY, "N-")
-        ClickNamed("Rename")
+        RenameWith(Window, "N-")
         CopyAndFinish()
 
         Assert.Equal({Path.Combine(out, "N-Frame.iam"), Path.Combine(out, "N-Frame.ipn")}, Refs(Path.Combine(out, "N-Frame.idw")))
@@ -176,7 +108,7 @@ Public Class CopyJobsTests
         Dim out As String = NewTempDir()
         Start(SampleArgs(design), "NewDesignDir=" & out, "CopyDrawings=True")
         Assert.NotNull(WaitForWindow("^Copy Drawings \(2\)$", 10))
-        Click(_window, MainDrawingX, MainDrawingY)
+        Click(Window, MainDrawingX, MainDrawingY)
         Assert.NotNull(WaitForWindow("^Copy Drawings \(1\)$", 10))
         CopyAndFinish()
 
@@ -281,24 +213,6 @@ Public Class CopyJobsTests
         Assert.False(Directory.Exists(Path.Combine(out, "referenced OLE files")))
         Assert.False(File.Exists(Path.Combine(out, "Frame.ipj")))
         Assert.Contains("***WARNING 1: Target of new design is in same workspace", File.ReadAllText(Path.Combine(out, "Frame-Logfile.txt")))
-    End Sub
-
-    ' A row unchecked by the add-in's ignore list is not copied; the copy keeps referencing the source file.
-    <Fact>
-    Public Sub UncheckedRowStaysOnTheSourceFile()
-        Dim design As String = CopySample()
-        Dim out As String = NewTempDir()
-        Dim args As String() = SampleArgs(design)
-        args(6) = Path.Combine(NewTempDir(), "ignore.txt")
-        File.WriteAllText(args(6), Path.Combine(design, "Parts", "Plate.ipt") & vbCrLf)
-        Start(args, "NewDesignDir=" & out)
-        CopyAndFinish()
-
-        Assert.False(File.Exists(Path.Combine(out, "Plate.ipt")))
-        Dim top As String() = Refs(Path.Combine(out, "Frame.iam"))
-        Assert.Contains(Path.Combine(design, "Parts", "Plate.ipt"), top)
-        Assert.Contains(Path.Combine(out, "Cover.ipt"), top)
-        Assert.Contains("Copied model files:  5 of 6", File.ReadAllText(Path.Combine(out, "Frame-Logfile.txt")))
     End Sub
 
     ' With logging off no log file is written and the finish message only has OK.

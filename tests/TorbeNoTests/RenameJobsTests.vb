@@ -2,119 +2,40 @@
 ' 6, 13 and 14), run through the real exe on a copy of the sample design in the refused (Lite) state,
 ' and checked from outside: the files a copy writes, window names and the saved user settings.
 Public Class RenameJobsTests
-    Implements IDisposable
+    Inherits ProgramTest
 
     ' Points in the main window (its own coordinates) of controls that show no text of their own.
     Private Const NameX As Integer = 348, NameY As Integer = 42, BrowseX As Integer = 475, ClearX As Integer = 510, PathY As Integer = 74
-    Private Const PrefixX As Integer = 362, PrefixY As Integer = 184, SuffixY As Integer = 212, UndoX As Integer = 483, UndoY As Integer = 221
     Private Const FoldersTabX As Integer = 81, TabY As Integer = 144
-    Private Const CheckX As Integer = 29, NewNameX As Integer = 460, HeaderY As Integer = 307, ArmRowY As Integer = 352
-
-    Private _program As Process
-    Private _window As String
-    Private _home As String
-
-    ''' <summary>Starts the program with the default user settings changed by "Name=Value" items; waits for "Ready" unless told not to.</summary>
-    Private Sub Start(args As String(), Optional ready As Boolean = True, Optional settings As String() = Nothing)
-        _home = NewTempDir()
-        SeedUserSettings(_home)
-        Dim content As String = File.ReadAllText(UserConfig())
-        For Each setting As String In If(settings, {})
-            Dim nameValue() As String = setting.Split(New Char() {"="c}, 2)
-            content = Text.RegularExpressions.Regex.Replace(content, "(<setting name=""" & nameValue(0) & """ serializeAs=""String""><value>)[^<]*(</value>)",
-                                                           "${1}" & Security.SecurityElement.Escape(nameValue(1)) & "${2}")
-        Next
-        File.WriteAllText(UserConfig(), content)
-        _program = StartCopyDesign(args, _home)
-        If ready Then WaitReady()
-    End Sub
-
-    Private Sub WaitReady()
-        _window = WaitForWindow("Frame\.iam.*\[Lite Version\]")
-        Assert.True(_window IsNot Nothing AndAlso WaitForWindow("^Ready$") IsNot Nothing, "the program did not get ready")
-        Threading.Thread.Sleep(1000)
-    End Sub
-
-    Private Function UserConfig() As String
-        Return Directory.GetFiles(_home, "user.config", SearchOption.AllDirectories)(0)
-    End Function
-
-    ''' <summary>The value of a user setting as the program saved it.</summary>
-    Private Function Setting(name As String) As String
-        Return Text.RegularExpressions.Regex.Match(File.ReadAllText(UserConfig()), "<setting name=""" & name & """ serializeAs=""String"">\s*<value>([^<]*)</value>").Groups(1).Value
-    End Function
-
-    Private Sub ClickNamed(name As String)
-        Dim control As String = WaitForWindow("^" & Text.RegularExpressions.Regex.Escape(name) & "$", 60)
-        Assert.True(control IsNot Nothing, "no window named " & name)
-        Click(control, 8, 8)
-        Threading.Thread.Sleep(700)
-    End Sub
-
-    Private Sub ClickAt(x As Integer, y As Integer)
-        Click(_window, x, y)
-        Threading.Thread.Sleep(700)
-    End Sub
-
-    Private Sub TypeAt(x As Integer, y As Integer, value As String)
-        ClickAt(x, y)
-        Xdo("key ctrl+a")
-        Xdo("type -- """ & value & """")
-        Threading.Thread.Sleep(700)
-    End Sub
+    Private Const CheckX As Integer = 29, HeaderY As Integer = 307, ArmRowY As Integer = 352
 
     ''' <summary>Picks a folder in the folder dialog of EldevoDialogs.dll.</summary>
     Private Sub Browse(folder As String)
-        ClickAt(BrowseX, PathY)
+        ClickAt(Window, BrowseX, PathY)
         Assert.True(WaitForWindow("^Select or create folder for new project$", 20) IsNot Nothing, "no folder dialog")
         Xdo("key ctrl+a")
         Xdo("type -- """ & folder & """")
         Xdo("key Return")
-        Threading.Thread.Sleep(1500)
+        Assert.True(WaitGone("^Select or create folder for new project$"), "the folder dialog did not close")
     End Sub
-
-    ''' <summary>Copy, then No on the finish message; the Cancel button reads Done afterwards.</summary>
-    Private Sub CopyAndFinish()
-        ClickNamed("Copy")
-        Assert.True(WaitForWindow("^No$", 120) IsNot Nothing, "no finish message")
-        ClickNamed("No")
-        Assert.True(WaitForWindow("^Done$", 20) IsNot Nothing, "Cancel did not turn into Done")
-    End Sub
-
-    ''' <summary>Full paths a stand-in document refers to ("Reference=...|full path" as the server saves them).</summary>
-    Private Shared Function Refs(file As String) As String()
-        Return System.IO.File.ReadAllLines(file).Where(Function(l) l.StartsWith("Reference=")).Select(Function(l) l.Split("|"c).Last()).ToArray()
-    End Function
 
     Private Shared Function Found(folder As String, pattern As String) As String()
         Return Directory.GetFiles(folder, pattern, SearchOption.AllDirectories)
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If _program IsNot Nothing Then
-            If Not _program.HasExited Then _program.Kill()
-            _program.Dispose()
-        End If
-    End Sub
 
     ' Job 4: a prefix/suffix rename, its undo and a second rename; the copy carries only the second.
     <Fact>
     Public Sub PrefixSuffixRenameAndUndo()
         Dim design As String = CopySample()
         Start(SampleArgs(design))
-        ClickAt(UndoX, UndoY)
-        TypeAt(PrefixX, PrefixY, "A-")
-        ClickNamed("Rename")
-        ClickAt(UndoX, UndoY)
-        TypeAt(PrefixX, PrefixY, "C-")
-        TypeAt(PrefixX, SuffixY, "-D")
-        ClickNamed("Rename")
+        ClickAt(Window, UndoX, UndoY)
+        RenameWith(Window, "A-")
+        ClickAt(Window, UndoX, UndoY)
+        RenameWith(Window, "C-", "-D")
         CopyAndFinish()
 
         Dim subfolder As String = Path.Combine(design, "C-Frame-D")
-        For Each name As String In {"C-Bracket-D.iam", "C-Arm-D.ipt", "C-Plate-D.ipt", "C-Cover-D.ipt", "C-PlateDerived-D.ipt"}
-            Assert.True(File.Exists(Path.Combine(subfolder, name)), name & " not copied")
-        Next
+        AssertCopied(subfolder, "C-Bracket-D.iam", "C-Arm-D.ipt", "C-Plate-D.ipt", "C-Cover-D.ipt", "C-PlateDerived-D.ipt")
         Assert.Equal({Path.Combine(subfolder, "C-Arm-D.ipt")}, Refs(Path.Combine(subfolder, "C-Bracket-D.iam")))
         Assert.Contains(Path.Combine(subfolder, "C-Plate-D.ipt"), Refs(Path.Combine(design, "C-Frame-D.iam")))
         Assert.Empty(Found(design, "*A-*"))
@@ -125,10 +46,10 @@ Public Class RenameJobsTests
     Public Sub GridMenuResetsOneName()
         Dim design As String = CopySample()
         Start(SampleArgs(design))
-        ClickAt(NewNameX, ArmRowY)
-        Xdo("mousemove --window " & _window & " " & NewNameX & " " & ArmRowY & " click 3")
+        ClickAt(Window, NewNameX, ArmRowY)
+        Xdo("mousemove --window " & Window & " " & NewNameX & " " & ArmRowY & " click 3")
         Threading.Thread.Sleep(1000)
-        Xdo("mousemove --window " & _window & " " & (NewNameX + 100) & " " & (ArmRowY + 13) & " click 1")
+        Xdo("mousemove --window " & Window & " " & (NewNameX + 100) & " " & (ArmRowY + 13) & " click 1")
         Threading.Thread.Sleep(700)
         CopyAndFinish()
 
@@ -143,7 +64,7 @@ Public Class RenameJobsTests
     Public Sub ForbiddenCharacterIsRefusedAndCopyDisabled()
         Dim design As String = CopySample()
         Start(SampleArgs(design))
-        ClickAt(NameX, NameY)
+        ClickAt(Window, NameX, NameY)
         Xdo("key End")
         Xdo("type -- ""*""")
         Assert.True(WaitForWindow("^Copy Design Tool$", 20) IsNot Nothing, "no message about the character")
@@ -166,10 +87,8 @@ Public Class RenameJobsTests
         For Each radio As String In {"Find/Replace", "Numbering scheme", "Vault numbers"}
             ClickNamed(radio)
         Next
-        ClickAt(UndoX, UndoY)
-        TypeAt(PrefixX, PrefixY, "X-")
-        TypeAt(PrefixX, SuffixY, "-V")
-        ClickNamed("Rename")
+        ClickAt(Window, UndoX, UndoY)
+        RenameWith(Window, "X-", "-V")
         CopyAndFinish()
 
         Assert.True(File.Exists(Path.Combine(design, "X-Frame-V.iam")))
@@ -182,20 +101,16 @@ Public Class RenameJobsTests
     Public Sub RenameLimitedToSelectedCells()
         Dim design As String = CopySample()
         Start(SampleArgs(design))
-        ClickAt(UndoX, UndoY)
-        ClickAt(NewNameX, ArmRowY)
+        ClickAt(Window, UndoX, UndoY)
+        ClickAt(Window, NewNameX, ArmRowY)
         Xdo("keydown ctrl")
-        ClickAt(NewNameX, ArmRowY + 22)
+        ClickAt(Window, NewNameX, ArmRowY + 22)
         Xdo("keyup ctrl")
-        TypeAt(PrefixX, PrefixY, "S-")
-        TypeAt(PrefixX, SuffixY, "-T")
-        ClickNamed("Rename")
+        RenameWith(Window, "S-", "-T")
         CopyAndFinish()
 
         Dim subfolder As String = Path.Combine(design, "S-Frame-T")
-        For Each name As String In {"S-Arm-T.ipt", "S-Plate-T.ipt", "Bracket.iam", "Cover.ipt", "PlateDerived.ipt"}
-            Assert.True(File.Exists(Path.Combine(subfolder, name)), name & " not copied")
-        Next
+        AssertCopied(subfolder, "S-Arm-T.ipt", "S-Plate-T.ipt", "Bracket.iam", "Cover.ipt", "PlateDerived.ipt")
     End Sub
 
     ' Job 4 in Lite: a name typed into the grid is refused (the new-name column is read-only).
@@ -203,7 +118,7 @@ Public Class RenameJobsTests
     Public Sub TypedNameIsLockedInLite()
         Dim design As String = CopySample()
         Start(SampleArgs(design))
-        Xdo("mousemove --window " & _window & " " & NewNameX & " " & ArmRowY & " click --repeat 2 1")
+        Xdo("mousemove --window " & Window & " " & NewNameX & " " & ArmRowY & " click --repeat 2 1")
         Threading.Thread.Sleep(700)
         Xdo("type -- ""Typed""")
         Xdo("key Return")
@@ -219,16 +134,14 @@ Public Class RenameJobsTests
     Public Sub FolderRenameWithKeepFoldersAndUndo()
         Dim design As String = CopySample()
         Dim out As String = NewTempDir()
-        Start(SampleArgs(design), settings:={"NewDesignDir=" & out})
+        Start(SampleArgs(design), "NewDesignDir=" & out)
         ClickNamed("Keep Folders")
-        ClickAt(FoldersTabX, TabY)
-        TypeAt(PrefixX, PrefixY, "P-")
-        TypeAt(PrefixX, SuffixY, "-S")
-        ClickNamed("Rename")
-        ClickAt(UndoX, UndoY)
+        ClickAt(Window, FoldersTabX, TabY)
+        RenameWith(Window, "P-", "-S")
+        ClickAt(Window, UndoX, UndoY)
         CopyAndFinish()
 
-        Assert.Equal("True", Setting("KeepFolders"))
+        Assert.Equal("True", Setting(Home, "KeepFolders"))
         Assert.True(File.Exists(Path.Combine(out, "Frame.iam")))
         For Each name As String In {"Bracket.iam", "Arm.ipt", "Plate.ipt", "Cover.ipt", "PlateDerived.ipt"}
             Assert.Single(Found(out, name))
@@ -241,17 +154,17 @@ Public Class RenameJobsTests
     <Fact>
     Public Sub FolderFindReplaceNeedsAReplaceText()
         Dim design As String = CopySample()
-        Start(SampleArgs(design), settings:={"NewDesignDir=" & NewTempDir()})
+        Start(SampleArgs(design), "NewDesignDir=" & NewTempDir())
         ClickNamed("Keep Folders")
-        ClickAt(FoldersTabX, TabY)
+        ClickAt(Window, FoldersTabX, TabY)
         ClickNamed("Find/Replace")
-        TypeAt(PrefixX, PrefixY, "Sub")
-        ClickNamed("Rename")
+        RenameWith(Window, "Sub")
 
         Assert.True(WaitForWindow("^CopyDesign$", 20) IsNot Nothing, "no message about the replace text")
     End Sub
 
-    ' Job 6: an ignore-list row from the add-in is unchecked, and so are the files it references.
+    ' Job 6: an ignore-list row from the add-in is unchecked, and so are the files it references; the
+    ' copy keeps referencing the source files of the unchecked rows.
     <Fact>
     Public Sub IgnoredAssemblyUnchecksTheFilesItReferences()
         Dim design As String = CopySample()
@@ -265,7 +178,10 @@ Public Class RenameJobsTests
         Assert.False(File.Exists(Path.Combine(subfolder, "Bracket_CPY.iam")))
         Assert.False(File.Exists(Path.Combine(subfolder, "Arm_CPY.ipt")))
         Assert.True(File.Exists(Path.Combine(subfolder, "Plate_CPY.ipt")))
-        Assert.Contains(Path.Combine(design, "Sub", "Bracket.iam"), Refs(Path.Combine(design, "Frame_CPY.iam")))
+        Dim top As String() = Refs(Path.Combine(design, "Frame_CPY.iam"))
+        Assert.Contains(Path.Combine(design, "Sub", "Bracket.iam"), top)
+        Assert.Contains(Path.Combine(subfolder, "Plate_CPY.ipt"), top)
+        Assert.Contains("Copied model files:  4 of 6", File.ReadAllText(Path.Combine(design, "Frame_CPY-Logfile.txt")))
     End Sub
 
     ' Job 6: the header check clears and restores every row; the disk space label follows; the copy takes only the top assembly.
@@ -275,11 +191,11 @@ Public Class RenameJobsTests
         File.AppendAllText(Path.Combine(design, "Parts", "Plate.ipt"), "Padding=" & New String("x"c, 1572864) & vbLf)
         Start(SampleArgs(design))
         Assert.True(WaitForWindow("^Disk Space Required:  1[.,]5 MB$", 10) IsNot Nothing, "no disk space for the checked rows")
-        ClickAt(CheckX, HeaderY)
+        ClickAt(Window, CheckX, HeaderY)
         Assert.True(WaitForWindow("^Disk Space Required:  0 MB$", 10) IsNot Nothing, "header did not clear the rows")
-        ClickAt(CheckX, HeaderY)
+        ClickAt(Window, CheckX, HeaderY)
         Assert.True(WaitForWindow("^Disk Space Required:  1[.,]5 MB$", 10) IsNot Nothing, "header did not check the rows")
-        ClickAt(CheckX, HeaderY)
+        ClickAt(Window, CheckX, HeaderY)
         Assert.True(WaitForWindow("^Disk Space Required:  0 MB$", 10) IsNot Nothing)
         CopyAndFinish()
 
@@ -293,18 +209,16 @@ Public Class RenameJobsTests
     Public Sub ClearToSourcePathThenBrowseAgain()
         Dim design As String = CopySample()
         Dim first As String = NewTempDir(), second As String = NewTempDir()
-        Start(SampleArgs(design), settings:={"NewDesignDir=" & first})
-        ClickAt(ClearX, PathY)
+        Start(SampleArgs(design), "NewDesignDir=" & first)
+        ClickAt(Window, ClearX, PathY)
         Browse(second)
         ClickNamed("Keep Folders")
         ClickNamed("Keep Folders")
         CopyAndFinish()
 
-        Assert.Equal(second, Setting("NewDesignDir"))
-        Assert.Equal("False", Setting("KeepFolders"))
-        For Each name As String In {"Frame_CPY.iam", "Bracket_CPY.iam", "Arm_CPY.ipt", "Plate_CPY.ipt", "Cover_CPY.ipt", "PlateDerived_CPY.ipt"}
-            Assert.True(File.Exists(Path.Combine(second, name)), name & " not copied")
-        Next
+        Assert.Equal(second, Setting(Home, "NewDesignDir"))
+        Assert.Equal("False", Setting(Home, "KeepFolders"))
+        AssertCopied(second, "Frame_CPY.iam", "Bracket_CPY.iam", "Arm_CPY.ipt", "Plate_CPY.ipt", "Cover_CPY.ipt", "PlateDerived_CPY.ipt")
         Assert.Equal({Path.Combine(second, "Arm_CPY.ipt")}, Refs(Path.Combine(second, "Bracket_CPY.iam")))
         Assert.Empty(Directory.GetFileSystemEntries(first))
         Assert.DoesNotContain("Keep folder hierarchy", File.ReadAllText(Path.Combine(second, "Frame_CPY-Logfile.txt")))
@@ -316,14 +230,12 @@ Public Class RenameJobsTests
         Dim design As String = CopySample()
         Dim args As String() = SampleArgs(design)
         args(1) = "1"
-        Start(args, settings:={"CopyDrawings=True"})
-        ClickAt(UndoX, UndoY)
-        TypeAt(PrefixX, PrefixY, "N-")
-        TypeAt(PrefixX, SuffixY, "-1")
-        ClickNamed("Rename")
+        Start(args, "CopyDrawings=True")
+        ClickAt(Window, UndoX, UndoY)
+        RenameWith(Window, "N-", "-1")
         CopyAndFinish()
 
-        Assert.Equal("False", Setting("CopyDrawings"))
+        Assert.Equal("False", Setting(Home, "CopyDrawings"))
         Assert.True(File.Exists(Path.Combine(design, "N-Frame-1", "N-Plate-1.ipt")))
         Assert.Equal(3, Found(design, "*.idw").Length)
         Dim log As String = File.ReadAllText(Path.Combine(design, "N-Frame-1-Logfile.txt"))
@@ -339,14 +251,12 @@ Public Class RenameJobsTests
         Dim args As String() = SampleArgs(design)
         args(1) = "2"
         Start(args)
-        Assert.Equal("C:\Temp", Setting("NewDesignDir"))
+        Assert.Equal("C:\Temp", Setting(Home, "NewDesignDir"))
         Browse(out)
-        ClickAt(ClearX, PathY)
+        ClickAt(Window, ClearX, PathY)
         CopyAndFinish()
 
-        For Each name As String In {"Frame.iam", "Bracket.iam", "Arm.ipt", "Plate.ipt", "Cover.ipt", "PlateDerived.ipt"}
-            Assert.True(File.Exists(Path.Combine(out, name)), name & " not copied")
-        Next
+        AssertCopied(out, "Frame.iam", "Bracket.iam", "Arm.ipt", "Plate.ipt", "Cover.ipt", "PlateDerived.ipt")
         Assert.Contains(Path.Combine(out, "Bracket.iam"), Refs(Path.Combine(out, "Frame.iam")))
         Assert.Empty(Found(out, "*_CPY*"))
     End Sub
@@ -357,7 +267,7 @@ Public Class RenameJobsTests
         Dim design As String = CopySample()
         Dim drawing As String = Path.Combine(design, "Parts", "Plate.idw")
         File.WriteAllText(drawing, File.ReadAllText(drawing).Replace("SavedVersion=28.0", "SavedVersion=27.0"))
-        Start(SampleArgs(design), ready:=False)
+        Launch(SampleArgs(design))
         Assert.True(WaitForWindow("^Migrating Drawing Files$") IsNot Nothing, "no question about the drawings")
         Dim list As String = Path.Combine(design, "NotMigratedDrawings.txt")
         Dim lines As String() = File.ReadAllLines(list)

@@ -1,30 +1,16 @@
 ' The start job of CopyDesign.exe (job 1) and its argument check, run as the add-in starts it.
 Public Class StartTests
+    Inherits ProgramTest
 
     <Fact>
     Public Sub StartShowsTheSampleDesignInLiteState()
         Dim design As String = CopySample()
-        Dim home As String = NewTempDir()
-        SeedUserSettings(home)
-        Using p As Process = StartCopyDesign(SampleArgs(design), home)
-            Try
-                Dim window As String = WaitForWindow("Frame\.iam.*\[Lite Version\]")
-                Assert.True(window IsNot Nothing, "no main window in the Lite state")
-                ' The preview writes the top assembly's thumbnail to the temp folder.
-                Dim thumbnail As String = Path.Combine(home, "PartThumbnail.wmf")
-                Dim until As Date = Date.Now.AddSeconds(20)
-                Do Until File.Exists(thumbnail) OrElse Date.Now > until
-                    Threading.Thread.Sleep(250)
-                Loop
-                Dim written As String = File.ReadAllLines(Path.Combine(design, "Frame.iam")).First(Function(l) l.StartsWith("Thumbnail=")).Substring(10)
-                Assert.Equal(Convert.FromBase64String(written), File.ReadAllBytes(thumbnail))
-                Close(window)
-                Assert.True(p.WaitForExit(30000), "the program did not close")
-                Assert.Equal(0, p.ExitCode)
-            Finally
-                If Not p.HasExited Then p.Kill()
-            End Try
-        End Using
+        Start(SampleArgs(design))
+        ' The preview writes the top assembly's thumbnail to the temp folder.
+        Assert.True(PreviewShows(Home, Path.Combine(design, "Frame.iam")), "the start does not show the top assembly's thumbnail")
+        Close(Window)
+        Assert.True(Program.WaitForExit(30000), "the program did not close")
+        Assert.Equal(0, Program.ExitCode)
     End Sub
 
     <Fact>
