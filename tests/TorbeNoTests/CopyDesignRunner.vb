@@ -13,6 +13,8 @@ Public Module CopyDesignRunner
 
     Private _display As String
     Private _xvfb As Process
+    Private _keeper As IntPtr
+    Private ReadOnly _output As New Runtime.CompilerServices.ConditionalWeakTable(Of Process, Text.StringBuilder)
 
     ''' <summary>The checkout: the first folder above the test assembly that holds CopyDesign.slnx.</summary>
     Public Function RepoRoot() As String
@@ -118,8 +120,15 @@ Public Module CopyDesignRunner
                 Threading.Thread.Sleep(100)
             Loop
         End If
+        ' Xvfb started without -noreset (as xvfb-run starts it) resets when its last client leaves, and
+        ' a program that connects meanwhile gets "Could not open display" and ends with exit code 1.
+        ' Between one program and the next, the short xdotool calls are the only clients: this
+        ' connection, open as long as the test process, keeps the server from resetting.
+        _keeper = XOpenDisplay(_display)
         Return _display
     End Function
+
+    Private Declare Ansi Function XOpenDisplay Lib "libX11.so.6" (name As String) As IntPtr
 
     ''' <summary>Quotes one argument as the add-in's MakeArg does.</summary>
     Private Function Quote(value As String) As String
@@ -139,7 +148,7 @@ Public Module CopyDesignRunner
             SeedUserSettings(home)
         End If
         Dim psi As New ProcessStartInfo("mono", Quote(ExePath()) & " " & String.Join(" ", args.Select(AddressOf Quote))) With {
-            .UseShellExecute = False,
+            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True,
             .WorkingDirectory = Path.GetDirectoryName(ExePath())}
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         psi.EnvironmentVariables("DISPLAY") = Display()
@@ -147,7 +156,29 @@ Public Module CopyDesignRunner
         psi.EnvironmentVariables("TMPDIR") = home
         psi.EnvironmentVariables.Remove("XDG_CONFIG_HOME")
         psi.EnvironmentVariables.Remove("XDG_DATA_HOME")
-        Return Process.Start(psi)
+        Dim p As Process = Process.Start(psi)
+        Dim output As New Text.StringBuilder
+        _output.Add(p, output)
+        Dim keep As DataReceivedEventHandler = Sub(sender, e)
+                                                   If e.Data Is Nothing Then Return
+                                                   SyncLock output
+                                                       output.AppendLine(e.Data)
+                                                   End SyncLock
+                                               End Sub
+        AddHandler p.OutputDataReceived, keep
+        AddHandler p.ErrorDataReceived, keep
+        p.BeginOutputReadLine()
+        p.BeginErrorReadLine()
+        Return p
+    End Function
+
+    ''' <summary>What a program started by StartCopyDesign printed so far (stdout and stderr), for assertion messages.</summary>
+    Public Function ProgramOutput(p As Process) As String
+        Dim output As Text.StringBuilder = Nothing
+        If p Is Nothing OrElse Not _output.TryGetValue(p, output) Then Return ""
+        SyncLock output
+            Return output.ToString()
+        End SyncLock
     End Function
 
     ''' <summary>Runs xdotool on the display and returns what it printed.</summary>
@@ -302,7 +333,7 @@ Public MustInherit Class ProgramTest
     Protected Sub WaitReady()
         Window = WaitForWindow("Frame\.iam.*\[Lite Version\]")
         Assert.True(Window IsNot Nothing AndAlso WaitForWindow("^Ready$") IsNot Nothing AndAlso WaitGone("^Please wait$"),
-                    "the program did not get ready" & If(Program.HasExited, " (exit code " & Program.ExitCode & ")", ""))
+                    "the program did not get ready" & If(Program.HasExited, " (exit code " & Program.ExitCode & ")", "") & "; it printed:" & vbLf & ProgramOutput(Program))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -268,7 +268,7 @@ Public Class RenameJobsTests
         Dim drawing As String = Path.Combine(design, "Parts", "Plate.idw")
         File.WriteAllText(drawing, File.ReadAllText(drawing).Replace("SavedVersion=28.0", "SavedVersion=27.0"))
         Launch(SampleArgs(design))
-        Assert.True(WaitForWindow("^Migrating Drawing Files$") IsNot Nothing, "no question about the drawings")
+        Assert.True(WaitForWindow("^Migrating Drawing Files$") IsNot Nothing, "no question about the drawings; the program printed:" & vbLf & ProgramOutput(Program))
         Dim list As String = Path.Combine(design, "NotMigratedDrawings.txt")
         Dim lines As String() = File.ReadAllLines(list)
         Assert.Equal(drawing, Path.GetFullPath(lines.Single().Replace("\"c, "/"c)))
