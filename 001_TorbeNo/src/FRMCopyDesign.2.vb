@@ -66,7 +66,7 @@ Partial Public Class FRMCopyDesign
 
         If Not File.Exists(oAssyFile) Then
             MessageBox.Show(Path.GetFileName(oAssyFile) & " is not saved!" & vbCrLf & "Please save design and retry.", strAppName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Close()
+            _nietStarten = True
         End If
 
         Icon = My.Resources.LogoCDT

@@ -55,6 +55,7 @@ Partial Public Class FRMCopyDesign
                     If btnUndo.Enabled = False Then
                         RenameCPY()
                     End If
+                    CopyLocationCheck(txtDirectoryPath.Text)
                 End If
             Else
                 txtDirectoryPath.ForeColor = Color.FromName(KnownColor.WindowText)
@@ -223,8 +224,6 @@ Partial Public Class FRMCopyDesign
         End If
         If CheckChars(txtReplaceText) Then
             btnRename.Enabled = False
-        Else
-            btnRename.Enabled = True
         End If
     End Sub
     ''' <summary>

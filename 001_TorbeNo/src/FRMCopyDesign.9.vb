@@ -320,10 +320,12 @@ Partial Public Class FRMCopyDesign
 
     Private Sub btnSettings_Click(sender As Object, e As EventArgs) Handles btnSettings.Click
         Dim FRMSettings1 As New frmSettings(chkResetRevision.Checked, chkUpdatePartNumber.Checked, CDTlic)
-        ' Settings are saved only on OK. FindAD then controls whether the find-drawings button is
-        ' visible.
+        ' Settings are saved only on OK. The target folders are then worked out again (the
+        ' sub folder setting may have changed), and FindAD controls whether the find-drawings
+        ' button is visible.
         If FRMSettings1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             My.Settings.Save()
+            TargetFiles()
             If My.Settings.FindAD Then
                 btnFindDrawings.Visible = True
             Else

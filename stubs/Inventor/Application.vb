@@ -175,10 +175,14 @@ Namespace Inventor
 
     End Class
 
-    ''' <summary>The add-ins the host knows besides the one it runs: none in the stand-in, so ItemById refuses every id.</summary>
+    ''' <summary>The add-ins the host knows besides the one it runs: only the vault add-in, activated; ItemById refuses every other id.</summary>
     Public Class ApplicationAddIns
 
+        Private Const VaultAddInId As String = "{48B682BC-42E6-4953-84C5-3D253B52E77B}"
+        Private ReadOnly _vault As New ApplicationAddIn With {.Activated = True}
+
         Public Function ItemById(ClientId As String) As ApplicationAddIn
+            If String.Equals(ClientId, VaultAddInId, StringComparison.OrdinalIgnoreCase) Then Return _vault
             Throw New ArgumentException("No add-in with id " & ClientId)
         End Function
 

@@ -41,6 +41,37 @@ Public Class AddInJobsTests
         Assert.Equal(before, File.ReadAllBytes(top))
     End Sub
 
+    ' The Copy Design button on the sample (nothing to migrate, nothing suppressed), iVersion set from the
+    ' host as Activate sets it, CopyDesign.exe replaced by a script that writes its arguments: argument 12,
+    ' the vault type, is 0 for a plain project and 2 (EldevoVault reachable) for a vault project.
+    <Theory>
+    <InlineData("InventorTorbeNo.dll")>
+    <InlineData("InventorTorbeNoCore.dll")>
+    Sub CopyDesignSendsTheVaultTypeOfTheActiveProject(dll As String)
+        Environment.SetEnvironmentVariable("ELDEVOVAULT_FILE", Path.Combine(Path.GetTempPath(), "addintest-" & Guid.NewGuid().ToString("N"), "schemes.txt"))
+        For Each projectType As String In {"SingleUser", "Vault"}
+            Dim folder As String = Nothing
+            Dim app As Inventor.Application = OpenSample(Sub(f)
+                                                             folder = f
+                                                             Edit(Path.Combine(f, "Sub", "Arm.ipt"), "SavedVersion=27.0", "SavedVersion=28.0")
+                                                             Edit(Path.Combine(f, "Sub", "Bracket.iam"), "Arm:2|Arm.ipt|True", "Arm:2|Arm.ipt|False")
+                                                             Edit(Path.Combine(f, "Sample.ipj"), "SingleUser", projectType)
+                                                         End Sub)
+            Dim addIn As Object = NewAddIn(dll, app)
+            Dim recorder As String = Path.Combine(folder, "CopyDesign.sh")
+            File.WriteAllText(recorder, "#!/bin/sh" & vbLf & "printf '%s\n' ""$@"" > ""$0.args""" & vbLf)
+            Process.Start("chmod", "+x " & recorder).WaitForExit()
+            SetField(addIn, "iVersion", app.SoftwareVersion.Major)
+            SetField(addIn, "EldeVoDesignCopyExist", recorder)
+            addIn.GetType().GetMethod("m_TorbeNoButton_OnExecute", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(addIn, {Nothing})
+            Dim until As Date = Date.Now.AddSeconds(20)
+            Do Until (File.Exists(recorder & ".args") AndAlso File.ReadAllLines(recorder & ".args").Length = 13) OrElse Date.Now > until
+                Threading.Thread.Sleep(100)
+            Loop
+            Assert.Equal(If(projectType = "Vault", "2", "0"), File.ReadAllLines(recorder & ".args")(12))
+        Next
+    End Sub
+
     <Theory>
     <InlineData("InventorTorbeNo.dll")>
     <InlineData("InventorTorbeNoCore.dll")>

@@ -35,6 +35,11 @@ Module Host
         Return Activator.CreateInstance(asm.GetTypes().First(Function(t) t.Name = "StandardAddInServer"))
     End Function
 
+    ''' <summary>Sets a non-public field.</summary>
+    Sub SetField(target As Object, name As String, value As Object)
+        target.GetType().GetField(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(target, value)
+    End Sub
+
     ''' <summary>Reads a non-public field.</summary>
     Function Field(target As Object, name As String) As Object
         Return target.GetType().GetField(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(target)

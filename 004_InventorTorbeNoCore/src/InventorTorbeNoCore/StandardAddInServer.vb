@@ -383,6 +383,7 @@ Namespace InventorTorbeNoCore
             If checkVault = True And iVersion > 25 Then
                 Dim theActProject As DesignProject = dpm.ActiveDesignProject
                 Dim ProjType As DesignProjectTypeEnum = theActProject.ProjectType
+                If ProjType = DesignProjectTypeEnum.kVaultMode Then ProjectTypeAsInt = findVaultVersion()
             End If
 
             Dim argList() As String = {originalFullFileName,
