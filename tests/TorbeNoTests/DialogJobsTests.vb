@@ -132,6 +132,24 @@ Public Class DialogJobsTests
         Assert.True(Program.WaitForExit(30000), "the program did not close with nothing listening on the pipe")
     End Sub
 
+    ' Job 12: "Create Sub Folder: Source Path" switched off on OK moves the rows' targets beside the
+    ' source; the copy completes and relinks there.
+    <Fact>
+    Public Sub SubfolderSettingTurnedOffCopiesBesideTheSource()
+        StartOnSample()
+        Dim size As Dictionary(Of String, Integer) = WindowGeometry()
+        ClickAt(Window, size("WIDTH") - 270, size("HEIGHT") - 39)
+        Assert.True(WaitForWindow("\[Settings\]$", 30) IsNot Nothing, "no settings dialog")
+        ' The path box is named "Source Path" too; the check box is the later window.
+        ClickAt(Xdo("search --onlyvisible --name ""^Source Path$""").Split(ControlChars.Lf).Last(), 8, 8)
+        ClickNamed("OK")
+        CopyAndFinish()
+
+        Assert.False(Directory.Exists(Path.Combine(_design, "Frame_CPY")))
+        Assert.Equal({Path.Combine(_design, "Arm_CPY.ipt")}, Refs(Path.Combine(_design, "Bracket_CPY.iam")))
+        Assert.Equal(Path.Combine(_design, "Plate_CPY.ipt"), Refs(Path.Combine(_design, "PlateDerived_CPY.ipt")).Single())
+    End Sub
+
     ' Job 15: the About link shows the about box, which asks the licence stand-in and is refused.
     ' (The Help button ends the program under Mono: see the README.)
     <Fact>

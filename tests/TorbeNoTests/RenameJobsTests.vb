@@ -76,6 +76,21 @@ Public Class RenameJobsTests
         Assert.False(File.Exists(Path.Combine(design, "Frame_CPY.iam")))
     End Sub
 
+    ' Job 4: a forbidden character in the prefix keeps Rename disabled, so the new names do not take it
+    ' (a new design name with it would bring the message again).
+    <Fact>
+    Public Sub ForbiddenCharacterInThePrefixKeepsRenameDisabled()
+        Dim design As String = CopySample()
+        Start(SampleArgs(design))
+        ClickAt(Window, UndoX, UndoY)
+        TypeAt(Window, PrefixX, PrefixY, "P-*")
+        Assert.True(WaitForWindow("^Copy Design Tool$", 20) IsNot Nothing, "no message about the character")
+        ClickNamed("OK")
+        Assert.True(WaitGone("^Copy Design Tool$"))
+        ClickNamed("Rename")
+        Assert.Null(WaitForWindow("^Copy Design Tool$", 5))
+    End Sub
+
     ' Job 4 in Lite: find/replace, numbering scheme and vault numbers (a vault project) stay locked, prefix/suffix applies.
     <Fact>
     Public Sub LiteLocksFindReplaceSchemesAndVaultNumbers()
@@ -222,6 +237,26 @@ Public Class RenameJobsTests
         Assert.Equal({Path.Combine(second, "Arm_CPY.ipt")}, Refs(Path.Combine(second, "Bracket_CPY.iam")))
         Assert.Empty(Directory.GetFileSystemEntries(first))
         Assert.DoesNotContain("Keep folder hierarchy", File.ReadAllText(Path.Combine(second, "Frame_CPY-Logfile.txt")))
+    End Sub
+
+    ' Job 13: Clear after a Browse (Undo enabled by the start's _CPY rename) turns the options that
+    ' "Source Path" forbids off again; the copy writes only beside the source.
+    <Fact>
+    Public Sub ClearAfterBrowseTurnsTheSourcePathOptionsOff()
+        Dim design As String = CopySample()
+        Dim out As String = NewTempDir()
+        Start(SampleArgs(design))
+        Browse(out)
+        ClickNamed("Copy Linked Files")
+        ClickNamed("Copy Project File")
+        ClickAt(Window, ClearX, PathY)
+        CopyAndFinish()
+
+        Dim log As String = File.ReadAllText(Path.Combine(design, "Frame_CPY-Logfile.txt"))
+        Assert.Contains("   Copy to source path", log)
+        Assert.DoesNotContain("   Copy linked files", log)
+        Assert.DoesNotContain("   Copy project file", log)
+        Assert.Empty(Directory.GetFileSystemEntries(out))
     End Sub
 
     ' Job 14, state "1": a rename turns drawing copying off (and keeps it off in the settings).
