@@ -166,18 +166,18 @@ Public Class StandardAddInServer
                     If oControl.InternalName = "EldeVoPublishTool" Then hasToClearRibbon = True
                     If oControl.InternalName = "TorbeNoTool" Then oControl.Delete()
                 Next
+                For Each oControl As CommandControl In EldeVoAssemblepanel.SlideoutControls
+                    If oControl.InternalName = "TorbeNoAbout" Then oControl.Delete()
+                Next
             End If
-            For Each oControl As CommandControl In EldeVoAssemblepanel.SlideoutControls
-                If oControl.InternalName = "TorbeNoAbout" Then oControl.Delete()
-            Next
             If EldeVoWeldpanel IsNot Nothing Then
                 For Each oControl As CommandControl In EldeVoWeldpanel.CommandControls
                     If oControl.InternalName = "TorbeNoTool" Then oControl.Delete()
                 Next
+                For Each oControl As CommandControl In EldeVoWeldpanel.SlideoutControls
+                    If oControl.InternalName = "TorbeNoAbout" Then oControl.Delete()
+                Next
             End If
-            For Each oControl As CommandControl In EldeVoWeldpanel.SlideoutControls
-                If oControl.InternalName = "TorbeNoAbout" Then oControl.Delete()
-            Next
             ' Panel deletion is attempted only when no publish tool shares them. Failures,
             ' such as panels that still hold controls, are swallowed.
             If hasToClearRibbon = False Then
@@ -188,7 +188,8 @@ Public Class StandardAddInServer
                     ' it twas not empty
                 End Try
             End If
-            ' Release reference.
+            ' Stop the pipe listener and release reference.
+            StopListening()
             m_uiEvents = Nothing
             g_inventorApplication = Nothing
 
@@ -423,9 +424,13 @@ Public Class StandardAddInServer
             Exit Sub
         End If
 
-        ' Errors from adding the set or saving are ignored so the copy can still start.
+        ' Errors from adding the set (it exists after an earlier copy) or saving are ignored so
+        ' the copy can still start.
         Try
             g_inventorApplication.ActiveEditDocument.PropertySets.Add("CDT History")
+        Catch ex As Exception
+        End Try
+        Try
             g_inventorApplication.ActiveEditDocument.Save()
         Catch ex As Exception
         End Try

@@ -43,11 +43,12 @@ Public Class AddInJobsTests
 
     ' The Copy Design button on the sample (nothing to migrate, nothing suppressed), iVersion set from the
     ' host as Activate sets it, CopyDesign.exe replaced by a script that writes its arguments: argument 12,
-    ' the vault type, is 0 for a plain project and 2 (EldevoVault reachable) for a vault project.
+    ' the vault type, is 0 for a plain project and 2 (EldevoVault reachable) for a vault project. The
+    ' design already holds the history set (copied before): an unsaved edit is still saved for the copy.
     <Theory>
     <InlineData("InventorTorbeNo.dll")>
     <InlineData("InventorTorbeNoCore.dll")>
-    Sub CopyDesignSendsTheVaultTypeOfTheActiveProject(dll As String)
+    Sub CopyDesignSavesTheDesignAndSendsTheVaultType(dll As String)
         Environment.SetEnvironmentVariable("ELDEVOVAULT_FILE", Path.Combine(Path.GetTempPath(), "addintest-" & Guid.NewGuid().ToString("N"), "schemes.txt"))
         For Each projectType As String In {"SingleUser", "Vault"}
             Dim folder As String = Nothing
@@ -58,6 +59,7 @@ Public Class AddInJobsTests
                                                              Edit(Path.Combine(f, "Sample.ipj"), "SingleUser", projectType)
                                                          End Sub)
             Dim addIn As Object = NewAddIn(dll, app)
+            app.ActiveDocument.PropertySets.Item("Design Tracking Properties").ItemByPropId(29).Value = "Edited frame"
             Dim recorder As String = Path.Combine(folder, "CopyDesign.sh")
             File.WriteAllText(recorder, "#!/bin/sh" & vbLf & "printf '%s\n' ""$@"" > ""$0.args""" & vbLf)
             Process.Start("chmod", "+x " & recorder).WaitForExit()
@@ -69,7 +71,22 @@ Public Class AddInJobsTests
                 Threading.Thread.Sleep(100)
             Loop
             Assert.Equal(If(projectType = "Vault", "2", "0"), File.ReadAllLines(recorder & ".args")(12))
+            Assert.Contains("Property=29|Description|Edited frame", File.ReadAllLines(Path.Combine(folder, "Frame.iam")))
         Next
+    End Sub
+
+    ' Deactivate after an Activate that made the buttons but no ribbon panels (not its first load): the
+    ' host is released with no error box (run aside, so that a box cannot hold the test).
+    <Theory>
+    <InlineData("InventorTorbeNo.dll")>
+    <InlineData("InventorTorbeNoCore.dll")>
+    Sub DeactivateWithoutPanelsReleasesTheHost(dll As String)
+        Dim app As New Inventor.Application()
+        Dim addIn As Object = NewAddIn(dll, app)
+        SetField(addIn, "_m_TorbeNoButton", app.CommandManager.ControlDefinitions.AddButtonDefinition("Copy Design", "TorbeNoTool", Inventor.CommandTypesEnum.kNonShapeEditCmdType))
+        SetField(addIn, "_m_EldeVoCDAboutButton", app.CommandManager.ControlDefinitions.AddButtonDefinition("About", "TorbeNoAbout", Inventor.CommandTypesEnum.kNonShapeEditCmdType))
+        Assert.True(Task.Run(Sub() addIn.Deactivate()).Wait(10000))
+        Assert.Null(addIn.GetType().Assembly.GetTypes().First(Function(t) t.Name = "Globals").GetField("g_inventorApplication").GetValue(Nothing))
     End Sub
 
     <Theory>

@@ -143,6 +143,14 @@ Namespace InventorTorbeNoCore
 
                     End Try
                 End If
+                ' The pipe listener is stopped: the flag is cleared and a connection releases its wait.
+                _keepListening = False
+                Try
+                    Using pipeClient As New NamedPipeClientStream(".", "EldeVoCopyPipe", PipeDirection.Out)
+                        pipeClient.Connect(200)
+                    End Using
+                Catch
+                End Try
                 m_uiEvents = Nothing
                 g_inventorApplication = Nothing
                 GC.Collect()
@@ -357,17 +365,21 @@ Namespace InventorTorbeNoCore
                 End If
             End If
             Try
-                ' Saving writes the in-memory state to disk before the path is handed to the tool.
-                ' If Add throws, Save is skipped as well.
+                ' Add throws when the set exists (an earlier copy); the save still follows.
                 g_inventorApplication.ActiveEditDocument.PropertySets.Add("CDT History")
+            Catch ex As Exception
+
+            End Try
+            Try
+                ' Saving writes the in-memory state to disk before the path is handed to the tool.
                 g_inventorApplication.ActiveEditDocument.Save()
             Catch ex As Exception
 
             End Try
             g_inventorApplication.SilentOperation = silent
 
-            ' The listener is started only once. Later clicks reuse it until an EXIT request
-            ' clears the flag.
+            ' The listener is started only once. Later clicks reuse it until an EXIT request or
+            ' Deactivate clears the flag.
             If _keepListening = False Then
                 _keepListening = True
                 _listenerTask = Task.Run(Sub() StartListening())
@@ -634,8 +646,8 @@ Namespace InventorTorbeNoCore
                                             g_inventorApplication.Documents.Open(newFile)
                                         End If
                                     End If
-                                    ' This is the only place the flag is cleared, which lets the
-                                    ' next Copy Design click start a new listener.
+                                    ' Clearing the flag (here or in Deactivate) lets the next Copy
+                                    ' Design click start a new listener.
                                     _keepListening = False
                                     Exit While
                                 Case line.Equals("GET_SCHEMES", StringComparison.OrdinalIgnoreCase)
