@@ -153,13 +153,15 @@ Public Class frmMigration
             Dim numFiles As Integer = 0
             oNotMigratedList = Path.GetDirectoryName(oADoc.FullFileName) & "\" & "NotMigratedDrawings.txt"
             Dim reader As New StreamReader(oNotMigratedList)
+            bSilentOperation = IV.SilentOperation
             IV.SilentOperation = True
 
             While reader.Peek <> -1
                 numFiles = numFiles + 1
                 strDrawFilename = reader.ReadLine
-                oDrawDoc = IV.Documents.Open(strDrawFilename, False)
                 Try
+                    ' A drawing that does not open is left out of the list.
+                    oDrawDoc = IV.Documents.Open(strDrawFilename, False)
                     ' add to list of drawings
                     Dim oLVI As ListViewItem = ListView1.Items.Add(oDrawDoc.FullFileName)
                     ' The comparison is case-sensitive, so any other extension, including ".IDW",
@@ -176,11 +178,11 @@ Public Class frmMigration
                         oLVI.SubItems(1).ForeColor = Color.Red
                         bReadOnlyDrawings = True
                     End If
+                    ' The file was only read, so it is closed without saving.
+                    oDrawDoc.Close(False)
                 Catch ex As Exception
 
                 End Try
-                ' The file was only read, so it is closed without saving.
-                oDrawDoc.Close(False)
             End While
 
             reader.Close()
@@ -195,48 +197,51 @@ Public Class frmMigration
         ' With =, a Nothing string compares equal to "", so an empty result also skips this block.
         If Not strDrawFilename = Nothing Then
             oDrawDoc = IV.Documents.Open(strDrawFilename, False)
-
-            ' This runs outside the Try. A failure here goes back to the caller, and the drawing's
-            ' presentations are not searched.
-            strDrawVersion = oDrawDoc.SoftwareVersionSaved.DisplayVersion.ToString().Substring(0, 4)
-
             Try
-                ' add drawing to the list of referenced files
-                ' to be migrated later
-                If CInt(strDrawVersion) < CInt(strTargetVersion) Then
-                    ' A drawing can be reached from several models, and this check keeps it to one
-                    ' row.
-                    If (MigrateListDrawings.Contains(oDrawDoc.FullFileName)) Then
-                        'the file is alredy on the list
-                    Else
-                        ' add to list of drawings
-                        Dim oLVI As ListViewItem = ListView1.Items.Add(oDrawDoc.FullFileName)
-                        If Path.GetExtension(oDrawDoc.FullFileName) = ".idw" Then
-                            oLVI.ImageIndex = 5
+                ' This runs outside the inner Try. A failure here goes back to the caller, and the
+                ' drawing's presentations are not searched.
+                strDrawVersion = oDrawDoc.SoftwareVersionSaved.DisplayVersion.ToString().Substring(0, 4)
+
+                Try
+                    ' add drawing to the list of referenced files
+                    ' to be migrated later
+                    If CInt(strDrawVersion) < CInt(strTargetVersion) Then
+                        ' A drawing can be reached from several models, and this check keeps it to one
+                        ' row.
+                        If (MigrateListDrawings.Contains(oDrawDoc.FullFileName)) Then
+                            'the file is alredy on the list
                         Else
-                            oLVI.ImageIndex = 4
-                        End If
-                        oLVI.SubItems.Add(oDrawDoc.SoftwareVersionSaved.DisplayVersion)
-                        ' add to array of files to be migrated
-                        MigrateListDrawings.Add(oDrawDoc.FullFileName)
+                            ' add to list of drawings
+                            Dim oLVI As ListViewItem = ListView1.Items.Add(oDrawDoc.FullFileName)
+                            If Path.GetExtension(oDrawDoc.FullFileName) = ".idw" Then
+                                oLVI.ImageIndex = 5
+                            Else
+                                oLVI.ImageIndex = 4
+                            End If
+                            oLVI.SubItems.Add(oDrawDoc.SoftwareVersionSaved.DisplayVersion)
+                            ' add to array of files to be migrated
+                            MigrateListDrawings.Add(oDrawDoc.FullFileName)
 
 
-                        If IsFileReadOnly(oDrawDoc.FullFileName) Then
-                            oLVI.ForeColor = Color.Red
-                            oLVI.SubItems(1).ForeColor = Color.Red
-                            bReadOnlyDrawings = True
-                        End If
-                    End If ' contains 
-                End If ' older release of inventor
-            Catch e As Exception
+                            If IsFileReadOnly(oDrawDoc.FullFileName) Then
+                                oLVI.ForeColor = Color.Red
+                                oLVI.SubItems(1).ForeColor = Color.Red
+                                bReadOnlyDrawings = True
+                            End If
+                        End If ' contains 
+                    End If ' older release of inventor
+                Catch e As Exception
 
+                End Try
+                ' look for IPN file 
+                ' will add only IPN files that need to be migrated
+                FindPresentationFile(oDrawDoc)
+
+            Finally
+                ' The drawing was opened invisibly for reading only, so it is closed without
+                ' saving, also when a failure goes back to the caller.
+                oDrawDoc.Close(False)
             End Try
-            ' look for IPN file 
-            ' will add only IPN files that need to be migrated
-            FindPresentationFile(oDrawDoc)
-
-            ' The drawing was opened invisibly for reading only, so it is closed without saving.
-            oDrawDoc.Close(False)
         End If  ' - file not FOUND
 
     End Sub
@@ -427,6 +432,9 @@ Public Class frmMigration
             Else
                
                 Try
+                    ' Reset before Open, so that a failing Open leaves no earlier row's document
+                    ' for the Catch to count or close.
+                    oDoc = Nothing
                     oDoc = IV.Documents.Open(oListItem.Text, False)
                     oDoc.Save()
                     ' The active assembly stays open, because it is the document the user is
@@ -441,21 +449,26 @@ Public Class frmMigration
                 Catch ex As Exception
                     ' Failing assemblies, and failing parts that have sketches, count as iam
                     ' errors. Failing parts without sketches count as nothing. All other types
-                    ' count as ipj errors.
-                    If oDoc.DocumentType = Inventor.DocumentTypeEnum.kAssemblyDocumentObject Then
-                        'increse 'iamErrorFiles'
-                        iamErrorFiles += 1
-                    ElseIf oDoc.DocumentType = Inventor.DocumentTypeEnum.kPartDocumentObject Then
-                        If CType(oDoc, PartDocument).ComponentDefinition.Sketches.Count > 0 Then
-                            ' increse 'iamErrorFiles'
+                    ' count as ipj errors. A file that did not open is not counted.
+                    If oDoc IsNot Nothing Then
+                        If oDoc.DocumentType = Inventor.DocumentTypeEnum.kAssemblyDocumentObject Then
+                            'increse 'iamErrorFiles'
                             iamErrorFiles += 1
+                        ElseIf oDoc.DocumentType = Inventor.DocumentTypeEnum.kPartDocumentObject Then
+                            If CType(oDoc, PartDocument).ComponentDefinition.Sketches.Count > 0 Then
+                                ' increse 'iamErrorFiles'
+                                iamErrorFiles += 1
+                            End If
+                        Else
+                            'Increse ipjErrorFiles
+                            ipjErrorFiles += 1
                         End If
-                    Else
-                        'Increse ipjErrorFiles
-                        ipjErrorFiles += 1
-                    End If
 
-                    oDoc.Close(False)
+                        ' The active assembly stays open here too, as on success.
+                        If Not oListItem.Text = oADoc.FullFileName Then
+                            oDoc.Close(False)
+                        End If
+                    End If
                     oListItem.ForeColor = Color.Red
                     oListItem.SubItems(1).ForeColor = Color.Red
 

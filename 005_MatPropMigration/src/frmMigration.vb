@@ -112,14 +112,15 @@ Public Class frmMigration
             ' Nothing, File.Exists returns False.
             oNotMigratedList = System.IO.Path.GetDirectoryName(oADoc.FullFileName) & "\NotMigratedDrawings.txt"
             Dim file As System.IO.StreamReader = New System.IO.StreamReader(oNotMigratedList)
+            bSilentOperation = IV.SilentOperation
             IV.SilentOperation = True
             While file.Peek <> -1
                 i += 1
                 strDrawName = file.ReadLine
-                ' Each drawing is opened invisibly only to read its saved version, then closed
-                ' without saving.
-                oDrawingDocument = IV.Documents.Open(strDrawName, False)
                 Try
+                    ' Each drawing is opened invisibly only to read its saved version, then closed
+                    ' without saving. A drawing that does not open is left out of the list.
+                    oDrawingDocument = IV.Documents.Open(strDrawName, False)
                     Dim item2 As ListViewItem = ListView1.Items.Add(oDrawingDocument.FullFileName)
                     ' The extension test is case-sensitive: only ".idw" gets image 5, and anything
                     ' else gets image 4, the DWG icon.
@@ -134,10 +135,9 @@ Public Class frmMigration
                         item2.SubItems(1).ForeColor = System.Drawing.Color.Red
                         bReadOnlyDrawings = True
                     End If
+                    oDrawingDocument.Close(False)
                 Catch ex As Exception
                 End Try
-
-                oDrawingDocument.Close(False)
             End While
             file.Close()
             TSFileStatusExport.Text = i & " Files"
@@ -150,36 +150,39 @@ Public Class frmMigration
         ' rejects both Nothing and "".
         If strDrawName <> Nothing Then
             oDrawingDocument = IV.Documents.Open(strDrawName, False)
-            ' An exception here is not caught locally; it reaches the caller's Try, which then
-            ' moves on to the next model.
-            strVersion = oDrawingDocument.SoftwareVersionSaved.DisplayVersion.ToString().Substring(0, 4)
             Try
-                If CInt(strVersion) < CInt(strActiveVersion) Then
-                    ' MigrateListDrawings is both the duplicate guard and the file count, so a
-                    ' drawing found through several models appears once.
-                    If Not MigrateListDrawings.Contains((oDrawingDocument.FullFileName)) Then
-                        Dim item2 As ListViewItem = ListView1.Items.Add(oDrawingDocument.FullFileName)
-                        If System.IO.Path.GetExtension(oDrawingDocument.FullFileName) = ".idw" Then
-                            item2.ImageIndex = 5
-                        Else
-                            item2.ImageIndex = 4
-                        End If
-                        item2.SubItems.Add(oDrawingDocument.SoftwareVersionSaved.DisplayVersion)
-                        MigrateListDrawings.Add(oDrawingDocument.FullFileName)
-                        If IsFileReadOnly(oDrawingDocument.FullFileName) Then
-                            item2.ForeColor = System.Drawing.Color.Red
-                            item2.SubItems(1).ForeColor = System.Drawing.Color.Red
-                            bReadOnlyDrawings = True
+                ' An exception here is not caught locally; the Finally closes the drawing and it
+                ' reaches the caller's Try, which then moves on to the next model.
+                strVersion = oDrawingDocument.SoftwareVersionSaved.DisplayVersion.ToString().Substring(0, 4)
+                Try
+                    If CInt(strVersion) < CInt(strActiveVersion) Then
+                        ' MigrateListDrawings is both the duplicate guard and the file count, so a
+                        ' drawing found through several models appears once.
+                        If Not MigrateListDrawings.Contains((oDrawingDocument.FullFileName)) Then
+                            Dim item2 As ListViewItem = ListView1.Items.Add(oDrawingDocument.FullFileName)
+                            If System.IO.Path.GetExtension(oDrawingDocument.FullFileName) = ".idw" Then
+                                item2.ImageIndex = 5
+                            Else
+                                item2.ImageIndex = 4
+                            End If
+                            item2.SubItems.Add(oDrawingDocument.SoftwareVersionSaved.DisplayVersion)
+                            MigrateListDrawings.Add(oDrawingDocument.FullFileName)
+                            If IsFileReadOnly(oDrawingDocument.FullFileName) Then
+                                item2.ForeColor = System.Drawing.Color.Red
+                                item2.SubItems(1).ForeColor = System.Drawing.Color.Red
+                                bReadOnlyDrawings = True
+                            End If
                         End If
                     End If
-                End If
-            Catch ex As Exception
+                Catch ex As Exception
+                End Try
+
+                'Checking presentation files
+                FindPresentationFile(oDrawingDocument)
+
+            Finally
+                oDrawingDocument.Close(False)
             End Try
-
-            'Checking presentation files
-            FindPresentationFile(oDrawingDocument)
-
-            oDrawingDocument.Close(False)
         End If
 
     End Sub
@@ -342,10 +345,15 @@ Public Class frmMigration
                             iCount_2D += 1
                         End If
                     End If
-                    oTempDoc.Close(False)
+                    ' The top assembly stays open here too, as on success.
+                    If item2.Text <> oADoc.FullFileName Then
+                        oTempDoc.Close(False)
+                    End If
                 End If
+                ' The row stays red with its old version; only saved rows turn gray below.
                 item2.ForeColor = System.Drawing.Color.Red
                 item2.SubItems(1).ForeColor = System.Drawing.Color.Red
+                Continue For
             End Try
             item2.ForeColor = System.Drawing.Color.Gray
             item2.SubItems(1).Text = strVersion

@@ -57,6 +57,20 @@ Public Class MigrationJobsTests
     <Theory>
     <InlineData("EldeVoMigration.dll")>
     <InlineData("EldeVoMigrationCore.dll")>
+    Public Sub ADrawingOfTheListThatIsGoneIsLeftOutAndTheRestMigrate(dll As String)
+        Dim folder As String = NewDesign("Sub/Arm.ipt=28.0", "Frame.idw=27.0")
+        File.WriteAllText(Path.Combine(folder, "NotMigratedDrawings.txt"), Path.Combine(folder, "Gone.idw") & vbLf & Path.Combine(folder, "Frame.idw") & vbLf)
+        Dim app As Inventor.Application = OpenHost(folder)
+        Dim clicks As Task = ClickLater("Yes", "Migrate")
+        Assert.Equal(0, CInt(NewManager(dll, app).CheckMigration()))
+        clicks.Wait()
+        Assert.Equal("28.0", SavedVersion(Path.Combine(folder, "Frame.idw")))
+        Assert.False(app.SilentOperation)
+    End Sub
+
+    <Theory>
+    <InlineData("EldeVoMigration.dll")>
+    <InlineData("EldeVoMigrationCore.dll")>
     Public Sub SearchButtonAddsOldDrawingsAndPresentations(dll As String)
         Dim folder As String = NewDesign("Sub/Arm.ipt=27.0", "Frame.idw=27.0", "Frame.ipn=27.0", "Parts/Plate.idw=27.0", "Drawings/Bracket-Detail.idw=27.0")
         Dim manager As Object = NewManager(dll, OpenHost(folder))

@@ -1,6 +1,7 @@
 ' The rules the migration jobs rest on, for both versions, through frmMigration as MigrationManager
 ' starts it (StartMigrationForm), without showing it: which files are listed, once each, how
-' read-only files are marked, and how failed saves become migrateStatus 1 and 2.
+' read-only files are marked, how failed saves become migrateStatus 1 and 2, and that a failed file
+' stays red and the top assembly open.
 Public Class MigrationRulesTests
 
     Private Shared Function Rows(form As Object) As List(Of ListViewItem)
@@ -64,6 +65,26 @@ Public Class MigrationRulesTests
         form = NewForm(dll, OpenHost(folder))
         Migrate(form)
         Assert.Equal(0, CInt(Member(form, "migrateStatus")))
+    End Sub
+
+    <Theory>
+    <InlineData("EldeVoMigration.dll")>
+    <InlineData("EldeVoMigrationCore.dll")>
+    Public Sub AFileThatFailsStaysRedAndTheTopAssemblyStaysOpen(dll As String)
+        ' A listed drawing that is gone when Migrate is pressed stays red; the next one migrates.
+        Dim folder As String = NewDesign("Sub/Arm.ipt=28.0", "Frame.idw=27.0", "Parts/Plate.idw=27.0")
+        Dim form As Object = NewForm(dll, OpenHost(folder))
+        SearchDrawings(form)
+        File.Delete(Path.Combine(folder, "Frame.idw"))
+        Migrate(form)
+        Assert.Equal({Color.Red.Name, "2023"}, {Rows(form)(0).ForeColor.Name, Rows(form)(0).SubItems(1).Text})
+        Assert.Equal("28.0", SavedVersion(Path.Combine(folder, "Parts/Plate.idw")))
+        ' A read-only top assembly fails to save and stays open: the user works in it.
+        folder = NewDesign("Frame.iam=27.0")
+        File.SetAttributes(Path.Combine(folder, "Frame.iam"), FileAttributes.ReadOnly)
+        Dim app As Inventor.Application = OpenHost(folder)
+        Migrate(NewForm(dll, app))
+        Assert.NotNull(app.ActiveEditDocument)
     End Sub
 
 End Class
