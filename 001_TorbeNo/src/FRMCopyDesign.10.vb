@@ -43,6 +43,7 @@ Partial Public Class FRMCopyDesign
     ''' stands.
     ''' </summary>
     Public Function MyResolveEventHandler(ByVal sender As Object, ByVal args As ResolveEventArgs) As System.Reflection.Assembly
+        If Not args.Name.Contains(",") Then Return Nothing
         For Each asmName As System.Reflection.AssemblyName In System.Reflection.Assembly.GetExecutingAssembly.GetReferencedAssemblies
             If (asmName.FullName.Substring(0, asmName.FullName.IndexOf(",")) = args.Name.Substring(0, args.Name.IndexOf(","))) Then
                 Dim structfolderpath As String
@@ -270,9 +271,6 @@ Partial Public Class FRMCopyDesign
 
     Private Sub btnRenameFolder_Click(sender As Object, e As EventArgs) Handles btnRenameFolder.Click
 
-        btnRenameFolder.Enabled = False
-        btnUndoFolder.Enabled = True
-
         Dim ReplaceText As String = Nothing
         Dim FindText As String = Nothing
 
@@ -289,6 +287,10 @@ Partial Public Class FRMCopyDesign
                 Exit Sub
             End If
         End If
+
+        ' Undo is offered only once the rename goes ahead, with the old paths kept in the Tags below.
+        btnRenameFolder.Enabled = False
+        btnUndoFolder.Enabled = True
 
         ' Only path segments deeper than the base directory are renamed. Example: base "C:\Jobs",
         ' path "C:\Jobs\A\B", prefix "X_", suffix "_1" gives "C:\Jobs\X_A_1\X_B_1".
@@ -309,10 +311,10 @@ Partial Public Class FRMCopyDesign
                         Dim sPart As String = sPath(j)
                         If j > sTextBased.Length - 1 Then
                             ' In this mode the find text is a prefix and the replace text is a
-                            ' suffix.
+                            ' suffix. In find/replace mode an empty find text finds nothing.
                             If rbn1F.Checked = True Then
                                 sPart = FindText & sPath(j) & ReplaceText
-                            Else
+                            ElseIf FindText <> "" Then
                                 sPart = sPart.Replace(FindText, ReplaceText)
                             End If
                         End If

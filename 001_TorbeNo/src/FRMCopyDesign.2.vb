@@ -254,6 +254,7 @@ Partial Public Class FRMCopyDesign
             If oReply = DialogResult.Yes Then
                 f.Close()
                 Close()
+                Exit Sub
             ElseIf oReply = DialogResult.No Then
                 Dim oNotMigratedDrawingsFile As String = Path.Combine(Path.GetDirectoryName(oADoc.FullFileName), "NotMigratedDrawings.txt")
                 If File.Exists(oNotMigratedDrawingsFile) Then
@@ -276,7 +277,7 @@ Partial Public Class FRMCopyDesign
         If txtDirectoryPath.Text = "Source Path" Then
             If sMigration = "2" Then
                 txtDirectoryPath.Text = "C:\Temp"
-                txtDirectoryPath.ForeColor = Color.FromName(26)
+                txtDirectoryPath.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
             Else
                 RenameCPY()
             End If

@@ -232,9 +232,8 @@ Partial Public Class FRMCopyDesign
                 If oDrawingListCompare.GetLength(1) > 0 Then
                     oListDrawingAccomp = CopyAccompDrawings()
 
+                    intProgress += oListDrawingAccomp.Count
                 End If
-
-                intProgress += oListDrawingAccomp.Count
             End If
 
             CreateLogFile("Copied drawings: " & " " & intProgress, Me.LogFile)
@@ -480,7 +479,7 @@ Partial Public Class FRMCopyDesign
 
                 If selectedRows.Count <= 0 OrElse selectedRows.Contains(i) Then
 
-                    Me.DataGridView1.Rows(i).Cells(3).Style.ForeColor = Color.FromName(26)
+                    Me.DataGridView1.Rows(i).Cells(3).Style.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
                     orignalString = Me.DataGridView1.Rows(i).Cells(3).Value
                     Try
 

@@ -188,7 +188,7 @@ Partial Public Class FRMCopyDesign
                 iCounter = 1
                 While j <= DataGridView1.RowCount - 1
                     docName = DataGridView1.Rows(j).Cells(3).Value 'original file name no extension
-                    If docName & System.IO.Path.GetExtension(docNameExt) = docNameExt Then 'if file name and extension match
+                    If docName & System.IO.Path.GetExtension(DataGridView1.Rows(j).Cells(2).Value) = docNameExt Then 'if file name and extension match
                         DataGridView1.Rows(j).Cells(3).Value = docName & "-" & iCounter.ToString
                         iCounter += 1
                     End If
@@ -238,8 +238,8 @@ Partial Public Class FRMCopyDesign
         Dim targetPath As String
         Dim targetFile As String = txtDirectoryPath.Text & "\" & txtNewName.Text & ".iam"
         ' One is added to also cut the separator after the workspace. "D:\WS" is 5 characters, so
-        ' the cut is 6 and "D:\WS\Sub\a.ipt" becomes "Sub\a.ipt". A source shorter than that makes
-        ' Remove throw.
+        ' the cut is 6 and "D:\WS\Sub\a.ipt" becomes "Sub\a.ipt". It is cut only from sources inside
+        ' the workspace.
         Dim workspaceLength As Integer = WorkSpacePath.Length
         If Not WorkSpacePath.EndsWith("\") Then
             workspaceLength = workspaceLength + 1
@@ -312,10 +312,10 @@ Partial Public Class FRMCopyDesign
                         End If
                     Next
                     ' Sources in no workgroup fall back to the workspace-relative path, or to the
-                    ' bare file name when no workspace is set. They go under SubFolder if one is
-                    ' set.
+                    ' bare file name when no workspace is set or the source lies outside it. They
+                    ' go under SubFolder if one is set.
                     If Not sourceFound Then
-                        If WorkSpacePath = "" Then
+                        If WorkSpacePath = "" OrElse Not oSource.StartsWith(WorkSpacePath) Then
                             sTargetSub = System.IO.Path.GetFileName(oSource)
                         Else
                             sTargetSub = oSource.Remove(0, workspaceLength)
@@ -325,7 +325,7 @@ Partial Public Class FRMCopyDesign
                         End If
                     End If
                 Else
-                    If WorkSpacePath = "" Then
+                    If WorkSpacePath = "" OrElse Not oSource.StartsWith(WorkSpacePath) Then
                         sTargetSub = System.IO.Path.GetFileName(oSource)
                     Else
                         sTargetSub = oSource.Remove(0, workspaceLength)
@@ -519,7 +519,7 @@ Partial Public Class FRMCopyDesign
             ' iAssembly factories go into iAssemblyList, the main copy included.
             If oAsmCompDef2.IsiAssemblyFactory Then iAssemblyList.Add(rTarget)
         Catch ex As Exception
-            CreateLogFile("    100-open new copied main assembly failed:  " & oADoc.FullFileName, LogFile)
+            CreateLogFile("    100-open new copied main assembly failed:  " & rTarget, LogFile)
         End Try
 
         rTarget = Nothing
@@ -597,7 +597,9 @@ Partial Public Class FRMCopyDesign
                 End If
 
 
-                ' Matches the exact source path and stops at the first hit.
+                ' Matches the exact source path and stops at the first hit. Without the copied
+                ' main assembly there is nothing to relink.
+                If asyDoc Is Nothing Then Continue For
                 For Each doc As DocumentDescriptor In asyDoc.ReferencedDocumentDescriptors
                     Try
                         If doc.ReferencedFileDescriptor.FullFileName = sSource Then
@@ -611,6 +613,8 @@ Partial Public Class FRMCopyDesign
             End If
         Next
 
+
+        If asyDoc Is Nothing Then Return sCopied
 
         ' Library references are matched by file name only and pointed at the path held in
         ' AllLibraryList, with the first name match winning.

@@ -196,7 +196,8 @@ Partial Public Class FRMCopyDesign
                     TSProgressBar1.PerformStep()
 
                 Catch ex As Exception
-
+                    ' Without a target for this row, it keeps referencing its source file.
+                    Continue For
                 End Try
 
                 'Check if file is an assemblyNameChanged
@@ -236,7 +237,7 @@ Partial Public Class FRMCopyDesign
             apprenticeServer.FileSaveAs.AddFileToSave(oAssyDoc, oAssyDoc.FullFileName)
             apprenticeServer.FileSaveAs.ExecuteSave()
         Catch ex As Exception
-
+            CreateLogFile("    115-save references failed", LogFile)
         End Try
 
         oAssyDoc.Close()
@@ -463,7 +464,7 @@ Partial Public Class FRMCopyDesign
                                         ' extension.
                                         sDestinationIpn = sPath.Substring(0, sPath.Length - 3) + "ipn"
                                         If Path.GetFileNameWithoutExtension(CStr(txtNewName.Tag)) <> Path.GetFileNameWithoutExtension(oIdrawDes.ReferencedFileDescriptor.FullFileName) Then
-                                            If Path.GetDirectoryName(FindAssyInPresentation(oIdrawDes.ReferencedFileDescriptor.FullFileName)) <> ".ipn" Then
+                                            If Path.GetExtension(FindAssyInPresentation(oIdrawDes.ReferencedFileDescriptor.FullFileName)) <> ".ipn" Then
                                                 sDestinationIpn = Path.GetDirectoryName(sDestinationIpn) + "\" + Path.GetFileName(oIdrawDes.ReferencedFileDescriptor.FullFileName)
                                             Else
                                                 sDestinationIpn = CStr(FindAssyInPresentation(oIdrawDes.ReferencedFileDescriptor.FullFileName))

@@ -380,13 +380,15 @@ Partial Public Class FRMCopyDesign
                 tName = Path.GetFileNameWithoutExtension(fullFilename)
             End If
 
+            ' An iPart or iAssembly member whose drawing was not found has no name to look for.
+            If tName Is Nothing Then Return Nothing
             For Each foundDrgFile As String In FindDrawingList
-                ' Contains also matches longer names, so "Part1" finds "Part10.idw"; the first
+                ' The file name must match, so "Part1" does not find "Part10.idw"; the first
                 ' entry in list order wins, and per entry .idw is tried before .dwg.
-                If foundDrgFile.Contains(tName & ".idw") Then
+                If Path.GetFileName(foundDrgFile) = tName & ".idw" Then
                     DrgPathName = foundDrgFile
                     Exit For
-                ElseIf foundDrgFile.Contains(tName & ".dwg") Then
+                ElseIf Path.GetFileName(foundDrgFile) = tName & ".dwg" Then
                     DrgPathName = foundDrgFile
                     Exit For
                 End If
@@ -493,7 +495,7 @@ Partial Public Class FRMCopyDesign
             chkLibraryFiles.Enabled = False
             If IsVaultProject Then
                 chkKeepFolders.Checked = True 'in Vault project modus keep folder structure is mandatory
-                chkKeepFolders.Enabled = True
+                chkKeepFolders.Enabled = False
             Else
                 chkKeepFolders.Checked = False
                 chkKeepFolders.Enabled = False

@@ -58,7 +58,7 @@ Partial Public Class FRMCopyDesign
                     CopyLocationCheck(txtDirectoryPath.Text)
                 End If
             Else
-                txtDirectoryPath.ForeColor = Color.FromName(KnownColor.WindowText)
+                txtDirectoryPath.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
                 ' "Source Path" stands for "copy beside the source assembly". CreateProps then
                 ' uses the folder of oAssyFile, so the placeholder itself is never saved as a
                 ' directory.
@@ -236,9 +236,13 @@ Partial Public Class FRMCopyDesign
         oWait.Show()
 
         My.Settings.KeepFolders = chkKeepFolders.Checked
-        ' The setting is saved at once, before TargetFiles reads it.
+        ' The setting is saved at once, before TargetFiles reads it. Its errors are swallowed, as
+        ' in SetButtons, so the wait window still closes.
         My.Settings.Save()
-        TargetFiles()
+        Try
+            TargetFiles()
+        Catch ex As Exception
+        End Try
 
         If chkKeepFolders.Checked = True Then
             grpRenamingFolder.Enabled = True
@@ -281,8 +285,6 @@ Partial Public Class FRMCopyDesign
         End If
         If CheckChars(txtReplaceTextFolder) Then
             btnRenameFolder.Enabled = False
-        Else
-            btnRenameFolder.Enabled = True
         End If
     End Sub
 
@@ -487,7 +489,7 @@ Partial Public Class FRMCopyDesign
         Catch ex As Exception
             CreateLogFile("    -- 1 error:  " & oFileNew, LogFile)
         End Try
-        oAssy.Close()
+        oAssy?.Close()
         oAssy = Nothing
 
         If oFileNewDrawing <> vbNullString Then
@@ -544,7 +546,7 @@ Partial Public Class FRMCopyDesign
                             FlushToDocument(oAssy, oPropsSet8, 997, "True")
                         End If
                     Catch ex As Exception
-                        CreateLogFile("    -- 2 error:  " & oFileNew, LogFile)
+                        CreateLogFile("    -- 2 error:  " & DataGridView1.Rows(i).Cells(3).Tag, LogFile)
                     End Try
                     Try
                         If oInvVersion > 261 Then
@@ -554,7 +556,7 @@ Partial Public Class FRMCopyDesign
                         End If
                         oUpdatedFiles += 1
                     Catch ex As Exception
-                        CreateLogFile("    -- 3 error:  " & oFileNew, LogFile)
+                        CreateLogFile("    -- 3 error:  " & DataGridView1.Rows(i).Cells(3).Tag, LogFile)
                     End Try
                     oAssy.Close()
                     ' oAssy must be Nothing here, so that the check below can tell whether a
@@ -589,7 +591,7 @@ Partial Public Class FRMCopyDesign
                             End If
                         End If
                     Catch ex As Exception
-                        CreateLogFile("    -- 4 error:  " & oFileNew, LogFile)
+                        CreateLogFile("    -- 4 error:  " & oFileNewDrawing, LogFile)
                     End Try
                     Try
                         If oInvVersion > 261 Then
@@ -624,7 +626,7 @@ Partial Public Class FRMCopyDesign
                     End If
                 End If
             Catch ex As Exception
-                CreateLogFile("    -- 5 error:  " & oFileNew, LogFile)
+                CreateLogFile("    -- 5 error:  " & oFileLink, LogFile)
             End Try
             Try
                 If oInvVersion > 261 Then

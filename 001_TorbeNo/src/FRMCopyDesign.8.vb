@@ -604,8 +604,9 @@ Partial Public Class FRMCopyDesign
                     Next
 
                 Case 3
-                    ' Yellow marks a name the user typed by hand.
+                    ' Yellow marks a name the user typed by hand. The header box keeps its state.
                     Me.DataGridView1.CurrentCell.Style.BackColor = Color.Yellow
+                    checkHeader = checkboxheader.Checked
 
             End Select
             ' Committing here makes the new checkbox value visible to CountDrawings right away.

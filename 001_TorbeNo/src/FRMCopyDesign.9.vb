@@ -31,11 +31,11 @@ Partial Public Class FRMCopyDesign
         Else
             ' Cells(5).Tag keeps the original quantity, so clearing the row restores it.
             DataGridView1.Rows(iCRow).Cells(5).Value = DataGridView1.Rows(iCRow).Cells(5).Tag
-            DataGridView1.Rows(iCRow).DefaultCellStyle.ForeColor = Color.FromName(KnownColor.WindowText)
+            DataGridView1.Rows(iCRow).DefaultCellStyle.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
             DataGridView1.Rows(iCRow).Cells(2).Style.ForeColor = Color.Gray
 
             DataGridView1.Rows(iCRow).Cells(3).ReadOnly = False
-            DataGridView1.Rows(iCRow).Cells(3).Style.ForeColor = Color.FromName(KnownColor.WindowText)
+            DataGridView1.Rows(iCRow).Cells(3).Style.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
             ' Yellow marks a new name that differs from the source file name. Checking the row
             ' copies the source cell's colour back.
             If Not DataGridView1.Rows(iCRow).Cells(3).Value = System.IO.Path.GetFileNameWithoutExtension(DataGridView1.Rows(iCRow).Cells(2).Value) Then
@@ -148,7 +148,7 @@ Partial Public Class FRMCopyDesign
                     Else
                         DataGridView1.Rows(i).Cells(5).Value = iCountRefDocs
                         DataGridView1.Rows(i).Cells(0).Value = True
-                        DataGridView1.Rows(i).DefaultCellStyle.ForeColor = Color.FromName(KnownColor.WindowText)
+                        DataGridView1.Rows(i).DefaultCellStyle.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
                     End If
                 End If
             Next

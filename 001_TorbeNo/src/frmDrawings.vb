@@ -78,7 +78,7 @@ Public Class frmDrawings
     End Sub
     Public Sub SetButtons3()
         ' Rename is enabled only when neither box holds an illegal character. The second check can
-        ' only disable it. Empty boxes count as valid.
+        ' only disable it. Empty boxes count as valid. OK follows, once drawings were found.
         If CheckChars(txtFindPrefix) Then
             btnRename.Enabled = False
         Else
@@ -87,6 +87,7 @@ Public Class frmDrawings
         If CheckChars(txtReplaceSuffix) Then
             btnRename.Enabled = False
         End If
+        btnDrawings.Enabled = btnRename.Enabled AndAlso dvgDrawings.RowCount > 0
 
     End Sub
     Public Function CheckChars(txtControl As Control) As Object
@@ -102,7 +103,7 @@ Public Class frmDrawings
 
             End Select
         Next
-        txtControl.ForeColor = Color.FromName(KnownColor.WindowText)
+        txtControl.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
         Return False
     End Function
     Public Sub ShowThumbnail(currentrow As String)
@@ -158,10 +159,10 @@ Public Class frmDrawings
             dvgDrawings.CurrentRow.DefaultCellStyle.ForeColor = Color.Gray
             dvgDrawings.CurrentRow.Cells(2).Style.ForeColor = Color.Gray
         Else
-            dvgDrawings.CurrentRow.DefaultCellStyle.ForeColor = Color.FromName(KnownColor.WindowText)
+            dvgDrawings.CurrentRow.DefaultCellStyle.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
             dvgDrawings.CurrentRow.Cells(1).Style.ForeColor = Color.Gray
             dvgDrawings.Rows(iCRow).Cells(2).ReadOnly = False
-            dvgDrawings.CurrentRow.Cells(2).Style.ForeColor = Color.FromName(KnownColor.WindowText)
+            dvgDrawings.CurrentRow.Cells(2).Style.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
             ' A re-checked row is highlighted again if its new name differs from the old base
             ' name.
             If Not dvgDrawings.Rows(iCRow).Cells(2).Value = IO.Path.GetFileNameWithoutExtension(dvgDrawings.Rows(iCRow).Cells(1).Value) Then
@@ -221,13 +222,14 @@ Public Class frmDrawings
                 End If
 
 
-                dvgDrawings.Rows(iRows).Cells(2).Style.ForeColor = Color.FromName(KnownColor.WindowText)
+                dvgDrawings.Rows(iRows).Cells(2).Style.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
                 cName = dvgDrawings.Rows(iRows).Cells(2).Value
                 If rbn1.Checked Then
                     ' The prefix and suffix wrap the current new name, so they stack. Renaming "A"
                     ' twice with prefix "X_" gives "X_X_A".
                     dvgDrawings.Rows(iRows).Cells(2).Value = fPrefix & dvgDrawings.Rows(iRows).Cells(2).Value & rSuffix
-                ElseIf rbn2.Checked Then
+                ElseIf rbn2.Checked AndAlso fPrefix <> "" Then
+                    ' An empty find text finds nothing.
                     dvgDrawings.Rows(iRows).Cells(2).Value = cName.Replace(fPrefix, rSuffix)
                 End If
                 If (cName <> dvgDrawings.Rows(iRows).Cells(2).Value) Then

@@ -23,7 +23,8 @@ Public Class frmHistory
             Try
                 Design = oADoc.PropertySets.Item("CDT History").Item("Design-" & iCount).Value
             Catch ex As Exception
-                ' The first missing entry ends the list.
+                ' The first missing entry ends the list; its row is taken out again.
+                lvwHistory.Items.Remove(objItem)
                 Exit For
             End Try
             strDesign = Design

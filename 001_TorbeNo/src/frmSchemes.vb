@@ -155,9 +155,10 @@ Public Class frmSchemes
     End Sub
 
     Private Sub btnDelete_Click(sender As Object, e As EventArgs) Handles btnDelete.Click
-        ' Delete is enabled only after a real row is shown, so CurrentRow is not the new row here.
+        ' Delete is enabled after a real row is shown, but the keyboard can move on to the new row,
+        ' which cannot be removed.
         Dim row As DataGridViewRow = dvgSchemes.CurrentRow
-        dvgSchemes.Rows.Remove(row)
+        If Not row.IsNewRow Then dvgSchemes.Rows.Remove(row)
         btnDelete.Enabled = False
         btnNew.Enabled = False
         btnCreateSchemes.Enabled = True

@@ -1,4 +1,7 @@
 Public Class frmSettings
+    ' The settings as they were on opening, put back when the dialog closes without OK.
+    Private oOldSettings As New Dictionary(Of String, Object)
+
     Public Sub New(revnr As Boolean, partnr As Boolean, oLic As Boolean)
 
         ' This call is required by the designer.
@@ -46,6 +49,10 @@ Public Class frmSettings
 
         chkSubFolderSource.Checked = My.Settings.SubfolderSource
 
+        For Each oValue As Configuration.SettingsPropertyValue In My.Settings.PropertyValues
+            oOldSettings(oValue.Name) = oValue.PropertyValue
+        Next
+
         ' Handlers are attached only after the saved values are loaded, so loading does not run
         ' SetButtons and OK stays disabled until the user changes something.
         SetHandlers()
@@ -81,7 +88,7 @@ Public Class frmSettings
 
     ''' <summary>
     ''' Copies every control into My.Settings on any change, including options disabled without a
-    ''' license, then enables OK.
+    ''' license, then enables OK. Closing without OK puts the old values back.
     ''' </summary>
     Public Sub SetButtons()
         'call and save settings
@@ -112,6 +119,13 @@ Public Class frmSettings
         'enable button
         btnOkSettings.Enabled = True
 
+    End Sub
+
+    Private Sub frmSettings_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        If DialogResult = DialogResult.OK Then Exit Sub
+        For Each oName As String In oOldSettings.Keys
+            My.Settings(oName) = oOldSettings(oName)
+        Next
     End Sub
 
     Private Sub btnCancelSettings_Click(sender As Object, e As EventArgs) Handles btnCancelSettings.Click

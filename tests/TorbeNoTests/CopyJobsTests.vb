@@ -172,6 +172,36 @@ Public Class CopyJobsTests
         Assert.Contains("Copied Design Nr.:  #2", File.ReadAllText(Path.Combine(out, "Frame-Logfile.txt")))
     End Sub
 
+    ' A top assembly copy that fails (a folder of its name in the target) is logged, and the other
+    ' copies are made and finished.
+    <Fact>
+    Public Sub FailedCopyOfTheTopAssemblyIsLoggedAndTheRestCopied()
+        Dim design As String = CopySample()
+        Dim out As String = NewTempDir()
+        Directory.CreateDirectory(Path.Combine(out, "Frame.iam"))
+        Start(SampleArgs(design), "NewDesignDir=" & out)
+        CopyAndFinish()
+
+        AssertCopied(out, "Bracket.iam", "Arm.ipt", "Plate.ipt", "Cover.ipt", "PlateDerived.ipt")
+        Dim log As String = File.ReadAllText(Path.Combine(out, "Frame-Logfile.txt"))
+        Assert.Contains("100-open new copied main assembly failed:  " & out, log)
+    End Sub
+
+    ' Keep folders with files outside the workspace (here deeper than every file): they go to the
+    ' target folder itself.
+    <Fact>
+    Public Sub KeepFoldersPutsFilesOutsideTheWorkspaceInTheTarget()
+        Dim design As String = CopySample()
+        Dim out As String = NewTempDir()
+        Dim args As String() = SampleArgs(design)
+        args(7) = Path.Combine(design, "Parts", "Workspace of another design")
+        Start(args, "NewDesignDir=" & out, "KeepFolders=True")
+        CopyAndFinish()
+
+        AssertCopied(out, "Frame.iam", "Bracket.iam", "Arm.ipt", "Plate.ipt", "Cover.ipt", "PlateDerived.ipt")
+        Assert.Contains(Path.Combine(out, "Plate.ipt"), Refs(Path.Combine(out, "Frame.iam")))
+    End Sub
+
     ' A target folder that does not exist is refused before anything is written.
     <Fact>
     Public Sub MissingTargetFolderIsRefused()

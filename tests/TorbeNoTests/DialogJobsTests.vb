@@ -8,7 +8,7 @@ Public Class DialogJobsTests
     Private Const SuffixX As Integer = 360
     Private Const FileNameX As Integer = 150, HeaderY As Integer = 308, FirstRowY As Integer = 330, CoverRowY As Integer = 396
     ' Points in the dialogs (their own coordinates).
-    Private Const DrawingsCancelX As Integer = 500, DrawingsCancelY As Integer = 372
+    Private Const DrawingsCancelX As Integer = 500, DrawingsCancelY As Integer = 372, DrawingsReplaceX As Integer = 239, DrawingsReplaceY As Integer = 340
     Private Const GeneralTabX As Integer = 55, MiscTabX As Integer = 160, TabY As Integer = 40
     Private Const SchemeDeleteX As Integer = 45, SchemeNewX As Integer = 97, SchemeCancelX As Integer = 820, SchemeButtonsY As Integer = 287
     Private Const SchemeNameX As Integer = 150, SchemeProjectX As Integer = 291, SchemeRow1Y As Integer = 82, SchemeRow2Y As Integer = 104
@@ -56,6 +56,11 @@ Public Class DialogJobsTests
         ' "...Parts\Plate.idw" while the workspace scan gives ".../Parts/Plate.idw" (see the README).
         Assert.True(WaitForWindow("^Drawings found: 2$", 10) IsNot Nothing, "the drawings found are not counted")
         Assert.False(Visible("^OK$"), "OK is shown without a licence")
+        ' A find/replace rename with only a replace text changes nothing.
+        ClickNamed("Find and Replace")
+        TypeAt(dialog, DrawingsReplaceX, DrawingsReplaceY, "X")
+        ClickAt(Xdo("search --onlyvisible --name ""^Rename$""").Split(ControlChars.Lf).Last(), 8, 8)
+        Assert.True(Visible("\[Drawings\]$"), "the rename ended the program")
         ClickAt(dialog, DrawingsCancelX, DrawingsCancelY)
         Assert.True(WaitForWindow("^Deep Drawing Search \(0\)$", 20) IsNot Nothing, "the button text does not show the count")
         Assert.True(Visible("^Copy Drawings \(2\)$"))
@@ -99,18 +104,30 @@ Public Class DialogJobsTests
         ClickAt(dialog, SchemeDeleteX, SchemeButtonsY)
         ClickNamed("Update")
         Assert.Equal({"Copy of Example;2030;-;P;0;A;0;####;True"}, File.ReadAllLines(schemes))
+        ' Delete on the empty new row, reached by keyboard after a scheme was shown, removes nothing.
+        ClickAt(dialog, SchemeNameX, SchemeRow1Y)
+        Xdo("key Down")
+        ClickAt(dialog, SchemeDeleteX, SchemeButtonsY)
+        ClickNamed("Update")
+        Assert.Equal({"Copy of Example;2030;-;P;0;A;0;####;True"}, File.ReadAllLines(schemes))
         ClickAt(dialog, SchemeCancelX, SchemeButtonsY)
         Assert.False(Visible("\[Schemes\]$"))
         Assert.True(Darkest(rename) < 0.2, "the main window did not load the schemes again")
     End Sub
 
-    ' Job 12: the options are stored on OK, those locked without a licence stay off, and FindAD shows
-    ' the deep search button; with "open copy" on and nothing listening on the pipe the program still closes.
+    ' Job 12: a change cancelled is not kept; the options are stored on OK, those locked without a
+    ' licence stay off, and FindAD shows the deep search button; with "open copy" on and nothing
+    ' listening on the pipe the program still closes.
     <Fact>
     Public Sub SettingsAreStoredOnOkAndFindADShowsTheDeepSearch()
         StartOnSample()
         Assert.False(Visible("^Deep Drawing Search$"))
         Dim size As Dictionary(Of String, Integer) = WindowGeometry()
+        ClickAt(Window, size("WIDTH") - 270, size("HEIGHT") - 39)
+        Assert.True(WaitForWindow("\[Settings\]$", 30) IsNot Nothing, "no settings dialog")
+        ClickNamed("Find Accompanying Drawings")
+        ClickAt(Xdo("search --onlyvisible --name ""^Cancel$""").Split(ControlChars.Lf).Last(), 8, 8)
+        Assert.True(WaitGone("\[Settings\]$"), "Cancel did not close the settings")
         ClickAt(Window, size("WIDTH") - 270, size("HEIGHT") - 39)
         Dim dialog As String = WaitForWindow("\[Settings\]$", 30)
         Assert.True(dialog IsNot Nothing, "no settings dialog")

@@ -165,17 +165,26 @@ Public Class RenameJobsTests
         Assert.Contains("   Keep folder hierarchy", File.ReadAllText(Path.Combine(out, "Frame-Logfile.txt")))
     End Sub
 
-    ' Job 5: a folder find/replace without a replace text is refused with a message.
+    ' Job 5: a folder find/replace without a replace text is refused with a message and leaves Undo
+    ' off; one without a find text changes nothing. The copy still goes to the target folder.
     <Fact>
     Public Sub FolderFindReplaceNeedsAReplaceText()
         Dim design As String = CopySample()
-        Start(SampleArgs(design), "NewDesignDir=" & NewTempDir())
+        Dim out As String = NewTempDir()
+        Start(SampleArgs(design), "NewDesignDir=" & out)
         ClickNamed("Keep Folders")
         ClickAt(Window, FoldersTabX, TabY)
         ClickNamed("Find/Replace")
         RenameWith(Window, "Sub")
 
         Assert.True(WaitForWindow("^CopyDesign$", 20) IsNot Nothing, "no message about the replace text")
+        ClickNamed("OK")
+        ClickAt(Window, UndoX, UndoY)
+        ClickAt(Window, PrefixX, PrefixY)
+        Xdo("key ctrl+a BackSpace")
+        RenameWith(Window, Nothing, "X")
+        CopyAndFinish()
+        AssertCopied(out, "Frame.iam", "Bracket.iam", "Arm.ipt", "Plate.ipt", "Cover.ipt", "PlateDerived.ipt")
     End Sub
 
     ' Job 6: an ignore-list row from the add-in is unchecked, and so are the files it references; the
@@ -296,9 +305,12 @@ Public Class RenameJobsTests
         Assert.Empty(Found(out, "*_CPY*"))
     End Sub
 
-    ' Job 14: a drawing saved in an older release is listed in NotMigratedDrawings.txt; No continues and removes the list.
-    <Fact>
-    Public Sub OldDrawingIsListedInNotMigratedDrawings()
+    ' Job 14: a drawing saved in an older release is listed in NotMigratedDrawings.txt; No continues
+    ' and removes the list, Yes ends the program and keeps it.
+    <Theory>
+    <InlineData("No")>
+    <InlineData("Yes")>
+    Public Sub OldDrawingIsListedInNotMigratedDrawings(answer As String)
         Dim design As String = CopySample()
         Dim drawing As String = Path.Combine(design, "Parts", "Plate.idw")
         File.WriteAllText(drawing, File.ReadAllText(drawing).Replace("SavedVersion=28.0", "SavedVersion=27.0"))
@@ -307,10 +319,15 @@ Public Class RenameJobsTests
         Dim list As String = Path.Combine(design, "NotMigratedDrawings.txt")
         Dim lines As String() = File.ReadAllLines(list)
         Assert.Equal(drawing, Path.GetFullPath(lines.Single().Replace("\"c, "/"c)))
-        ClickNamed("No")
-        WaitReady()
+        ClickNamed(answer)
+        If answer = "Yes" Then
+            Assert.True(Program.WaitForExit(30000), "the program did not end")
+            Assert.True(Program.ExitCode = 0, "exit code " & Program.ExitCode & "; the program printed:" & vbLf & ProgramOutput(Program))
+        Else
+            WaitReady()
+        End If
 
-        Assert.False(File.Exists(list))
+        Assert.Equal(answer = "Yes", File.Exists(list))
     End Sub
 
 End Class
