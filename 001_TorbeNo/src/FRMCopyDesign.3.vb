@@ -389,7 +389,8 @@ Partial Public Class FRMCopyDesign
             If bUpdateNewDesign = True Then
 
                 Me.PicBox2.Tag = (txtNewName.Text)
-                txtNewName.Text = txtNewName.Text.Replace(oldString, newString)
+                ' An empty find text finds nothing (String.Replace would throw).
+                If oldString <> "" Then txtNewName.Text = txtNewName.Text.Replace(oldString, newString)
             End If
         End If
 

@@ -139,6 +139,7 @@ Partial Public Class FRMCopyDesign
 
                 If Path.GetExtension(Me.DataGridView1.Rows(i).Cells(2).Value) = ".ipt" Then
                     oPartDoc = apprenticeServer.Open(Me.DataGridView1.Rows(i).Cells(3).Tag)
+                    Dim oCountBefore As Integer = oCount
 
                     For Each oDocDesriptor In oPartDoc.ReferencedDocumentDescriptors
 
@@ -163,7 +164,8 @@ Partial Public Class FRMCopyDesign
                         apprenticeServer.FileSaveAs.AddFileToSave(oPartDoc, oPartDoc.FullFileName) 'save the document 
                         apprenticeServer.FileSaveAs.ExecuteSave()
                     Catch ex As Exception
-
+                        ' A part that is not saved keeps its old references, so they are not counted.
+                        oCount = oCountBefore
                     End Try
                     oPartDoc.Close()
                 End If
