@@ -142,14 +142,14 @@ Public Class frmMigration
     ''' Those entries skip the version check and are not added to MigrateListDrawings, but
     ''' btnMigrate still processes them because it walks the list view.
     ''' </summary>
-    Public Sub FindDrawings(oDoc23 As Document)
+    Public Sub FindDrawings(oDoc As Document)
         Dim strDrawFilename As String = Nothing
         Dim oDrawDoc As DrawingDocument = Nothing
 
         Dim strDrawVersion As String = Nothing
         Dim strTargetVersion As String = IV.SoftwareVersion.DisplayVersion.ToString().Substring(0, 4)
 
-        If oDoc23 Is Nothing Then
+        If oDoc Is Nothing Then
             Dim numFiles As Integer = 0
             oNotMigratedList = Path.GetDirectoryName(oADoc.FullFileName) & "\" & "NotMigratedDrawings.txt"
             Dim reader As New StreamReader(oNotMigratedList)
@@ -192,7 +192,7 @@ Public Class frmMigration
         End If ' oDoc Is NOTHING 
 
 
-        strDrawFilename = FindDrawingFile(oDoc23.FullFileName) ' find associated drawing
+        strDrawFilename = FindDrawingFile(oDoc.FullFileName) ' find associated drawing
 
         ' With =, a Nothing string compares equal to "", so an empty result also skips this block.
         If Not strDrawFilename = Nothing Then
