@@ -94,7 +94,7 @@ Public Class frmMigration
         FindDrawingFile = strDrawingName
     End Function
     'Find the Drawing file not yet migrated(assumption is that the drawing and the Model are in the same folder)
-    Public Sub FindDrawings(Optional ByVal oDoc23 As Document = Nothing)
+    Public Sub FindDrawings(Optional ByVal oDoc As Document = Nothing)
         Dim strDrawName As String = Nothing
         Dim oDrawingDocument As DrawingDocument = Nothing
         Dim strVersion As String = Nothing
@@ -106,7 +106,7 @@ Public Class frmMigration
         ' Without a document, the rows come from NotMigratedDrawings.txt in the assembly's folder,
         ' one full path per line. These rows are not added to MigrateListDrawings, so the status
         ' shows the line count instead.
-        If oDoc23 Is Nothing Then
+        If oDoc Is Nothing Then
             Dim i As Integer = Nothing
             ' This is also the path btnMigrate_Click deletes after a run; while it is still
             ' Nothing, File.Exists returns False.
@@ -145,7 +145,7 @@ Public Class frmMigration
             Exit Sub
         End If
         'Checking Drawing file exists
-        strDrawName = FindDrawingFile(oDoc23.FullFileName)
+        strDrawName = FindDrawingFile(oDoc.FullFileName)
         ' In VB, comparing a String with Nothing treats Nothing as an empty string, so this
         ' rejects both Nothing and "".
         If strDrawName <> Nothing Then
