@@ -121,18 +121,18 @@ Public Class frmMigration
                     ' Each drawing is opened invisibly only to read its saved version, then closed
                     ' without saving. A drawing that does not open is left out of the list.
                     oDrawingDocument = IV.Documents.Open(strDrawName, False)
-                    Dim item2 As ListViewItem = ListView1.Items.Add(oDrawingDocument.FullFileName)
+                    Dim item As ListViewItem = ListView1.Items.Add(oDrawingDocument.FullFileName)
                     ' The extension test is case-sensitive: only ".idw" gets image 5, and anything
                     ' else gets image 4, the DWG icon.
                     If System.IO.Path.GetExtension(oDrawingDocument.FullFileName) = ".idw" Then
-                        item2.ImageIndex = 5
+                        item.ImageIndex = 5
                     Else
-                        item2.ImageIndex = 4
+                        item.ImageIndex = 4
                     End If
-                    item2.SubItems.Add(oDrawingDocument.SoftwareVersionSaved.DisplayVersion)
+                    item.SubItems.Add(oDrawingDocument.SoftwareVersionSaved.DisplayVersion)
                     If IsFileReadOnly(oDrawingDocument.FullFileName) Then
-                        item2.ForeColor = System.Drawing.Color.Red
-                        item2.SubItems(1).ForeColor = System.Drawing.Color.Red
+                        item.ForeColor = System.Drawing.Color.Red
+                        item.SubItems(1).ForeColor = System.Drawing.Color.Red
                         bReadOnlyDrawings = True
                     End If
                     oDrawingDocument.Close(False)
@@ -159,17 +159,17 @@ Public Class frmMigration
                         ' MigrateListDrawings is both the duplicate guard and the file count, so a
                         ' drawing found through several models appears once.
                         If Not MigrateListDrawings.Contains((oDrawingDocument.FullFileName)) Then
-                            Dim item2 As ListViewItem = ListView1.Items.Add(oDrawingDocument.FullFileName)
+                            Dim item As ListViewItem = ListView1.Items.Add(oDrawingDocument.FullFileName)
                             If System.IO.Path.GetExtension(oDrawingDocument.FullFileName) = ".idw" Then
-                                item2.ImageIndex = 5
+                                item.ImageIndex = 5
                             Else
-                                item2.ImageIndex = 4
+                                item.ImageIndex = 4
                             End If
-                            item2.SubItems.Add(oDrawingDocument.SoftwareVersionSaved.DisplayVersion)
+                            item.SubItems.Add(oDrawingDocument.SoftwareVersionSaved.DisplayVersion)
                             MigrateListDrawings.Add(oDrawingDocument.FullFileName)
                             If IsFileReadOnly(oDrawingDocument.FullFileName) Then
-                                item2.ForeColor = System.Drawing.Color.Red
-                                item2.SubItems(1).ForeColor = System.Drawing.Color.Red
+                                item.ForeColor = System.Drawing.Color.Red
+                                item.SubItems(1).ForeColor = System.Drawing.Color.Red
                                 bReadOnlyDrawings = True
                             End If
                         End If
@@ -195,13 +195,13 @@ Public Class frmMigration
                 oPartPresentationDocument = IV.Documents.Open(refDocDesc.FullFileName, False)
                 If oPartPresentationDocument.NeedsMigrating Then
                     If Not MigrateListDrawings.Contains((oPartPresentationDocument.FullFileName)) Then
-                        Dim item2 As ListViewItem = ListView1.Items.Add(oPartPresentationDocument.FullFileName)
-                        item2.ImageIndex = 6
-                        item2.SubItems.Add(oPartPresentationDocument.SoftwareVersionSaved.DisplayVersion)
+                        Dim item As ListViewItem = ListView1.Items.Add(oPartPresentationDocument.FullFileName)
+                        item.ImageIndex = 6
+                        item.SubItems.Add(oPartPresentationDocument.SoftwareVersionSaved.DisplayVersion)
                         MigrateListDrawings.Add(oPartPresentationDocument.FullFileName)
                         If IsFileReadOnly(oPartPresentationDocument.FullFileName) Then
-                            item2.ForeColor = System.Drawing.Color.Red
-                            item2.SubItems(1).ForeColor = System.Drawing.Color.Red
+                            item.ForeColor = System.Drawing.Color.Red
+                            item.SubItems(1).ForeColor = System.Drawing.Color.Red
                             bReadOnlyDrawings = True
                         End If
                     End If
@@ -238,11 +238,11 @@ Public Class frmMigration
 
         'Attach the ASSEMBLY file name
         If oADoc.NeedsMigrating Then
-            Dim item2 As ListViewItem = ListView1.Items.Add(oADoc.FullFileName)
+            Dim item As ListViewItem = ListView1.Items.Add(oADoc.FullFileName)
             If oADoc.DocumentSubType.DocumentSubTypeID = "{28EC8354-9024-440F-A8A2-0E0E55D635B0}" Then
             Else
             End If
-            item2.SubItems.Add(oADoc.SoftwareVersionSaved.DisplayVersion)
+            item.SubItems.Add(oADoc.SoftwareVersionSaved.DisplayVersion)
             MigrateListDrawings.Add(oADoc.FullFileName)
         End If
         Dim oDocs As DocumentsEnumerator = oADoc.AllReferencedDocuments
@@ -257,29 +257,29 @@ Public Class frmMigration
             End If
             If oDoc.NeedsMigrating Then
                 If Not MigrateListDrawings.Contains((oDoc.FullFileName)) Then
-                    Dim item2 As ListViewItem = ListView1.Items.Add(oDoc.FullFileName)
+                    Dim item As ListViewItem = ListView1.Items.Add(oDoc.FullFileName)
                     If oDoc.DocumentType = DocumentTypeEnum.kPartDocumentObject Then
                         ' This subtype ID selects image 2 (InventorSheetMetal16.ico); other parts
                         ' get image 1.
                         If oDoc.DocumentSubType.DocumentSubTypeID = "{9C464203-9BAE-11D3-8BAD-0060B0CE6BB4}" Then
-                            item2.ImageIndex = 2
+                            item.ImageIndex = 2
                         Else
-                            item2.ImageIndex = 1
+                            item.ImageIndex = 1
                         End If
                     Else
                         ' This subtype ID selects image 3 (InventorWeldment16.ico); other
                         ' assemblies get image 0.
                         If oDoc.DocumentSubType.DocumentSubTypeID = "{28EC8354-9024-440F-A8A2-0E0E55D635B0}" Then
-                            item2.ImageIndex = 3
+                            item.ImageIndex = 3
                         Else
-                            item2.ImageIndex = 0
+                            item.ImageIndex = 0
                         End If
                     End If
-                    item2.SubItems.Add(oDoc.SoftwareVersionSaved.DisplayVersion)
+                    item.SubItems.Add(oDoc.SoftwareVersionSaved.DisplayVersion)
                     MigrateListDrawings.Add(oDoc.FullFileName)
                     If IsFileReadOnly(oDoc.FullFileName) Then
-                        item2.ForeColor = System.Drawing.Color.Red
-                        item2.SubItems(1).ForeColor = System.Drawing.Color.Red
+                        item.ForeColor = System.Drawing.Color.Red
+                        item.SubItems(1).ForeColor = System.Drawing.Color.Red
                         bReadOnlyDocs = True
                     End If
                 End If
@@ -310,23 +310,23 @@ Public Class frmMigration
         bSilentOperation = IV.SilentOperation
         Dim oTempDoc As Document = Nothing
         IV.SilentOperation = True
-        For Each item2 As ListViewItem In ListView1.Items()
+        For Each item As ListViewItem In ListView1.Items()
             TSProgressBar1.PerformStep()
             ' Ticked rows are skipped only while chkIgnore is checked; otherwise every row is
             ' opened and saved. Skipped rows still advance the progress bar.
-            If item2.Checked And chkIgnore.Checked Then
-                ignoreList.Add(item2.Text)
+            If item.Checked And chkIgnore.Checked Then
+                ignoreList.Add(item.Text)
                 Continue For
             End If
             Try
                 ' Reset before Open so that, if Open throws, the Catch does not count or close the
                 ' document left over from the previous row.
                 oTempDoc = Nothing
-                oTempDoc = IV.Documents.Open(item2.Text, False)
+                oTempDoc = IV.Documents.Open(item.Text, False)
                 oTempDoc.Save()
                 ' The top assembly stays open because it is the active edit document the dialog
                 ' was started from.
-                If item2.Text <> oADoc.FullFileName Then
+                If item.Text <> oADoc.FullFileName Then
                     oTempDoc.Close(False)
                 End If
             Catch ex As Exception
@@ -346,18 +346,18 @@ Public Class frmMigration
                         End If
                     End If
                     ' The top assembly stays open here too, as on success.
-                    If item2.Text <> oADoc.FullFileName Then
+                    If item.Text <> oADoc.FullFileName Then
                         oTempDoc.Close(False)
                     End If
                 End If
                 ' The row stays red with its old version; only saved rows turn gray below.
-                item2.ForeColor = System.Drawing.Color.Red
-                item2.SubItems(1).ForeColor = System.Drawing.Color.Red
+                item.ForeColor = System.Drawing.Color.Red
+                item.SubItems(1).ForeColor = System.Drawing.Color.Red
                 Continue For
             End Try
-            item2.ForeColor = System.Drawing.Color.Gray
-            item2.SubItems(1).Text = strVersion
-            item2.SubItems(1).ForeColor = System.Drawing.Color.Gray
+            item.ForeColor = System.Drawing.Color.Gray
+            item.SubItems(1).Text = strVersion
+            item.SubItems(1).ForeColor = System.Drawing.Color.Gray
         Next
         If ignoreList.Count > 0 Then
             ' _ignoreList is the backing field of the ignoreList property, which the local list of
