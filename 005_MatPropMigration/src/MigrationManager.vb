@@ -74,18 +74,18 @@ Public Class MigrationManager
                 "   Press YES to migrate" & vbCrLf & "   Press NO to continue", "Migrating Files", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
             Select Case MessageBoxChoice
                 Case DialogResult.Yes
-                    Dim frmDrawing As New frmMigration With {
+                    Dim frmFiles As New frmMigration With {
                         .IV = IV,
                         .oDrawingMig = False,
                         .CommonFilesPath = CommonFilesPath
                     }
-                    frmDrawing.StartMigrationForm()
+                    frmFiles.StartMigrationForm()
 
-                    Dim oDrawingResult As DialogResult = frmDrawing.ShowDialog()
-                    If oDrawingResult = DialogResult.OK Then
-                        _ignoreList = frmDrawing.ignoreList
-                        Return frmDrawing.migrateStatus
-                    ElseIf oDrawingResult = DialogResult.Cancel Then
+                    Dim oFilesResult As DialogResult = frmFiles.ShowDialog()
+                    If oFilesResult = DialogResult.OK Then
+                        _ignoreList = frmFiles.ignoreList
+                        Return frmFiles.migrateStatus
+                    ElseIf oFilesResult = DialogResult.Cancel Then
                         Return 3
                     End If
                 Case DialogResult.No
