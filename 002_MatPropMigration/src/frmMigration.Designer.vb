@@ -25,7 +25,7 @@ Partial Class frmMigration
     Me.components = New System.ComponentModel.Container()
     Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmMigration))
     Me.btnFindDrawings = New System.Windows.Forms.Button()
-    Me.ListView1 = New System.Windows.Forms.ListView()
+    Me.lvwFiles = New System.Windows.Forms.ListView()
     Me.ColumnHeader1 = CType(New System.Windows.Forms.ColumnHeader(),System.Windows.Forms.ColumnHeader)
     Me.ColumnHeader2 = CType(New System.Windows.Forms.ColumnHeader(),System.Windows.Forms.ColumnHeader)
     Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
@@ -54,25 +54,25 @@ Partial Class frmMigration
     Me.btnFindDrawings.Text = "Search for idw, dwg and ipn"
     Me.btnFindDrawings.UseVisualStyleBackColor = true
     '
-    'ListView1
+    'lvwFiles
     '
-    Me.ListView1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top OR System.Windows.Forms.AnchorStyles.Bottom) _
+    Me.lvwFiles.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top OR System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right),System.Windows.Forms.AnchorStyles)
-    Me.ListView1.CheckBoxes = true
-    Me.ListView1.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader1, Me.ColumnHeader2})
-    Me.ListView1.GridLines = true
-    Me.ListView1.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.Nonclickable
-    Me.ListView1.HideSelection = false
-    Me.ListView1.Location = New System.Drawing.Point(16, 15)
-    Me.ListView1.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
-    Me.ListView1.MultiSelect = false
-    Me.ListView1.Name = "ListView1"
-    Me.ListView1.Size = New System.Drawing.Size(681, 267)
-    Me.ListView1.SmallImageList = Me.ImageList1
-    Me.ListView1.TabIndex = 2
-    Me.ListView1.UseCompatibleStateImageBehavior = false
-    Me.ListView1.View = System.Windows.Forms.View.Details
+    Me.lvwFiles.CheckBoxes = true
+    Me.lvwFiles.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeader1, Me.ColumnHeader2})
+    Me.lvwFiles.GridLines = true
+    Me.lvwFiles.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.Nonclickable
+    Me.lvwFiles.HideSelection = false
+    Me.lvwFiles.Location = New System.Drawing.Point(16, 15)
+    Me.lvwFiles.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
+    Me.lvwFiles.MultiSelect = false
+    Me.lvwFiles.Name = "lvwFiles"
+    Me.lvwFiles.Size = New System.Drawing.Size(681, 267)
+    Me.lvwFiles.SmallImageList = Me.ImageList1
+    Me.lvwFiles.TabIndex = 2
+    Me.lvwFiles.UseCompatibleStateImageBehavior = false
+    Me.lvwFiles.View = System.Windows.Forms.View.Details
     '
     'ColumnHeader1
     '
@@ -205,7 +205,7 @@ Partial Class frmMigration
     Me.Controls.Add(Me.btnCancel)
     Me.Controls.Add(Me.StatusStrip1)
     Me.Controls.Add(Me.btnMigrate)
-    Me.Controls.Add(Me.ListView1)
+    Me.Controls.Add(Me.lvwFiles)
     Me.Controls.Add(Me.btnFindDrawings)
     Me.Margin = New System.Windows.Forms.Padding(4, 4, 4, 4)
     Me.MaximizeBox = false
@@ -224,7 +224,7 @@ Partial Class frmMigration
 End Sub
 
     Friend WithEvents btnFindDrawings As Button
-    Friend WithEvents ListView1 As ListView
+    Friend WithEvents lvwFiles As ListView
     Friend WithEvents ColumnHeader1 As ColumnHeader
     Friend WithEvents ColumnHeader2 As ColumnHeader
     Friend WithEvents ImageList1 As ImageList

@@ -163,7 +163,7 @@ Public Class frmMigration
                     ' A drawing that does not open is left out of the list.
                     oDrawDoc = IV.Documents.Open(strDrawFilename, False)
                     ' add to list of drawings
-                    Dim oLVI As ListViewItem = ListView1.Items.Add(oDrawDoc.FullFileName)
+                    Dim oLVI As ListViewItem = lvwFiles.Items.Add(oDrawDoc.FullFileName)
                     ' The comparison is case-sensitive, so any other extension, including ".IDW",
                     ' gets index 4.
                     If Path.GetExtension(oDrawDoc.FullFileName) = ".idw" Then
@@ -212,7 +212,7 @@ Public Class frmMigration
                             'the file is alredy on the list
                         Else
                             ' add to list of drawings
-                            Dim oLVI As ListViewItem = ListView1.Items.Add(oDrawDoc.FullFileName)
+                            Dim oLVI As ListViewItem = lvwFiles.Items.Add(oDrawDoc.FullFileName)
                             If Path.GetExtension(oDrawDoc.FullFileName) = ".idw" Then
                                 oLVI.ImageIndex = 5
                             Else
@@ -267,7 +267,7 @@ Public Class frmMigration
                         'the file is alredy listed 
                     Else
                         ' add to list of drawings
-                        Dim oLVI As ListViewItem = ListView1.Items.Add(oPresentationDoc.FullFileName)
+                        Dim oLVI As ListViewItem = lvwFiles.Items.Add(oPresentationDoc.FullFileName)
                         oLVI.ImageIndex = 6
                         oLVI.SubItems.Add(oPresentationDoc.SoftwareVersionSaved.DisplayVersion)
                         ' add to array of files to be migrated
@@ -331,7 +331,7 @@ Public Class frmMigration
         MigrateListDrawings.Clear() 'Flush list
         If oADoc.NeedsMigrating Then
 
-            Dim oLVI As ListViewItem = ListView1.Items.Add(oADoc.FullFileName)
+            Dim oLVI As ListViewItem = lvwFiles.Items.Add(oADoc.FullFileName)
             If oADoc.DocumentSubType.DocumentSubTypeID = "{28EC8354-9024-440F-A8A2-0E0E55D635B0}" Then ' weldment
             End If
 
@@ -356,7 +356,7 @@ Public Class frmMigration
 
                     If oDoc.NeedsMigrating Then ' only check files that need to be migrated
                         If Not (MigrateListDrawings.Contains(oDoc.FullFileName)) Then
-                            Dim oLVI As ListViewItem = ListView1.Items.Add(oDoc.FullFileName)
+                            Dim oLVI As ListViewItem = lvwFiles.Items.Add(oDoc.FullFileName)
 
                             If oDoc.DocumentType = DocumentTypeEnum.kPartDocumentObject Then
                                 If oDoc.DocumentSubType.DocumentSubTypeID = "{9C464203-9BAE-11D3-8BAD-0060B0CE6BB4}" Then
@@ -392,7 +392,7 @@ Public Class frmMigration
         Next
 
         ' Sizes the version column to fit its header.
-        ListView1.AutoResizeColumn(1, ColumnHeaderAutoResizeStyle.HeaderSize)
+        lvwFiles.AutoResizeColumn(1, ColumnHeaderAutoResizeStyle.HeaderSize)
         TSFileStatusExport.Text = CStr(MigrateListDrawings.Count) & " Files"
     End Sub
 
@@ -422,7 +422,7 @@ Public Class frmMigration
         Dim iamErrorFiles As Integer = 0
         Dim ipjErrorFiles As Integer = 0
         Dim oDoc As Document = Nothing
-        For Each oListItem As ListViewItem In Me.ListView1.Items
+        For Each oListItem As ListViewItem In Me.lvwFiles.Items
             ' The bar steps for every row, skipped rows included, so it ends at the row count.
             TSProgressBar1.PerformStep()
             ' Checked rows are skipped only while chkIgnore is ticked. Otherwise they are migrated

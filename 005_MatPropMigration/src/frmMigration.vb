@@ -121,7 +121,7 @@ Public Class frmMigration
                     ' Each drawing is opened invisibly only to read its saved version, then closed
                     ' without saving. A drawing that does not open is left out of the list.
                     oDrawingDocument = IV.Documents.Open(strDrawName, False)
-                    Dim item As ListViewItem = ListView1.Items.Add(oDrawingDocument.FullFileName)
+                    Dim item As ListViewItem = lvwFiles.Items.Add(oDrawingDocument.FullFileName)
                     ' The extension test is case-sensitive: only ".idw" gets image 5, and anything
                     ' else gets image 4, the DWG icon.
                     If System.IO.Path.GetExtension(oDrawingDocument.FullFileName) = ".idw" Then
@@ -159,7 +159,7 @@ Public Class frmMigration
                         ' MigrateListDrawings is both the duplicate guard and the file count, so a
                         ' drawing found through several models appears once.
                         If Not MigrateListDrawings.Contains((oDrawingDocument.FullFileName)) Then
-                            Dim item As ListViewItem = ListView1.Items.Add(oDrawingDocument.FullFileName)
+                            Dim item As ListViewItem = lvwFiles.Items.Add(oDrawingDocument.FullFileName)
                             If System.IO.Path.GetExtension(oDrawingDocument.FullFileName) = ".idw" Then
                                 item.ImageIndex = 5
                             Else
@@ -195,7 +195,7 @@ Public Class frmMigration
                 oPartPresentationDocument = IV.Documents.Open(refDocDesc.FullFileName, False)
                 If oPartPresentationDocument.NeedsMigrating Then
                     If Not MigrateListDrawings.Contains((oPartPresentationDocument.FullFileName)) Then
-                        Dim item As ListViewItem = ListView1.Items.Add(oPartPresentationDocument.FullFileName)
+                        Dim item As ListViewItem = lvwFiles.Items.Add(oPartPresentationDocument.FullFileName)
                         item.ImageIndex = 6
                         item.SubItems.Add(oPartPresentationDocument.SoftwareVersionSaved.DisplayVersion)
                         MigrateListDrawings.Add(oPartPresentationDocument.FullFileName)
@@ -238,7 +238,7 @@ Public Class frmMigration
 
         'Attach the ASSEMBLY file name
         If oADoc.NeedsMigrating Then
-            Dim item As ListViewItem = ListView1.Items.Add(oADoc.FullFileName)
+            Dim item As ListViewItem = lvwFiles.Items.Add(oADoc.FullFileName)
             If oADoc.DocumentSubType.DocumentSubTypeID = "{28EC8354-9024-440F-A8A2-0E0E55D635B0}" Then
             Else
             End If
@@ -257,7 +257,7 @@ Public Class frmMigration
             End If
             If oDoc.NeedsMigrating Then
                 If Not MigrateListDrawings.Contains((oDoc.FullFileName)) Then
-                    Dim item As ListViewItem = ListView1.Items.Add(oDoc.FullFileName)
+                    Dim item As ListViewItem = lvwFiles.Items.Add(oDoc.FullFileName)
                     If oDoc.DocumentType = DocumentTypeEnum.kPartDocumentObject Then
                         ' This subtype ID selects image 2 (InventorSheetMetal16.ico); other parts
                         ' get image 1.
@@ -286,7 +286,7 @@ Public Class frmMigration
             End If
         Next
 
-        ListView1.AutoResizeColumn(1, ColumnHeaderAutoResizeStyle.HeaderSize)
+        lvwFiles.AutoResizeColumn(1, ColumnHeaderAutoResizeStyle.HeaderSize)
         TSFileStatusExport.Text = MigrateListDrawings.Count & " Files"
     End Sub
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
@@ -310,7 +310,7 @@ Public Class frmMigration
         bSilentOperation = IV.SilentOperation
         Dim oTempDoc As Document = Nothing
         IV.SilentOperation = True
-        For Each item As ListViewItem In ListView1.Items()
+        For Each item As ListViewItem In lvwFiles.Items()
             TSProgressBar1.PerformStep()
             ' Ticked rows are skipped only while chkIgnore is checked; otherwise every row is
             ' opened and saved. Skipped rows still advance the progress bar.

@@ -5,7 +5,7 @@
 Public Class MigrationRulesTests
 
     Private Shared Function Rows(form As Object) As List(Of ListViewItem)
-        Return CType(Member(form, "ListView1"), ListView).Items.Cast(Of ListViewItem)().ToList()
+        Return CType(Member(form, "lvwFiles"), ListView).Items.Cast(Of ListViewItem)().ToList()
     End Function
 
     Private Shared Sub SearchDrawings(form As Object)
