@@ -147,7 +147,7 @@ Public Class frmMigration
         Dim oDrawDoc As DrawingDocument = Nothing
 
         Dim strDrawVersion As String = Nothing
-        Dim strTargetVersion As String = IV.SoftwareVersion.DisplayVersion.ToString().Substring(0, 4)
+        Dim strTargetVersion As String = IV.SoftwareVersion.DisplayVersion.Substring(0, 4)
 
         If oDoc Is Nothing Then
             Dim numFiles As Integer = 0
@@ -200,7 +200,7 @@ Public Class frmMigration
             Try
                 ' This runs outside the inner Try. A failure here goes back to the caller, and the
                 ' drawing's presentations are not searched.
-                strDrawVersion = oDrawDoc.SoftwareVersionSaved.DisplayVersion.ToString().Substring(0, 4)
+                strDrawVersion = oDrawDoc.SoftwareVersionSaved.DisplayVersion.Substring(0, 4)
 
                 Try
                     ' add drawing to the list of referenced files
