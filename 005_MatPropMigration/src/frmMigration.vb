@@ -101,7 +101,7 @@ Public Class frmMigration
         ' Releases are compared as the first four characters of DisplayVersion read as an integer.
         ' For example, a drawing saved at 2021 against an active 2023 gives 2021 < 2023, so it is
         ' listed.
-        Dim strActiveVersion = IV.SoftwareVersion.DisplayVersion.ToString().Substring(0, 4)
+        Dim strActiveVersion = IV.SoftwareVersion.DisplayVersion.Substring(0, 4)
 
         ' Without a document, the rows come from NotMigratedDrawings.txt in the assembly's folder,
         ' one full path per line. These rows are not added to MigrateListDrawings, so the status
@@ -153,7 +153,7 @@ Public Class frmMigration
             Try
                 ' An exception here is not caught locally; the Finally closes the drawing and it
                 ' reaches the caller's Try, which then moves on to the next model.
-                strVersion = oDrawingDocument.SoftwareVersionSaved.DisplayVersion.ToString().Substring(0, 4)
+                strVersion = oDrawingDocument.SoftwareVersionSaved.DisplayVersion.Substring(0, 4)
                 Try
                     If CInt(strVersion) < CInt(strActiveVersion) Then
                         ' MigrateListDrawings is both the duplicate guard and the file count, so a
