@@ -55,8 +55,7 @@ Public Class frmMigration
             picWarning.Image = LoadBitmapNoLock(Path.Combine(CommonFilesPath, "Warning24.ico"))
         End If
         lblProgressExport.Text = "Ready!"
-        Dim strIconPath As String = Path.Combine(CommonFilesPath, "LogoCDT.ico")
-        Me.Icon = GetIconAsIcon(strIconPath)
+        Me.Icon = GetIconAsIcon(Path.Combine(CommonFilesPath, "LogoCDT.ico"))
 
 
     End Sub
@@ -318,9 +317,7 @@ Public Class frmMigration
     End Function
 
     Public Function IsFileReadOnly(ByVal FileName As String) As Boolean
-        Dim fi As New System.IO.FileInfo(FileName)
-
-        Return fi.IsReadOnly
+        Return New System.IO.FileInfo(FileName).IsReadOnly
     End Function
     
     ''' <summary>
