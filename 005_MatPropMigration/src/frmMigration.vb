@@ -31,8 +31,7 @@ Public Class frmMigration
         ' on hover.
         If bReadOnlyDocs Or bReadOnlyDrawings Then picWarning.Image = LoadBitmapNoLock(IO.Path.Combine(CommonFilesPath, "Warning24.ico"))
         lblProgressExport.Text = "Ready!"
-        Dim p_IconPath As String = IO.Path.Combine(CommonFilesPath, "LogoTORTEZA.ico")
-        Me.Icon = GetIconAsIcon(p_IconPath)
+        Me.Icon = GetIconAsIcon(IO.Path.Combine(CommonFilesPath, "LogoTORTEZA.ico"))
     End Sub
     Private Sub btnFindDrawings_Click(sender As Object, e As EventArgs) Handles btnFindDrawings.Click
         lblProgressExport.Refresh()
@@ -230,8 +229,7 @@ Public Class frmMigration
         Return inFileLoc
     End Function
     Public Function IsFileReadOnly(ByVal FileName As String) As Boolean
-        Dim fileInfo As IO.FileInfo = New System.IO.FileInfo(FileName)
-        Return fileInfo.IsReadOnly
+        Return New System.IO.FileInfo(FileName).IsReadOnly
     End Function
     Public Sub LoadDesignFiles(ByVal oADoc As AssemblyDocument)
         MigrateListDrawings.Clear()
