@@ -55,8 +55,7 @@ Public Class frmMigration
             picWarning.Image = LoadBitmapNoLock(Path.Combine(CommonFilesPath, "Warning24.ico"))
         End If
         lblProgressExport.Text = "Ready!"
-        Dim strIconPath As String = Path.Combine(CommonFilesPath, "LogoCDT.ico")
-        Me.Icon = GetIconAsIcon(strIconPath)
+        Me.Icon = GetIconAsIcon(Path.Combine(CommonFilesPath, "LogoCDT.ico"))
 
 
     End Sub
@@ -142,14 +141,14 @@ Public Class frmMigration
     ''' Those entries skip the version check and are not added to MigrateListDrawings, but
     ''' btnMigrate still processes them because it walks the list view.
     ''' </summary>
-    Public Sub FindDrawings(oDoc23 As Document)
+    Public Sub FindDrawings(oDoc As Document)
         Dim strDrawFilename As String = Nothing
         Dim oDrawDoc As DrawingDocument = Nothing
 
         Dim strDrawVersion As String = Nothing
-        Dim strTargetVersion As String = IV.SoftwareVersion.DisplayVersion.ToString().Substring(0, 4)
+        Dim strTargetVersion As String = IV.SoftwareVersion.DisplayVersion.Substring(0, 4)
 
-        If oDoc23 Is Nothing Then
+        If oDoc Is Nothing Then
             Dim numFiles As Integer = 0
             oNotMigratedList = Path.GetDirectoryName(oADoc.FullFileName) & "\" & "NotMigratedDrawings.txt"
             Dim reader As New StreamReader(oNotMigratedList)
@@ -163,7 +162,7 @@ Public Class frmMigration
                     ' A drawing that does not open is left out of the list.
                     oDrawDoc = IV.Documents.Open(strDrawFilename, False)
                     ' add to list of drawings
-                    Dim oLVI As ListViewItem = ListView1.Items.Add(oDrawDoc.FullFileName)
+                    Dim oLVI As ListViewItem = lvwFiles.Items.Add(oDrawDoc.FullFileName)
                     ' The comparison is case-sensitive, so any other extension, including ".IDW",
                     ' gets index 4.
                     If Path.GetExtension(oDrawDoc.FullFileName) = ".idw" Then
@@ -192,7 +191,7 @@ Public Class frmMigration
         End If ' oDoc Is NOTHING 
 
 
-        strDrawFilename = FindDrawingFile(oDoc23.FullFileName) ' find associated drawing
+        strDrawFilename = FindDrawingFile(oDoc.FullFileName) ' find associated drawing
 
         ' With =, a Nothing string compares equal to "", so an empty result also skips this block.
         If Not strDrawFilename = Nothing Then
@@ -200,7 +199,7 @@ Public Class frmMigration
             Try
                 ' This runs outside the inner Try. A failure here goes back to the caller, and the
                 ' drawing's presentations are not searched.
-                strDrawVersion = oDrawDoc.SoftwareVersionSaved.DisplayVersion.ToString().Substring(0, 4)
+                strDrawVersion = oDrawDoc.SoftwareVersionSaved.DisplayVersion.Substring(0, 4)
 
                 Try
                     ' add drawing to the list of referenced files
@@ -212,7 +211,7 @@ Public Class frmMigration
                             'the file is alredy on the list
                         Else
                             ' add to list of drawings
-                            Dim oLVI As ListViewItem = ListView1.Items.Add(oDrawDoc.FullFileName)
+                            Dim oLVI As ListViewItem = lvwFiles.Items.Add(oDrawDoc.FullFileName)
                             If Path.GetExtension(oDrawDoc.FullFileName) = ".idw" Then
                                 oLVI.ImageIndex = 5
                             Else
@@ -267,7 +266,7 @@ Public Class frmMigration
                         'the file is alredy listed 
                     Else
                         ' add to list of drawings
-                        Dim oLVI As ListViewItem = ListView1.Items.Add(oPresentationDoc.FullFileName)
+                        Dim oLVI As ListViewItem = lvwFiles.Items.Add(oPresentationDoc.FullFileName)
                         oLVI.ImageIndex = 6
                         oLVI.SubItems.Add(oPresentationDoc.SoftwareVersionSaved.DisplayVersion)
                         ' add to array of files to be migrated
@@ -318,9 +317,7 @@ Public Class frmMigration
     End Function
 
     Public Function IsFileReadOnly(ByVal FileName As String) As Boolean
-        Dim fi As New System.IO.FileInfo(FileName)
-
-        Return fi.IsReadOnly
+        Return New System.IO.FileInfo(FileName).IsReadOnly
     End Function
     
     ''' <summary>
@@ -331,7 +328,7 @@ Public Class frmMigration
         MigrateListDrawings.Clear() 'Flush list
         If oADoc.NeedsMigrating Then
 
-            Dim oLVI As ListViewItem = ListView1.Items.Add(oADoc.FullFileName)
+            Dim oLVI As ListViewItem = lvwFiles.Items.Add(oADoc.FullFileName)
             If oADoc.DocumentSubType.DocumentSubTypeID = "{28EC8354-9024-440F-A8A2-0E0E55D635B0}" Then ' weldment
             End If
 
@@ -356,7 +353,7 @@ Public Class frmMigration
 
                     If oDoc.NeedsMigrating Then ' only check files that need to be migrated
                         If Not (MigrateListDrawings.Contains(oDoc.FullFileName)) Then
-                            Dim oLVI As ListViewItem = ListView1.Items.Add(oDoc.FullFileName)
+                            Dim oLVI As ListViewItem = lvwFiles.Items.Add(oDoc.FullFileName)
 
                             If oDoc.DocumentType = DocumentTypeEnum.kPartDocumentObject Then
                                 If oDoc.DocumentSubType.DocumentSubTypeID = "{9C464203-9BAE-11D3-8BAD-0060B0CE6BB4}" Then
@@ -392,7 +389,7 @@ Public Class frmMigration
         Next
 
         ' Sizes the version column to fit its header.
-        ListView1.AutoResizeColumn(1, ColumnHeaderAutoResizeStyle.HeaderSize)
+        lvwFiles.AutoResizeColumn(1, ColumnHeaderAutoResizeStyle.HeaderSize)
         TSFileStatusExport.Text = CStr(MigrateListDrawings.Count) & " Files"
     End Sub
 
@@ -422,7 +419,7 @@ Public Class frmMigration
         Dim iamErrorFiles As Integer = 0
         Dim ipjErrorFiles As Integer = 0
         Dim oDoc As Document = Nothing
-        For Each oListItem As ListViewItem In Me.ListView1.Items
+        For Each oListItem As ListViewItem In Me.lvwFiles.Items
             ' The bar steps for every row, skipped rows included, so it ends at the row count.
             TSProgressBar1.PerformStep()
             ' Checked rows are skipped only while chkIgnore is ticked. Otherwise they are migrated

@@ -31,8 +31,7 @@ Public Class frmMigration
         ' on hover.
         If bReadOnlyDocs Or bReadOnlyDrawings Then picWarning.Image = LoadBitmapNoLock(IO.Path.Combine(CommonFilesPath, "Warning24.ico"))
         lblProgressExport.Text = "Ready!"
-        Dim p_IconPath As String = IO.Path.Combine(CommonFilesPath, "LogoTORTEZA.ico")
-        Me.Icon = GetIconAsIcon(p_IconPath)
+        Me.Icon = GetIconAsIcon(IO.Path.Combine(CommonFilesPath, "LogoTORTEZA.ico"))
     End Sub
     Private Sub btnFindDrawings_Click(sender As Object, e As EventArgs) Handles btnFindDrawings.Click
         lblProgressExport.Refresh()
@@ -94,19 +93,19 @@ Public Class frmMigration
         FindDrawingFile = strDrawingName
     End Function
     'Find the Drawing file not yet migrated(assumption is that the drawing and the Model are in the same folder)
-    Public Sub FindDrawings(Optional ByVal oDoc23 As Document = Nothing)
+    Public Sub FindDrawings(Optional ByVal oDoc As Document = Nothing)
         Dim strDrawName As String = Nothing
         Dim oDrawingDocument As DrawingDocument = Nothing
         Dim strVersion As String = Nothing
         ' Releases are compared as the first four characters of DisplayVersion read as an integer.
         ' For example, a drawing saved at 2021 against an active 2023 gives 2021 < 2023, so it is
         ' listed.
-        Dim strActiveVersion = IV.SoftwareVersion.DisplayVersion.ToString().Substring(0, 4)
+        Dim strActiveVersion = IV.SoftwareVersion.DisplayVersion.Substring(0, 4)
 
         ' Without a document, the rows come from NotMigratedDrawings.txt in the assembly's folder,
         ' one full path per line. These rows are not added to MigrateListDrawings, so the status
         ' shows the line count instead.
-        If oDoc23 Is Nothing Then
+        If oDoc Is Nothing Then
             Dim i As Integer = Nothing
             ' This is also the path btnMigrate_Click deletes after a run; while it is still
             ' Nothing, File.Exists returns False.
@@ -121,18 +120,18 @@ Public Class frmMigration
                     ' Each drawing is opened invisibly only to read its saved version, then closed
                     ' without saving. A drawing that does not open is left out of the list.
                     oDrawingDocument = IV.Documents.Open(strDrawName, False)
-                    Dim item2 As ListViewItem = ListView1.Items.Add(oDrawingDocument.FullFileName)
+                    Dim item As ListViewItem = lvwFiles.Items.Add(oDrawingDocument.FullFileName)
                     ' The extension test is case-sensitive: only ".idw" gets image 5, and anything
                     ' else gets image 4, the DWG icon.
                     If System.IO.Path.GetExtension(oDrawingDocument.FullFileName) = ".idw" Then
-                        item2.ImageIndex = 5
+                        item.ImageIndex = 5
                     Else
-                        item2.ImageIndex = 4
+                        item.ImageIndex = 4
                     End If
-                    item2.SubItems.Add(oDrawingDocument.SoftwareVersionSaved.DisplayVersion)
+                    item.SubItems.Add(oDrawingDocument.SoftwareVersionSaved.DisplayVersion)
                     If IsFileReadOnly(oDrawingDocument.FullFileName) Then
-                        item2.ForeColor = System.Drawing.Color.Red
-                        item2.SubItems(1).ForeColor = System.Drawing.Color.Red
+                        item.ForeColor = System.Drawing.Color.Red
+                        item.SubItems(1).ForeColor = System.Drawing.Color.Red
                         bReadOnlyDrawings = True
                     End If
                     oDrawingDocument.Close(False)
@@ -145,7 +144,7 @@ Public Class frmMigration
             Exit Sub
         End If
         'Checking Drawing file exists
-        strDrawName = FindDrawingFile(oDoc23.FullFileName)
+        strDrawName = FindDrawingFile(oDoc.FullFileName)
         ' In VB, comparing a String with Nothing treats Nothing as an empty string, so this
         ' rejects both Nothing and "".
         If strDrawName <> Nothing Then
@@ -153,23 +152,23 @@ Public Class frmMigration
             Try
                 ' An exception here is not caught locally; the Finally closes the drawing and it
                 ' reaches the caller's Try, which then moves on to the next model.
-                strVersion = oDrawingDocument.SoftwareVersionSaved.DisplayVersion.ToString().Substring(0, 4)
+                strVersion = oDrawingDocument.SoftwareVersionSaved.DisplayVersion.Substring(0, 4)
                 Try
                     If CInt(strVersion) < CInt(strActiveVersion) Then
                         ' MigrateListDrawings is both the duplicate guard and the file count, so a
                         ' drawing found through several models appears once.
                         If Not MigrateListDrawings.Contains((oDrawingDocument.FullFileName)) Then
-                            Dim item2 As ListViewItem = ListView1.Items.Add(oDrawingDocument.FullFileName)
+                            Dim item As ListViewItem = lvwFiles.Items.Add(oDrawingDocument.FullFileName)
                             If System.IO.Path.GetExtension(oDrawingDocument.FullFileName) = ".idw" Then
-                                item2.ImageIndex = 5
+                                item.ImageIndex = 5
                             Else
-                                item2.ImageIndex = 4
+                                item.ImageIndex = 4
                             End If
-                            item2.SubItems.Add(oDrawingDocument.SoftwareVersionSaved.DisplayVersion)
+                            item.SubItems.Add(oDrawingDocument.SoftwareVersionSaved.DisplayVersion)
                             MigrateListDrawings.Add(oDrawingDocument.FullFileName)
                             If IsFileReadOnly(oDrawingDocument.FullFileName) Then
-                                item2.ForeColor = System.Drawing.Color.Red
-                                item2.SubItems(1).ForeColor = System.Drawing.Color.Red
+                                item.ForeColor = System.Drawing.Color.Red
+                                item.SubItems(1).ForeColor = System.Drawing.Color.Red
                                 bReadOnlyDrawings = True
                             End If
                         End If
@@ -195,13 +194,13 @@ Public Class frmMigration
                 oPartPresentationDocument = IV.Documents.Open(refDocDesc.FullFileName, False)
                 If oPartPresentationDocument.NeedsMigrating Then
                     If Not MigrateListDrawings.Contains((oPartPresentationDocument.FullFileName)) Then
-                        Dim item2 As ListViewItem = ListView1.Items.Add(oPartPresentationDocument.FullFileName)
-                        item2.ImageIndex = 6
-                        item2.SubItems.Add(oPartPresentationDocument.SoftwareVersionSaved.DisplayVersion)
+                        Dim item As ListViewItem = lvwFiles.Items.Add(oPartPresentationDocument.FullFileName)
+                        item.ImageIndex = 6
+                        item.SubItems.Add(oPartPresentationDocument.SoftwareVersionSaved.DisplayVersion)
                         MigrateListDrawings.Add(oPartPresentationDocument.FullFileName)
                         If IsFileReadOnly(oPartPresentationDocument.FullFileName) Then
-                            item2.ForeColor = System.Drawing.Color.Red
-                            item2.SubItems(1).ForeColor = System.Drawing.Color.Red
+                            item.ForeColor = System.Drawing.Color.Red
+                            item.SubItems(1).ForeColor = System.Drawing.Color.Red
                             bReadOnlyDrawings = True
                         End If
                     End If
@@ -230,19 +229,18 @@ Public Class frmMigration
         Return inFileLoc
     End Function
     Public Function IsFileReadOnly(ByVal FileName As String) As Boolean
-        Dim fileInfo As IO.FileInfo = New System.IO.FileInfo(FileName)
-        Return fileInfo.IsReadOnly
+        Return New System.IO.FileInfo(FileName).IsReadOnly
     End Function
     Public Sub LoadDesignFiles(ByVal oADoc As AssemblyDocument)
         MigrateListDrawings.Clear()
 
         'Attach the ASSEMBLY file name
         If oADoc.NeedsMigrating Then
-            Dim item2 As ListViewItem = ListView1.Items.Add(oADoc.FullFileName)
+            Dim item As ListViewItem = lvwFiles.Items.Add(oADoc.FullFileName)
             If oADoc.DocumentSubType.DocumentSubTypeID = "{28EC8354-9024-440F-A8A2-0E0E55D635B0}" Then
             Else
             End If
-            item2.SubItems.Add(oADoc.SoftwareVersionSaved.DisplayVersion)
+            item.SubItems.Add(oADoc.SoftwareVersionSaved.DisplayVersion)
             MigrateListDrawings.Add(oADoc.FullFileName)
         End If
         Dim oDocs As DocumentsEnumerator = oADoc.AllReferencedDocuments
@@ -257,36 +255,36 @@ Public Class frmMigration
             End If
             If oDoc.NeedsMigrating Then
                 If Not MigrateListDrawings.Contains((oDoc.FullFileName)) Then
-                    Dim item2 As ListViewItem = ListView1.Items.Add(oDoc.FullFileName)
+                    Dim item As ListViewItem = lvwFiles.Items.Add(oDoc.FullFileName)
                     If oDoc.DocumentType = DocumentTypeEnum.kPartDocumentObject Then
                         ' This subtype ID selects image 2 (InventorSheetMetal16.ico); other parts
                         ' get image 1.
                         If oDoc.DocumentSubType.DocumentSubTypeID = "{9C464203-9BAE-11D3-8BAD-0060B0CE6BB4}" Then
-                            item2.ImageIndex = 2
+                            item.ImageIndex = 2
                         Else
-                            item2.ImageIndex = 1
+                            item.ImageIndex = 1
                         End If
                     Else
                         ' This subtype ID selects image 3 (InventorWeldment16.ico); other
                         ' assemblies get image 0.
                         If oDoc.DocumentSubType.DocumentSubTypeID = "{28EC8354-9024-440F-A8A2-0E0E55D635B0}" Then
-                            item2.ImageIndex = 3
+                            item.ImageIndex = 3
                         Else
-                            item2.ImageIndex = 0
+                            item.ImageIndex = 0
                         End If
                     End If
-                    item2.SubItems.Add(oDoc.SoftwareVersionSaved.DisplayVersion)
+                    item.SubItems.Add(oDoc.SoftwareVersionSaved.DisplayVersion)
                     MigrateListDrawings.Add(oDoc.FullFileName)
                     If IsFileReadOnly(oDoc.FullFileName) Then
-                        item2.ForeColor = System.Drawing.Color.Red
-                        item2.SubItems(1).ForeColor = System.Drawing.Color.Red
+                        item.ForeColor = System.Drawing.Color.Red
+                        item.SubItems(1).ForeColor = System.Drawing.Color.Red
                         bReadOnlyDocs = True
                     End If
                 End If
             End If
         Next
 
-        ListView1.AutoResizeColumn(1, ColumnHeaderAutoResizeStyle.HeaderSize)
+        lvwFiles.AutoResizeColumn(1, ColumnHeaderAutoResizeStyle.HeaderSize)
         TSFileStatusExport.Text = MigrateListDrawings.Count & " Files"
     End Sub
     Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
@@ -310,23 +308,23 @@ Public Class frmMigration
         bSilentOperation = IV.SilentOperation
         Dim oTempDoc As Document = Nothing
         IV.SilentOperation = True
-        For Each item2 As ListViewItem In ListView1.Items()
+        For Each item As ListViewItem In lvwFiles.Items()
             TSProgressBar1.PerformStep()
             ' Ticked rows are skipped only while chkIgnore is checked; otherwise every row is
             ' opened and saved. Skipped rows still advance the progress bar.
-            If item2.Checked And chkIgnore.Checked Then
-                ignoreList.Add(item2.Text)
+            If item.Checked And chkIgnore.Checked Then
+                ignoreList.Add(item.Text)
                 Continue For
             End If
             Try
                 ' Reset before Open so that, if Open throws, the Catch does not count or close the
                 ' document left over from the previous row.
                 oTempDoc = Nothing
-                oTempDoc = IV.Documents.Open(item2.Text, False)
+                oTempDoc = IV.Documents.Open(item.Text, False)
                 oTempDoc.Save()
                 ' The top assembly stays open because it is the active edit document the dialog
                 ' was started from.
-                If item2.Text <> oADoc.FullFileName Then
+                If item.Text <> oADoc.FullFileName Then
                     oTempDoc.Close(False)
                 End If
             Catch ex As Exception
@@ -346,18 +344,18 @@ Public Class frmMigration
                         End If
                     End If
                     ' The top assembly stays open here too, as on success.
-                    If item2.Text <> oADoc.FullFileName Then
+                    If item.Text <> oADoc.FullFileName Then
                         oTempDoc.Close(False)
                     End If
                 End If
                 ' The row stays red with its old version; only saved rows turn gray below.
-                item2.ForeColor = System.Drawing.Color.Red
-                item2.SubItems(1).ForeColor = System.Drawing.Color.Red
+                item.ForeColor = System.Drawing.Color.Red
+                item.SubItems(1).ForeColor = System.Drawing.Color.Red
                 Continue For
             End Try
-            item2.ForeColor = System.Drawing.Color.Gray
-            item2.SubItems(1).Text = strVersion
-            item2.SubItems(1).ForeColor = System.Drawing.Color.Gray
+            item.ForeColor = System.Drawing.Color.Gray
+            item.SubItems(1).Text = strVersion
+            item.SubItems(1).ForeColor = System.Drawing.Color.Gray
         Next
         If ignoreList.Count > 0 Then
             ' _ignoreList is the backing field of the ignoreList property, which the local list of
