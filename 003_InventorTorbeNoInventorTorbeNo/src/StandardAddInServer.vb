@@ -24,9 +24,9 @@ Public Class StandardAddInServer
     ''' C:\AddIns\common-files.
     ''' </summary>
     Private commonDir As String = Directory.GetParent(AssemblyFolder).FullName & "\common-files"
-    Private EldeVoDesignCopyExist As String = IO.Path.Combine(AssemblyFolder, "CopyDesign.exe")
+    Private EldeVoDesignCopyPath As String = IO.Path.Combine(AssemblyFolder, "CopyDesign.exe")
     Private EldeVoActivationExist As String = IO.Path.Combine(AssemblyFolder, "EldevoConnect.dll")
-    Private EldeVoMigrationExist As String = IO.Path.Combine(AssemblyFolder, "EldeVoMigration.dll")
+    Private EldeVoMigrationPath As String = IO.Path.Combine(AssemblyFolder, "EldeVoMigration.dll")
 
 #Region "global variables"
 
@@ -482,7 +482,7 @@ Public Class StandardAddInServer
 
 
         Dim proc As New Process()
-        proc.StartInfo.FileName = EldeVoDesignCopyExist
+        proc.StartInfo.FileName = EldeVoDesignCopyPath
         proc.StartInfo.UseShellExecute = False
         proc.EnableRaisingEvents = True
 
@@ -534,7 +534,7 @@ Public Class StandardAddInServer
         ' The migration object is created once and kept, and SuppressedFiles depends on it
         ' existing.
         If gi_EldeVoMigration Is Nothing Then
-            Dim ass1 As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationExist))
+            Dim ass1 As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationPath))
             gi_EldeVoMigration = ass1.CreateInstance("MatPropMigration.MigrationManager")
         End If
         gi_EldeVoMigration.IV = g_inventorApplication
@@ -558,7 +558,7 @@ Public Class StandardAddInServer
     Public Sub RenameBrowserNodes()
 
         ' Each call loads the library again and creates a new BrowserNodes instance.
-        Dim ass1 As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationExist))
+        Dim ass1 As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationPath))
         Dim g_browserNodes = ass1.CreateInstance("MatPropMigration.BrowserNodes")
         g_browserNodes.RenameBrowserNodes(g_inventorApplication)
 

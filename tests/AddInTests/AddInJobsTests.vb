@@ -64,7 +64,7 @@ Public Class AddInJobsTests
             File.WriteAllText(recorder, "#!/bin/sh" & vbLf & "printf '%s\n' ""$@"" > ""$0.args""" & vbLf)
             Process.Start("chmod", "+x " & recorder).WaitForExit()
             SetField(addIn, "iVersion", app.SoftwareVersion.Major)
-            SetField(addIn, "EldeVoDesignCopyExist", recorder)
+            SetField(addIn, "EldeVoDesignCopyPath", recorder)
             addIn.GetType().GetMethod("m_TorbeNoButton_OnExecute", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(addIn, {Nothing})
             Dim until As Date = Date.Now.AddSeconds(20)
             Do Until (File.Exists(recorder & ".args") AndAlso File.ReadAllLines(recorder & ".args").Length = 13) OrElse Date.Now > until

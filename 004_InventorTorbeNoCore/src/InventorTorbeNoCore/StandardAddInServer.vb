@@ -23,9 +23,9 @@ Namespace InventorTorbeNoCore
         Dim AssemblyFolder As String = IO.Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
         Dim LibFolder As String = IO.Path.Combine(AssemblyFolder, "Lib")
         Dim commonDir As String = (Directory.GetParent(AssemblyFolder).FullName) & "\common-files"
-        Dim EldeVoDesignCopyExist As String = IO.Path.Combine(AssemblyFolder, "CopyDesign.exe")
+        Dim EldeVoDesignCopyPath As String = IO.Path.Combine(AssemblyFolder, "CopyDesign.exe")
         Dim EldeVoActivationExist As String = IO.Path.Combine(AssemblyFolder, "EldevoConnect.dll")
-        Dim EldeVoMigrationExist As String = IO.Path.Combine(AssemblyFolder, "EldeVoMigrationCore.dll")
+        Dim EldeVoMigrationPath As String = IO.Path.Combine(AssemblyFolder, "EldeVoMigrationCore.dll")
         Dim CDTlic As Boolean
         Dim strVersion As String = Nothing
         Dim iVersion As Integer
@@ -414,7 +414,7 @@ Namespace InventorTorbeNoCore
 
 
             Dim proc1 As New Process()
-            proc1.StartInfo.FileName = EldeVoDesignCopyExist
+            proc1.StartInfo.FileName = EldeVoDesignCopyPath
             proc1.StartInfo.UseShellExecute = False
             proc1.EnableRaisingEvents = True
             ' The arguments are positional, so reordering argList changes which value the tool
@@ -470,7 +470,7 @@ Namespace InventorTorbeNoCore
         ''' </summary>
         Function MigratedFiles() As Integer
             If gi_EldeVoMigration Is Nothing Then
-                Dim assembly = Reflection.Assembly.Load(IO.File.ReadAllBytes(EldeVoMigrationExist))
+                Dim assembly = Reflection.Assembly.Load(IO.File.ReadAllBytes(EldeVoMigrationPath))
                 gi_EldeVoMigration = assembly.CreateInstance("MatPropMigration.MigrationManager")
             End If
 
@@ -494,7 +494,7 @@ Namespace InventorTorbeNoCore
 
         Sub RenameBrowserNodes()
             If gi_BrowserNodes Is Nothing Then
-                Dim assembly = Reflection.Assembly.Load(IO.File.ReadAllBytes(EldeVoMigrationExist))
+                Dim assembly = Reflection.Assembly.Load(IO.File.ReadAllBytes(EldeVoMigrationPath))
                 gi_BrowserNodes = assembly.CreateInstance("MatPropMigration.BrowserNodes")
             End If
             gi_BrowserNodes.IV = g_inventorApplication
