@@ -151,7 +151,7 @@ Public Class StandardAddInServer
     ''' </summary>
     Public Sub Deactivate() Implements ApplicationAddInServer.Deactivate
 
-        Dim hasToClearRibbon As Boolean = False
+        Dim isPublishToolPresent As Boolean = False
 
         Try
             m_TorbeNoButton.Delete()
@@ -163,7 +163,7 @@ Public Class StandardAddInServer
                 For Each oControl As CommandControl In EldeVoAssemblepanel.CommandControls
                     ' Another control with EldeVoPublishTool in the shared panel means the
                     ' panels must stay, so only this add-in's controls are removed.
-                    If oControl.InternalName = "EldeVoPublishTool" Then hasToClearRibbon = True
+                    If oControl.InternalName = "EldeVoPublishTool" Then isPublishToolPresent = True
                     If oControl.InternalName = "TorbeNoTool" Then oControl.Delete()
                 Next
                 For Each oControl As CommandControl In EldeVoAssemblepanel.SlideoutControls
@@ -180,7 +180,7 @@ Public Class StandardAddInServer
             End If
             ' Panel deletion is attempted only when no publish tool shares them. Failures,
             ' such as panels that still hold controls, are swallowed.
-            If hasToClearRibbon = False Then
+            If isPublishToolPresent = False Then
                 Try
                     EldeVoAssemblepanel.Delete()
                     EldeVoWeldpanel.Delete()
