@@ -99,14 +99,14 @@ Namespace InventorTorbeNoCore
                 m_EldeVoCDAboutButton.Delete()
                 m_EldeVoCDAboutButton = Nothing
 
-                Dim isVaultPresent As Boolean = False
+                Dim isPublishToolPresent As Boolean = False
 
                 Dim oControl As CommandControl
                 Dim oControl2 As CommandControl
 
                 If EldeVoAssemblepanel IsNot Nothing Then
                     For Each oControl In EldeVoAssemblepanel.CommandControls
-                        If oControl.InternalName = "EldeVoPublishTool" Then isVaultPresent = True
+                        If oControl.InternalName = "EldeVoPublishTool" Then isPublishToolPresent = True
                         If oControl.InternalName = "TorbeNoTool" Then
                             oControl.Delete()
                         End If
@@ -135,7 +135,7 @@ Namespace InventorTorbeNoCore
 
                 ' The panels are kept when a EldeVoPublishTool control was found, because that
                 ' tool still uses them. Only the assembly panel is checked for it.
-                If isVaultPresent = False Then
+                If isPublishToolPresent = False Then
                     Try
                         EldeVoAssemblepanel.Delete()
                         EldeVoWeldpanel.Delete()
