@@ -342,7 +342,7 @@ Public Class StandardAddInServer
         designprojectPath = designProject.FullFileName
         Dim designprojectName As String = designProject.Name
 
-        Dim vaultPath As String = designProject.ContentCenterPath
+        Dim projectContentCenterPath As String = designProject.ContentCenterPath
         Dim DesignDataPath As String = designProject.DesignDataPath
         Dim ProjectLibraryPath As String = ""
 
@@ -469,7 +469,7 @@ Public Class StandardAddInServer
             migration,
             CDTlic.ToString,
             designprojectPath,
-            vaultPath,
+            projectContentCenterPath,
             tempcContentCenterPath,
             ignoreList,
             workSpacePath,
