@@ -277,15 +277,15 @@ Namespace InventorTorbeNoCore
                 originalFullFileName = CType(g_inventorApplication.ActiveDocument, Inventor.Document).FullFileName
             End If
             openNewCopy = Nothing
-            Dim cCSuppressingStatus As String = Nothing
+            Dim cCDesktopPath As String = Nothing
             Dim cCPath As String = Nothing
             Dim dpPath As String = Nothing
             Dim cCAccessOption As ContentCenterAccessOptionEnum = Nothing
             Try
                 ' The second argument is filled by reference. If the call throws, cCPath stays
                 ' Nothing and is sent as "<EMPTY>".
-                g_inventorApplication.ContentCenterOptions.GetAccessOption(cCAccessOption, cCSuppressingStatus)
-                cCPath = cCSuppressingStatus
+                g_inventorApplication.ContentCenterOptions.GetAccessOption(cCAccessOption, cCDesktopPath)
+                cCPath = cCDesktopPath
             Catch ex As Exception
 
             End Try
@@ -295,7 +295,7 @@ Namespace InventorTorbeNoCore
             Dim wSpacePath As String = proj.WorkspacePath
             dpPath = proj.FullFileName
             Dim prjName As String = proj.Name
-            Dim cCPath2 As String = proj.ContentCenterPath
+            Dim prjCCPath As String = proj.ContentCenterPath
             Dim ddPath As String = proj.DesignDataPath
             Dim libPath As String = ""
             ' The library paths go to a temp file, one "Name;Path" per line (e.g. "Lib;C:\Lib"),
@@ -402,7 +402,7 @@ Namespace InventorTorbeNoCore
                                         needsMigration,
                                         CDTlic.ToString(),
                                         dpPath,
-                                        cCPath2,
+                                        prjCCPath,
                                         cCPath,
                                         ignoreList,
                                         wSpacePath,
