@@ -534,15 +534,15 @@ Public Class StandardAddInServer
         ' The migration object is created once and kept, and SuppressedFiles depends on it
         ' existing.
         If gi_EldeVoMigration Is Nothing Then
-            Dim ass1 As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationPath))
-            gi_EldeVoMigration = ass1.CreateInstance("MatPropMigration.MigrationManager")
+            Dim migrationAssembly As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationPath))
+            gi_EldeVoMigration = migrationAssembly.CreateInstance("MatPropMigration.MigrationManager")
         End If
         gi_EldeVoMigration.IV = g_inventorApplication
         gi_EldeVoMigration.CommonFilesPath = commonDir
-        Dim US As Integer = gi_EldeVoMigration.CheckMigration
+        Dim migrationState As Integer = gi_EldeVoMigration.CheckMigration
         ' ignoreList is only filled here and is forwarded as an argument of the copy program.
         ignoreList = gi_EldeVoMigration.ignoreList
-        Return US
+        Return migrationState
     End Function
 
     Public Function SuppressedFiles() As Integer
@@ -558,9 +558,9 @@ Public Class StandardAddInServer
     Public Sub RenameBrowserNodes()
 
         ' Each call loads the library again and creates a new BrowserNodes instance.
-        Dim ass1 As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationPath))
-        Dim g_browserNodes = ass1.CreateInstance("MatPropMigration.BrowserNodes")
-        g_browserNodes.RenameBrowserNodes(g_inventorApplication)
+        Dim migrationAssembly As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationPath))
+        Dim browserNodes = migrationAssembly.CreateInstance("MatPropMigration.BrowserNodes")
+        browserNodes.RenameBrowserNodes(g_inventorApplication)
 
     End Sub
 
@@ -683,8 +683,8 @@ Public Class StandardAddInServer
                                 ' Expected format is GET_NUMBERS;scheme;count;argument. For
                                 ' example, "GET_NUMBERS;Default;3;x" asks for 3 numbers, and
                                 ' the count must parse as an integer.
-                                Dim t As String() = message.Split(";")
-                                Dim s As String = getNumbers(t(1), Integer.Parse(t(2)), t(3))
+                                Dim splittedLine As String() = message.Split(";")
+                                Dim s As String = getNumbers(splittedLine(1), Integer.Parse(splittedLine(2)), splittedLine(3))
                                 sw.WriteLine(s)
                             Case Else
                                 sw.WriteLine("ONBEKEND_COMMAND")
