@@ -102,7 +102,7 @@ Namespace InventorTorbeNoCore
                 Dim isPublishToolPresent As Boolean = False
 
                 Dim oControl As CommandControl
-                Dim oControl2 As CommandControl
+                Dim oSlideoutControl As CommandControl
 
                 If EldeVoAssemblepanel IsNot Nothing Then
                     For Each oControl In EldeVoAssemblepanel.CommandControls
@@ -112,9 +112,9 @@ Namespace InventorTorbeNoCore
                         End If
                     Next
 
-                    For Each oControl2 In EldeVoAssemblepanel.SlideoutControls
-                        If oControl2.InternalName = "TorbeNoAbout" Then
-                            oControl2.Delete()
+                    For Each oSlideoutControl In EldeVoAssemblepanel.SlideoutControls
+                        If oSlideoutControl.InternalName = "TorbeNoAbout" Then
+                            oSlideoutControl.Delete()
                         End If
                     Next
                 End If
@@ -126,9 +126,9 @@ Namespace InventorTorbeNoCore
                         End If
                     Next
 
-                    For Each oControl2 In EldeVoWeldpanel.SlideoutControls
-                        If oControl2.InternalName = "TorbeNoAbout" Then
-                            oControl2.Delete()
+                    For Each oSlideoutControl In EldeVoWeldpanel.SlideoutControls
+                        If oSlideoutControl.InternalName = "TorbeNoAbout" Then
+                            oSlideoutControl.Delete()
                         End If
                     Next
                 End If
@@ -252,8 +252,8 @@ Namespace InventorTorbeNoCore
             ' 2025".
             If g_inventorApplication.SoftwareVersion.Major > 29 Then
                 Dim SV As String = g_inventorApplication.SoftwareVersion.DisplayVersion.Substring(0, 4)
-                Dim SV2 As String = "C:\Program Files\Autodesk\Inventor Apprentice Server " & g_inventorApplication.SoftwareVersion.DisplayVersion.Substring(0, 4) & "\Bin\ApprenticeRegSvr.exe"
-                If IO.File.Exists(SV2) = False Then
+                Dim regSvrPath As String = "C:\Program Files\Autodesk\Inventor Apprentice Server " & g_inventorApplication.SoftwareVersion.DisplayVersion.Substring(0, 4) & "\Bin\ApprenticeRegSvr.exe"
+                If IO.File.Exists(regSvrPath) = False Then
                     Dim res As DialogResult = MessageBox.Show("Apprentice Server " & SV & " is not installed" & vbCrLf & "Click OK to visit the downloadpage.", "Copy Design Tool", MessageBoxButtons.OKCancel, MessageBoxIcon.Warning)
                     ' Only OK ends the command. Cancel carries on with the copy.
                     If res = DialogResult.OK Then
@@ -265,7 +265,7 @@ Namespace InventorTorbeNoCore
                         Exit Sub
                     End If
                 Else
-                    registerApprentice(SV, SV2)
+                    registerApprentice(SV, regSvrPath)
                 End If
             End If
 
@@ -413,15 +413,15 @@ Namespace InventorTorbeNoCore
                                         ProjectTypeAsInt.ToString()}
 
 
-            Dim proc1 As New Process()
-            proc1.StartInfo.FileName = EldeVoDesignCopyPath
-            proc1.StartInfo.UseShellExecute = False
-            proc1.EnableRaisingEvents = True
+            Dim proc As New Process()
+            proc.StartInfo.FileName = EldeVoDesignCopyPath
+            proc.StartInfo.UseShellExecute = False
+            proc.EnableRaisingEvents = True
             ' The arguments are positional, so reordering argList changes which value the tool
             ' receives in each slot. Each value is quoted by MakeArg.
-            proc1.StartInfo.Arguments = String.Join(" ", argList.Select(AddressOf MakeArg))
-            AddHandler proc1.Exited, AddressOf Proc_Exited
-            proc1.Start()
+            proc.StartInfo.Arguments = String.Join(" ", argList.Select(AddressOf MakeArg))
+            AddHandler proc.Exited, AddressOf Proc_Exited
+            proc.Start()
 
         End Sub
 
@@ -476,9 +476,9 @@ Namespace InventorTorbeNoCore
 
             gi_EldeVoMigration.IV = g_inventorApplication
             gi_EldeVoMigration.CommonFilesPath = commonDir
-            Dim count As Integer = gi_EldeVoMigration.CheckMigration
+            Dim migrationState As Integer = gi_EldeVoMigration.CheckMigration
             ignoreList = gi_EldeVoMigration.ignoreList
-            Return count
+            Return migrationState
 
         End Function
 
@@ -553,7 +553,7 @@ Namespace InventorTorbeNoCore
             Return Nothing
         End Function
 
-        Public Function registerApprentice(ByVal SV As String, ByVal SV2 As String)
+        Public Function registerApprentice(ByVal SV As String, ByVal regSvrPath As String)
             Dim prodKey As RegistryKey = Registry.ClassesRoot.OpenSubKey("CLSID\{C343ED84-A129-11d3-B799-0060B0F159EF}\InprocServer32")
 
             If prodKey IsNot Nothing Then
@@ -563,12 +563,12 @@ Namespace InventorTorbeNoCore
                 If Not (prodKey.GetValue(Nothing).ToString().StartsWith("C:\Program Files\Autodesk\Inventor Apprentice Server")) Then
                     Dim tempResult As DialogResult = MessageBox.Show("Apprentice Server " & SV & " is not registered" & vbCrLf & "Click YES to register.", "Copy Design Tool", MessageBoxButtons.YesNo, MessageBoxIcon.Warning)
                     If tempResult = DialogResult.Yes Then
-                        Dim proc1_1 As Process = Process.Start(New ProcessStartInfo() With {
-                          .FileName = SV2,
+                        Dim proc As Process = Process.Start(New ProcessStartInfo() With {
+                          .FileName = regSvrPath,
                           .Arguments = "/install",
                           .Verb = "runas"})
-                        If proc1_1 IsNot Nothing Then proc1_1.WaitForExit()
-                        If proc1_1.ExitCode <> 0 Then
+                        If proc IsNot Nothing Then proc.WaitForExit()
+                        If proc.ExitCode <> 0 Then
                             MessageBox.Show("Registering has failed!" & vbCrLf & "Contact support@vendor.example for help.", "Copy Design Tool", MessageBoxButtons.OKCancel, MessageBoxIcon.Warning)
                         End If
                     End If
@@ -594,8 +594,8 @@ Namespace InventorTorbeNoCore
         ''' The Exited event handler runs off the UI thread. Only exit code 1 produces a message.
         ''' </summary>
         Private Sub Proc_Exited(ByVal sender As Object, ByVal e As EventArgs)
-            Dim pp As Process = CType(sender, Process)
-            Dim exitC As Integer = pp.ExitCode
+            Dim proc As Process = CType(sender, Process)
+            Dim exitC As Integer = proc.ExitCode
             Select Case exitC
                 Case 1
                     MsgBox("Error in string")
