@@ -617,10 +617,9 @@ Public Class StandardAddInServer
 
     Private Sub Proc_Exited(sender As Object, e As EventArgs)
         Dim proc As Process = DirectCast(sender, Process)
-        Dim exitCode As Integer = proc.ExitCode
 
         ' Exit code 1 shows a message, and all other exit codes are ignored.
-        Select Case exitCode
+        Select Case proc.ExitCode
             Case 1
                 MsgBox("Error in string")
             Case Else
@@ -677,15 +676,13 @@ Public Class StandardAddInServer
                                 _keepListening = False
                                 Exit While
                             Case message.Equals("GET_SCHEMES", StringComparison.OrdinalIgnoreCase)
-                                Dim s As String = getNumberingSchemes()
-                                sw.WriteLine(s)
+                                sw.WriteLine(getNumberingSchemes())
                             Case message.StartsWith("GET_NUMBERS", StringComparison.OrdinalIgnoreCase)
                                 ' Expected format is GET_NUMBERS;scheme;count;argument. For
                                 ' example, "GET_NUMBERS;Default;3;x" asks for 3 numbers, and
                                 ' the count must parse as an integer.
                                 Dim splittedLine As String() = message.Split(";")
-                                Dim s As String = getNumbers(splittedLine(1), Integer.Parse(splittedLine(2)), splittedLine(3))
-                                sw.WriteLine(s)
+                                sw.WriteLine(getNumbers(splittedLine(1), Integer.Parse(splittedLine(2)), splittedLine(3)))
                             Case Else
                                 sw.WriteLine("ONBEKEND_COMMAND")
                         End Select
