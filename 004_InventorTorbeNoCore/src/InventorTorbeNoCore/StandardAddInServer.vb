@@ -200,7 +200,7 @@ Namespace InventorTorbeNoCore
                 ' If the activation add-in is already loaded, Newtonsoft.Json is loaded from this
                 ' folder up front. Otherwise the resolve handler supplies it on demand.
                 If checkActivate Then
-                    Dim asm = Reflection.Assembly.LoadFrom(IO.Path.Combine(AssemblyFolder, "Newtonsoft.Json.dll"))
+                    Reflection.Assembly.LoadFrom(IO.Path.Combine(AssemblyFolder, "Newtonsoft.Json.dll"))
                 Else
                     AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf MyResolveEventHandler
                 End If
@@ -254,11 +254,9 @@ Namespace InventorTorbeNoCore
                 Dim SV As String = g_inventorApplication.SoftwareVersion.DisplayVersion.Substring(0, 4)
                 Dim regSvrPath As String = "C:\Program Files\Autodesk\Inventor Apprentice Server " & g_inventorApplication.SoftwareVersion.DisplayVersion.Substring(0, 4) & "\Bin\ApprenticeRegSvr.exe"
                 If IO.File.Exists(regSvrPath) = False Then
-                    Dim res As DialogResult = MessageBox.Show("Apprentice Server " & SV & " is not installed" & vbCrLf & "Click OK to visit the downloadpage.", "Copy Design Tool", MessageBoxButtons.OKCancel, MessageBoxIcon.Warning)
                     ' Only OK ends the command. Cancel carries on with the copy.
-                    If res = DialogResult.OK Then
-                        Dim url As String = "https://vendor.example/download-trial/"
-                        Dim psi As New ProcessStartInfo(url) With {
+                    If MessageBox.Show("Apprentice Server " & SV & " is not installed" & vbCrLf & "Click OK to visit the downloadpage.", "Copy Design Tool", MessageBoxButtons.OKCancel, MessageBoxIcon.Warning) = DialogResult.OK Then
+                        Dim psi As New ProcessStartInfo("https://vendor.example/download-trial/") With {
                             .UseShellExecute = True
                         }
                         Process.Start(psi)
@@ -323,8 +321,7 @@ Namespace InventorTorbeNoCore
             ' MigratedFiles must run before SuppressedFiles, because it creates the object
             ' SuppressedFiles depends on. A result of 3 ends the command, and any value outside 0
             ' to 3 leaves "0".
-            Dim migrated As Integer = MigratedFiles()
-            Select Case migrated
+            Select Case MigratedFiles()
                 Case 0
                     needsMigration = "0"
                 Case 1
@@ -352,8 +349,7 @@ Namespace InventorTorbeNoCore
             ' If renaming is accepted, this click only renames and no copy is started. The
             ' property is deleted so the next click will not ask again.
             If renameNodes Then
-                Dim dlgd As DialogResult = MessageBox.Show("Rename Browser Nodes?", "Eldevo Copy Design Tool", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-                If dlgd = DialogResult.Yes Then
+                If MessageBox.Show("Rename Browser Nodes?", "Eldevo Copy Design Tool", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                     RenameBrowserNodes()
                     Try
                         g_inventorApplication.ActiveEditDocument.PropertySets.Item("D5CDD505-2E9C-101B-9397-08002B2CF9AE").Item("RenameBrowserNodes").Delete()
@@ -393,8 +389,7 @@ Namespace InventorTorbeNoCore
             End Try
             Dim ProjectTypeAsInt As Integer = 0
             If checkVault = True And iVersion > 25 Then
-                Dim theActProject As DesignProject = dpm.ActiveDesignProject
-                Dim ProjType As DesignProjectTypeEnum = theActProject.ProjectType
+                Dim ProjType As DesignProjectTypeEnum = dpm.ActiveDesignProject.ProjectType
                 If ProjType = DesignProjectTypeEnum.kVaultMode Then ProjectTypeAsInt = findVaultVersion()
             End If
 
@@ -446,8 +441,7 @@ Namespace InventorTorbeNoCore
         End Sub
 
         Private Sub m_TorbeNoButton_OnHelp(Context As NameValueMap, ByRef HandlingCode As HandlingCodeEnum) Handles m_TorbeNoButton.OnHelp
-            Dim url As String = "https://vendor.example"
-            Dim psi As New ProcessStartInfo(url) With {
+            Dim psi As New ProcessStartInfo("https://vendor.example") With {
                 .UseShellExecute = True
             }
             Process.Start(psi)
@@ -456,8 +450,7 @@ Namespace InventorTorbeNoCore
         End Sub
 
         Private Sub m_EldeVoCDAboutButton_OnHelp(Context As NameValueMap, ByRef HandlingCode As HandlingCodeEnum) Handles m_EldeVoCDAboutButton.OnHelp
-            Dim url As String = "https://vendor.example"
-            Dim psi As New ProcessStartInfo(url) With {
+            Dim psi As New ProcessStartInfo("https://vendor.example") With {
                 .UseShellExecute = True
             }
             Process.Start(psi)
@@ -488,8 +481,7 @@ Namespace InventorTorbeNoCore
                 ' reported when the migration object does not exist.
                 Return Nothing
             End If
-            Dim count As Integer = gi_EldeVoMigration.CheckSuppressing
-            Return count
+            Return gi_EldeVoMigration.CheckSuppressing
         End Function
 
         Sub RenameBrowserNodes()
@@ -561,8 +553,7 @@ Namespace InventorTorbeNoCore
                 ' start with the Apprentice Server folder prefix. The registrar then runs elevated
                 ' through the "runas" verb.
                 If Not (prodKey.GetValue(Nothing).ToString().StartsWith("C:\Program Files\Autodesk\Inventor Apprentice Server")) Then
-                    Dim tempResult As DialogResult = MessageBox.Show("Apprentice Server " & SV & " is not registered" & vbCrLf & "Click YES to register.", "Copy Design Tool", MessageBoxButtons.YesNo, MessageBoxIcon.Warning)
-                    If tempResult = DialogResult.Yes Then
+                    If MessageBox.Show("Apprentice Server " & SV & " is not registered" & vbCrLf & "Click YES to register.", "Copy Design Tool", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes Then
                         Dim proc As Process = Process.Start(New ProcessStartInfo() With {
                           .FileName = regSvrPath,
                           .Arguments = "/install",
@@ -595,8 +586,7 @@ Namespace InventorTorbeNoCore
         ''' </summary>
         Private Sub Proc_Exited(ByVal sender As Object, ByVal e As EventArgs)
             Dim proc As Process = CType(sender, Process)
-            Dim exitC As Integer = proc.ExitCode
-            Select Case exitC
+            Select Case proc.ExitCode
                 Case 1
                     MsgBox("Error in string")
                 Case Else
@@ -651,8 +641,7 @@ Namespace InventorTorbeNoCore
                                     _keepListening = False
                                     Exit While
                                 Case line.Equals("GET_SCHEMES", StringComparison.OrdinalIgnoreCase)
-                                    Dim numberedSchemes As String = getNumberingSchemes()
-                                    writer.WriteLine(numberedSchemes)
+                                    writer.WriteLine(getNumberingSchemes())
                                 Case line.StartsWith("GET_NUMBERS", StringComparison.OrdinalIgnoreCase)
                                     ' The expected form is GET_NUMBERS;scheme;count;argument. For
                                     ' example, "GET_NUMBERS;S;3;X" calls getNumbers("S", 3, "X").
@@ -663,8 +652,7 @@ Namespace InventorTorbeNoCore
                                     If splittedLine.Length < 4 OrElse Not Integer.TryParse(splittedLine(2), requestedCount) Then
                                         writer.WriteLine(CType(Nothing, String))
                                     Else
-                                        Dim numberedPartNums As String = getNumbers(splittedLine(1), requestedCount, splittedLine(3))
-                                        writer.WriteLine(numberedPartNums)
+                                        writer.WriteLine(getNumbers(splittedLine(1), requestedCount, splittedLine(3)))
                                     End If
                                 Case Else
                                     ' Any other command gets this fixed reply, and the connection
