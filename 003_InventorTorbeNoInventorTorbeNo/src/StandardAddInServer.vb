@@ -74,7 +74,7 @@ Public Class StandardAddInServer
         g_inventorApplication = addInSiteObject.Application
 
 
-        iVersion = Convert.ToInt32(g_inventorApplication.SoftwareVersion.Major)
+        iVersion = g_inventorApplication.SoftwareVersion.Major
 
 
         ' Icon work: load the 32x32 and 16x16 icons from the resources.
