@@ -52,7 +52,7 @@ Namespace InventorTorbeNoCore
 
             g_inventorApplication = addInSiteObject.Application
             ' iVersion gates the Vault project-type step in the copy command (greater than 25).
-            iVersion = Convert.ToInt32(g_inventorApplication.SoftwareVersion.Major)
+            iVersion = g_inventorApplication.SoftwareVersion.Major
             strVersion = "Inventor " & g_inventorApplication.SoftwareVersion.DisplayVersion
 
             m_uiEvents = g_inventorApplication.UserInterfaceManager.UserInterfaceEvents
@@ -270,9 +270,9 @@ Namespace InventorTorbeNoCore
             ' The edit target can differ from the top-level document. If its file is not on disk,
             ' File.Exists returns False (an empty name included), and the top-level document is
             ' used instead.
-            Dim originalFullFileName As String = CType(g_inventorApplication.ActiveEditDocument, Inventor.Document).FullFileName
+            Dim originalFullFileName As String = g_inventorApplication.ActiveEditDocument.FullFileName
             If Not IO.File.Exists(originalFullFileName) Then
-                originalFullFileName = CType(g_inventorApplication.ActiveDocument, Inventor.Document).FullFileName
+                originalFullFileName = g_inventorApplication.ActiveDocument.FullFileName
             End If
             openNewCopy = Nothing
             Dim cCDesktopPath As String = Nothing
@@ -341,7 +341,7 @@ Namespace InventorTorbeNoCore
             g_inventorApplication.SilentOperation = True
             Dim renameNodes As Boolean = False
             Try
-                renameNodes = CType(g_inventorApplication.ActiveEditDocument, Document).PropertySets.Item("D5CDD505-2E9C-101B-9397-08002B2CF9AE").Item("RenameBrowserNodes").Value
+                renameNodes = g_inventorApplication.ActiveEditDocument.PropertySets.Item("D5CDD505-2E9C-101B-9397-08002B2CF9AE").Item("RenameBrowserNodes").Value
             Catch ex As Exception
 
             End Try
