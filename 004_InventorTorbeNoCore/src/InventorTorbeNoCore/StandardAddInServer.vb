@@ -62,7 +62,7 @@ Namespace InventorTorbeNoCore
             Dim ButtonSmallPicture As stdole.IPictureDisp = PictureDispConverter.ToIPictureDisp(LoadBitmapNoLock(commonDir & "\CDT16white.ico"))
             ' Deactivate looks controls up by the internal name "TorbeNoTool".
             ' "TorbeNoAbout" below is used the same way.
-            m_TorbeNoButton = oCmdDefs.AddButtonDefinition("Copy Design" & System.Environment.NewLine & "Tool", "TorbeNoTool", CommandTypesEnum.kShapeEditCmdType, "{b46b8f81-e1e2-468d-aedc-05454f1eb6eb}", "", "", ButtonSmallPicture, ButtonPicture, ButtonDisplayEnum.kAlwaysDisplayText)
+            m_TorbeNoButton = oCmdDefs.AddButtonDefinition("Copy Design" & System.Environment.NewLine & "Tool", "TorbeNoTool", CommandTypesEnum.kShapeEditCmdType, g_addInClientID, "", "", ButtonSmallPicture, ButtonPicture, ButtonDisplayEnum.kAlwaysDisplayText)
             With m_TorbeNoButton.ProgressiveToolTip
                 .Description = "Copy the active assembly with new file and folder names!"
                 .ExpandedDescription = "This tool can be used instead of all the existing copy tools." & "All options that you expect in a good copy design tool are there and if not,we will try to include them in the next release."
@@ -74,7 +74,7 @@ Namespace InventorTorbeNoCore
             End With
             ButtonPicture = PictureDispConverter.ToIPictureDisp(LoadBitmapNoLock(commonDir & "\About32.ico"))
             ButtonSmallPicture = PictureDispConverter.ToIPictureDisp(LoadBitmapNoLock(commonDir & "\About16.ico"))
-            m_EldeVoCDAboutButton = oCmdDefs.AddButtonDefinition("About Copy Design Tool", "TorbeNoAbout", CommandTypesEnum.kShapeEditCmdType, "{b46b8f81-e1e2-468d-aedc-05454f1eb6eb}", "", "", ButtonSmallPicture, ButtonPicture, ButtonDisplayEnum.kAlwaysDisplayText)
+            m_EldeVoCDAboutButton = oCmdDefs.AddButtonDefinition("About Copy Design Tool", "TorbeNoAbout", CommandTypesEnum.kShapeEditCmdType, g_addInClientID, "", "", ButtonSmallPicture, ButtonPicture, ButtonDisplayEnum.kAlwaysDisplayText)
             With m_EldeVoCDAboutButton.ProgressiveToolTip
                 .Title = "Copy Design Tool"
                 .Description = "Find your Copy Design Tool license status"
@@ -219,14 +219,14 @@ Namespace InventorTorbeNoCore
             Try
                 EldeVoAssemblepanel = TabAssemble.RibbonPanels("RibbonUIEldeVoPanel")
             Catch ex As Exception
-                EldeVoAssemblepanel = TabAssemble.RibbonPanels.Add("EldeVo", "RibbonUIEldeVoPanel", "{b46b8f81-e1e2-468d-aedc-05454f1eb6eb}", "id_PanelP_ShowPanels", True)
+                EldeVoAssemblepanel = TabAssemble.RibbonPanels.Add("EldeVo", "RibbonUIEldeVoPanel", g_addInClientID, "id_PanelP_ShowPanels", True)
             End Try
             Dim TabWeld As RibbonTab = RibbonsCol("Assembly").RibbonTabs("id_TabWeld")
 
             Try
                 EldeVoWeldpanel = TabWeld.RibbonPanels("RibbonUIEldeVoPanel")
             Catch ex As Exception
-                EldeVoWeldpanel = TabWeld.RibbonPanels.Add("EldeVo", "RibbonUIEldeVoPanel", "{b46b8f81-e1e2-468d-aedc-05454f1eb6eb}", "id_PanelP_ShowPanels", True)
+                EldeVoWeldpanel = TabWeld.RibbonPanels.Add("EldeVo", "RibbonUIEldeVoPanel", g_addInClientID, "id_PanelP_ShowPanels", True)
             End Try
 
             EldeVoAssemblepanel.CommandControls.AddButton(m_TorbeNoButton, True, True,, False)
