@@ -24,9 +24,9 @@ Public Class StandardAddInServer
     ''' C:\AddIns\common-files.
     ''' </summary>
     Private commonDir As String = Directory.GetParent(AssemblyFolder).FullName & "\common-files"
-    Private EldeVoDesignCopyExist As String = IO.Path.Combine(AssemblyFolder, "CopyDesign.exe")
+    Private EldeVoDesignCopyPath As String = IO.Path.Combine(AssemblyFolder, "CopyDesign.exe")
     Private EldeVoActivationExist As String = IO.Path.Combine(AssemblyFolder, "EldevoConnect.dll")
-    Private EldeVoMigrationExist As String = IO.Path.Combine(AssemblyFolder, "EldeVoMigration.dll")
+    Private EldeVoMigrationPath As String = IO.Path.Combine(AssemblyFolder, "EldeVoMigration.dll")
 
 #Region "global variables"
 
@@ -74,7 +74,7 @@ Public Class StandardAddInServer
         g_inventorApplication = addInSiteObject.Application
 
 
-        iVersion = Convert.ToInt32(g_inventorApplication.SoftwareVersion.Major)
+        iVersion = g_inventorApplication.SoftwareVersion.Major
 
 
         ' Icon work: load the 32x32 and 16x16 icons from the resources.
@@ -151,7 +151,7 @@ Public Class StandardAddInServer
     ''' </summary>
     Public Sub Deactivate() Implements ApplicationAddInServer.Deactivate
 
-        Dim hasToClearRibbon As Boolean = False
+        Dim isPublishToolPresent As Boolean = False
 
         Try
             m_TorbeNoButton.Delete()
@@ -163,7 +163,7 @@ Public Class StandardAddInServer
                 For Each oControl As CommandControl In EldeVoAssemblepanel.CommandControls
                     ' Another control with EldeVoPublishTool in the shared panel means the
                     ' panels must stay, so only this add-in's controls are removed.
-                    If oControl.InternalName = "EldeVoPublishTool" Then hasToClearRibbon = True
+                    If oControl.InternalName = "EldeVoPublishTool" Then isPublishToolPresent = True
                     If oControl.InternalName = "TorbeNoTool" Then oControl.Delete()
                 Next
                 For Each oControl As CommandControl In EldeVoAssemblepanel.SlideoutControls
@@ -180,7 +180,7 @@ Public Class StandardAddInServer
             End If
             ' Panel deletion is attempted only when no publish tool shares them. Failures,
             ' such as panels that still hold controls, are swallowed.
-            If hasToClearRibbon = False Then
+            If isPublishToolPresent = False Then
                 Try
                     EldeVoAssemblepanel.Delete()
                     EldeVoWeldpanel.Delete()
@@ -342,7 +342,7 @@ Public Class StandardAddInServer
         designprojectPath = designProject.FullFileName
         Dim designprojectName As String = designProject.Name
 
-        Dim vaultPath As String = designProject.ContentCenterPath
+        Dim projectContentCenterPath As String = designProject.ContentCenterPath
         Dim DesignDataPath As String = designProject.DesignDataPath
         Dim ProjectLibraryPath As String = ""
 
@@ -469,7 +469,7 @@ Public Class StandardAddInServer
             migration,
             CDTlic.ToString,
             designprojectPath,
-            vaultPath,
+            projectContentCenterPath,
             tempcContentCenterPath,
             ignoreList,
             workSpacePath,
@@ -482,7 +482,7 @@ Public Class StandardAddInServer
 
 
         Dim proc As New Process()
-        proc.StartInfo.FileName = EldeVoDesignCopyExist
+        proc.StartInfo.FileName = EldeVoDesignCopyPath
         proc.StartInfo.UseShellExecute = False
         proc.EnableRaisingEvents = True
 
@@ -534,15 +534,15 @@ Public Class StandardAddInServer
         ' The migration object is created once and kept, and SuppressedFiles depends on it
         ' existing.
         If gi_EldeVoMigration Is Nothing Then
-            Dim ass1 As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationExist))
-            gi_EldeVoMigration = ass1.CreateInstance("MatPropMigration.MigrationManager")
+            Dim migrationAssembly As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationPath))
+            gi_EldeVoMigration = migrationAssembly.CreateInstance("MatPropMigration.MigrationManager")
         End If
         gi_EldeVoMigration.IV = g_inventorApplication
         gi_EldeVoMigration.CommonFilesPath = commonDir
-        Dim US As Integer = gi_EldeVoMigration.CheckMigration
+        Dim migrationState As Integer = gi_EldeVoMigration.CheckMigration
         ' ignoreList is only filled here and is forwarded as an argument of the copy program.
         ignoreList = gi_EldeVoMigration.ignoreList
-        Return US
+        Return migrationState
     End Function
 
     Public Function SuppressedFiles() As Integer
@@ -558,9 +558,9 @@ Public Class StandardAddInServer
     Public Sub RenameBrowserNodes()
 
         ' Each call loads the library again and creates a new BrowserNodes instance.
-        Dim ass1 As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationExist))
-        Dim g_browserNodes = ass1.CreateInstance("MatPropMigration.BrowserNodes")
-        g_browserNodes.RenameBrowserNodes(g_inventorApplication)
+        Dim migrationAssembly As System.Reflection.Assembly = System.Reflection.Assembly.Load(System.IO.File.ReadAllBytes(EldeVoMigrationPath))
+        Dim browserNodes = migrationAssembly.CreateInstance("MatPropMigration.BrowserNodes")
+        browserNodes.RenameBrowserNodes(g_inventorApplication)
 
     End Sub
 
@@ -617,10 +617,9 @@ Public Class StandardAddInServer
 
     Private Sub Proc_Exited(sender As Object, e As EventArgs)
         Dim proc As Process = DirectCast(sender, Process)
-        Dim exitCode As Integer = proc.ExitCode
 
         ' Exit code 1 shows a message, and all other exit codes are ignored.
-        Select Case exitCode
+        Select Case proc.ExitCode
             Case 1
                 MsgBox("Error in string")
             Case Else
@@ -677,15 +676,13 @@ Public Class StandardAddInServer
                                 _keepListening = False
                                 Exit While
                             Case message.Equals("GET_SCHEMES", StringComparison.OrdinalIgnoreCase)
-                                Dim s As String = getNumberingSchemes()
-                                sw.WriteLine(s)
+                                sw.WriteLine(getNumberingSchemes())
                             Case message.StartsWith("GET_NUMBERS", StringComparison.OrdinalIgnoreCase)
                                 ' Expected format is GET_NUMBERS;scheme;count;argument. For
                                 ' example, "GET_NUMBERS;Default;3;x" asks for 3 numbers, and
                                 ' the count must parse as an integer.
-                                Dim t As String() = message.Split(";")
-                                Dim s As String = getNumbers(t(1), Integer.Parse(t(2)), t(3))
-                                sw.WriteLine(s)
+                                Dim splittedLine As String() = message.Split(";")
+                                sw.WriteLine(getNumbers(splittedLine(1), Integer.Parse(splittedLine(2)), splittedLine(3)))
                             Case Else
                                 sw.WriteLine("ONBEKEND_COMMAND")
                         End Select

@@ -23,9 +23,9 @@ Namespace InventorTorbeNoCore
         Dim AssemblyFolder As String = IO.Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
         Dim LibFolder As String = IO.Path.Combine(AssemblyFolder, "Lib")
         Dim commonDir As String = (Directory.GetParent(AssemblyFolder).FullName) & "\common-files"
-        Dim EldeVoDesignCopyExist As String = IO.Path.Combine(AssemblyFolder, "CopyDesign.exe")
+        Dim EldeVoDesignCopyPath As String = IO.Path.Combine(AssemblyFolder, "CopyDesign.exe")
         Dim EldeVoActivationExist As String = IO.Path.Combine(AssemblyFolder, "EldevoConnect.dll")
-        Dim EldeVoMigrationExist As String = IO.Path.Combine(AssemblyFolder, "EldeVoMigrationCore.dll")
+        Dim EldeVoMigrationPath As String = IO.Path.Combine(AssemblyFolder, "EldeVoMigrationCore.dll")
         Dim CDTlic As Boolean
         Dim strVersion As String = Nothing
         Dim iVersion As Integer
@@ -52,7 +52,7 @@ Namespace InventorTorbeNoCore
 
             g_inventorApplication = addInSiteObject.Application
             ' iVersion gates the Vault project-type step in the copy command (greater than 25).
-            iVersion = Convert.ToInt32(g_inventorApplication.SoftwareVersion.Major)
+            iVersion = g_inventorApplication.SoftwareVersion.Major
             strVersion = "Inventor " & g_inventorApplication.SoftwareVersion.DisplayVersion
 
             m_uiEvents = g_inventorApplication.UserInterfaceManager.UserInterfaceEvents
@@ -62,7 +62,7 @@ Namespace InventorTorbeNoCore
             Dim ButtonSmallPicture As stdole.IPictureDisp = PictureDispConverter.ToIPictureDisp(LoadBitmapNoLock(commonDir & "\CDT16white.ico"))
             ' Deactivate looks controls up by the internal name "TorbeNoTool".
             ' "TorbeNoAbout" below is used the same way.
-            m_TorbeNoButton = oCmdDefs.AddButtonDefinition("Copy Design" & System.Environment.NewLine & "Tool", "TorbeNoTool", CommandTypesEnum.kShapeEditCmdType, "{b46b8f81-e1e2-468d-aedc-05454f1eb6eb}", "", "", ButtonSmallPicture, ButtonPicture, ButtonDisplayEnum.kAlwaysDisplayText)
+            m_TorbeNoButton = oCmdDefs.AddButtonDefinition("Copy Design" & System.Environment.NewLine & "Tool", "TorbeNoTool", CommandTypesEnum.kShapeEditCmdType, g_addInClientID, "", "", ButtonSmallPicture, ButtonPicture, ButtonDisplayEnum.kAlwaysDisplayText)
             With m_TorbeNoButton.ProgressiveToolTip
                 .Description = "Copy the active assembly with new file and folder names!"
                 .ExpandedDescription = "This tool can be used instead of all the existing copy tools." & "All options that you expect in a good copy design tool are there and if not,we will try to include them in the next release."
@@ -74,7 +74,7 @@ Namespace InventorTorbeNoCore
             End With
             ButtonPicture = PictureDispConverter.ToIPictureDisp(LoadBitmapNoLock(commonDir & "\About32.ico"))
             ButtonSmallPicture = PictureDispConverter.ToIPictureDisp(LoadBitmapNoLock(commonDir & "\About16.ico"))
-            m_EldeVoCDAboutButton = oCmdDefs.AddButtonDefinition("About Copy Design Tool", "TorbeNoAbout", CommandTypesEnum.kShapeEditCmdType, "{b46b8f81-e1e2-468d-aedc-05454f1eb6eb}", "", "", ButtonSmallPicture, ButtonPicture, ButtonDisplayEnum.kAlwaysDisplayText)
+            m_EldeVoCDAboutButton = oCmdDefs.AddButtonDefinition("About Copy Design Tool", "TorbeNoAbout", CommandTypesEnum.kShapeEditCmdType, g_addInClientID, "", "", ButtonSmallPicture, ButtonPicture, ButtonDisplayEnum.kAlwaysDisplayText)
             With m_EldeVoCDAboutButton.ProgressiveToolTip
                 .Title = "Copy Design Tool"
                 .Description = "Find your Copy Design Tool license status"
@@ -99,22 +99,22 @@ Namespace InventorTorbeNoCore
                 m_EldeVoCDAboutButton.Delete()
                 m_EldeVoCDAboutButton = Nothing
 
-                Dim isVaultPresent As Boolean = False
+                Dim isPublishToolPresent As Boolean = False
 
                 Dim oControl As CommandControl
-                Dim oControl2 As CommandControl
+                Dim oSlideoutControl As CommandControl
 
                 If EldeVoAssemblepanel IsNot Nothing Then
                     For Each oControl In EldeVoAssemblepanel.CommandControls
-                        If oControl.InternalName = "EldeVoPublishTool" Then isVaultPresent = True
+                        If oControl.InternalName = "EldeVoPublishTool" Then isPublishToolPresent = True
                         If oControl.InternalName = "TorbeNoTool" Then
                             oControl.Delete()
                         End If
                     Next
 
-                    For Each oControl2 In EldeVoAssemblepanel.SlideoutControls
-                        If oControl2.InternalName = "TorbeNoAbout" Then
-                            oControl2.Delete()
+                    For Each oSlideoutControl In EldeVoAssemblepanel.SlideoutControls
+                        If oSlideoutControl.InternalName = "TorbeNoAbout" Then
+                            oSlideoutControl.Delete()
                         End If
                     Next
                 End If
@@ -126,16 +126,16 @@ Namespace InventorTorbeNoCore
                         End If
                     Next
 
-                    For Each oControl2 In EldeVoWeldpanel.SlideoutControls
-                        If oControl2.InternalName = "TorbeNoAbout" Then
-                            oControl2.Delete()
+                    For Each oSlideoutControl In EldeVoWeldpanel.SlideoutControls
+                        If oSlideoutControl.InternalName = "TorbeNoAbout" Then
+                            oSlideoutControl.Delete()
                         End If
                     Next
                 End If
 
                 ' The panels are kept when a EldeVoPublishTool control was found, because that
                 ' tool still uses them. Only the assembly panel is checked for it.
-                If isVaultPresent = False Then
+                If isPublishToolPresent = False Then
                     Try
                         EldeVoAssemblepanel.Delete()
                         EldeVoWeldpanel.Delete()
@@ -200,7 +200,7 @@ Namespace InventorTorbeNoCore
                 ' If the activation add-in is already loaded, Newtonsoft.Json is loaded from this
                 ' folder up front. Otherwise the resolve handler supplies it on demand.
                 If checkActivate Then
-                    Dim asm = Reflection.Assembly.LoadFrom(IO.Path.Combine(AssemblyFolder, "Newtonsoft.Json.dll"))
+                    Reflection.Assembly.LoadFrom(IO.Path.Combine(AssemblyFolder, "Newtonsoft.Json.dll"))
                 Else
                     AddHandler AppDomain.CurrentDomain.AssemblyResolve, AddressOf MyResolveEventHandler
                 End If
@@ -219,14 +219,14 @@ Namespace InventorTorbeNoCore
             Try
                 EldeVoAssemblepanel = TabAssemble.RibbonPanels("RibbonUIEldeVoPanel")
             Catch ex As Exception
-                EldeVoAssemblepanel = TabAssemble.RibbonPanels.Add("EldeVo", "RibbonUIEldeVoPanel", "{b46b8f81-e1e2-468d-aedc-05454f1eb6eb}", "id_PanelP_ShowPanels", True)
+                EldeVoAssemblepanel = TabAssemble.RibbonPanels.Add("EldeVo", "RibbonUIEldeVoPanel", g_addInClientID, "id_PanelP_ShowPanels", True)
             End Try
             Dim TabWeld As RibbonTab = RibbonsCol("Assembly").RibbonTabs("id_TabWeld")
 
             Try
                 EldeVoWeldpanel = TabWeld.RibbonPanels("RibbonUIEldeVoPanel")
             Catch ex As Exception
-                EldeVoWeldpanel = TabWeld.RibbonPanels.Add("EldeVo", "RibbonUIEldeVoPanel", "{b46b8f81-e1e2-468d-aedc-05454f1eb6eb}", "id_PanelP_ShowPanels", True)
+                EldeVoWeldpanel = TabWeld.RibbonPanels.Add("EldeVo", "RibbonUIEldeVoPanel", g_addInClientID, "id_PanelP_ShowPanels", True)
             End Try
 
             EldeVoAssemblepanel.CommandControls.AddButton(m_TorbeNoButton, True, True,, False)
@@ -252,40 +252,38 @@ Namespace InventorTorbeNoCore
             ' 2025".
             If g_inventorApplication.SoftwareVersion.Major > 29 Then
                 Dim SV As String = g_inventorApplication.SoftwareVersion.DisplayVersion.Substring(0, 4)
-                Dim SV2 As String = "C:\Program Files\Autodesk\Inventor Apprentice Server " & g_inventorApplication.SoftwareVersion.DisplayVersion.Substring(0, 4) & "\Bin\ApprenticeRegSvr.exe"
-                If IO.File.Exists(SV2) = False Then
-                    Dim res As DialogResult = MessageBox.Show("Apprentice Server " & SV & " is not installed" & vbCrLf & "Click OK to visit the downloadpage.", "Copy Design Tool", MessageBoxButtons.OKCancel, MessageBoxIcon.Warning)
+                Dim regSvrPath As String = "C:\Program Files\Autodesk\Inventor Apprentice Server " & g_inventorApplication.SoftwareVersion.DisplayVersion.Substring(0, 4) & "\Bin\ApprenticeRegSvr.exe"
+                If IO.File.Exists(regSvrPath) = False Then
                     ' Only OK ends the command. Cancel carries on with the copy.
-                    If res = DialogResult.OK Then
-                        Dim url As String = "https://vendor.example/download-trial/"
-                        Dim psi As New ProcessStartInfo(url) With {
+                    If MessageBox.Show("Apprentice Server " & SV & " is not installed" & vbCrLf & "Click OK to visit the downloadpage.", "Copy Design Tool", MessageBoxButtons.OKCancel, MessageBoxIcon.Warning) = DialogResult.OK Then
+                        Dim psi As New ProcessStartInfo("https://vendor.example/download-trial/") With {
                             .UseShellExecute = True
                         }
                         Process.Start(psi)
                         Exit Sub
                     End If
                 Else
-                    registerApprentice(SV, SV2)
+                    registerApprentice(SV, regSvrPath)
                 End If
             End If
 
             ' The edit target can differ from the top-level document. If its file is not on disk,
             ' File.Exists returns False (an empty name included), and the top-level document is
             ' used instead.
-            Dim originalFullFileName As String = CType(g_inventorApplication.ActiveEditDocument, Inventor.Document).FullFileName
+            Dim originalFullFileName As String = g_inventorApplication.ActiveEditDocument.FullFileName
             If Not IO.File.Exists(originalFullFileName) Then
-                originalFullFileName = CType(g_inventorApplication.ActiveDocument, Inventor.Document).FullFileName
+                originalFullFileName = g_inventorApplication.ActiveDocument.FullFileName
             End If
             openNewCopy = Nothing
-            Dim cCSuppressingStatus As String = Nothing
+            Dim cCDesktopPath As String = Nothing
             Dim cCPath As String = Nothing
             Dim dpPath As String = Nothing
             Dim cCAccessOption As ContentCenterAccessOptionEnum = Nothing
             Try
                 ' The second argument is filled by reference. If the call throws, cCPath stays
                 ' Nothing and is sent as "<EMPTY>".
-                g_inventorApplication.ContentCenterOptions.GetAccessOption(cCAccessOption, cCSuppressingStatus)
-                cCPath = cCSuppressingStatus
+                g_inventorApplication.ContentCenterOptions.GetAccessOption(cCAccessOption, cCDesktopPath)
+                cCPath = cCDesktopPath
             Catch ex As Exception
 
             End Try
@@ -295,7 +293,7 @@ Namespace InventorTorbeNoCore
             Dim wSpacePath As String = proj.WorkspacePath
             dpPath = proj.FullFileName
             Dim prjName As String = proj.Name
-            Dim cCPath2 As String = proj.ContentCenterPath
+            Dim prjCCPath As String = proj.ContentCenterPath
             Dim ddPath As String = proj.DesignDataPath
             Dim libPath As String = ""
             ' The library paths go to a temp file, one "Name;Path" per line (e.g. "Lib;C:\Lib"),
@@ -323,8 +321,7 @@ Namespace InventorTorbeNoCore
             ' MigratedFiles must run before SuppressedFiles, because it creates the object
             ' SuppressedFiles depends on. A result of 3 ends the command, and any value outside 0
             ' to 3 leaves "0".
-            Dim migrated As Integer = MigratedFiles()
-            Select Case migrated
+            Select Case MigratedFiles()
                 Case 0
                     needsMigration = "0"
                 Case 1
@@ -344,7 +341,7 @@ Namespace InventorTorbeNoCore
             g_inventorApplication.SilentOperation = True
             Dim renameNodes As Boolean = False
             Try
-                renameNodes = CType(g_inventorApplication.ActiveEditDocument, Document).PropertySets.Item("D5CDD505-2E9C-101B-9397-08002B2CF9AE").Item("RenameBrowserNodes").Value
+                renameNodes = g_inventorApplication.ActiveEditDocument.PropertySets.Item("D5CDD505-2E9C-101B-9397-08002B2CF9AE").Item("RenameBrowserNodes").Value
             Catch ex As Exception
 
             End Try
@@ -352,8 +349,7 @@ Namespace InventorTorbeNoCore
             ' If renaming is accepted, this click only renames and no copy is started. The
             ' property is deleted so the next click will not ask again.
             If renameNodes Then
-                Dim dlgd As DialogResult = MessageBox.Show("Rename Browser Nodes?", "Eldevo Copy Design Tool", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-                If dlgd = DialogResult.Yes Then
+                If MessageBox.Show("Rename Browser Nodes?", "Eldevo Copy Design Tool", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                     RenameBrowserNodes()
                     Try
                         g_inventorApplication.ActiveEditDocument.PropertySets.Item("D5CDD505-2E9C-101B-9397-08002B2CF9AE").Item("RenameBrowserNodes").Delete()
@@ -393,8 +389,7 @@ Namespace InventorTorbeNoCore
             End Try
             Dim ProjectTypeAsInt As Integer = 0
             If checkVault = True And iVersion > 25 Then
-                Dim theActProject As DesignProject = dpm.ActiveDesignProject
-                Dim ProjType As DesignProjectTypeEnum = theActProject.ProjectType
+                Dim ProjType As DesignProjectTypeEnum = dpm.ActiveDesignProject.ProjectType
                 If ProjType = DesignProjectTypeEnum.kVaultMode Then ProjectTypeAsInt = findVaultVersion()
             End If
 
@@ -402,7 +397,7 @@ Namespace InventorTorbeNoCore
                                         needsMigration,
                                         CDTlic.ToString(),
                                         dpPath,
-                                        cCPath2,
+                                        prjCCPath,
                                         cCPath,
                                         ignoreList,
                                         wSpacePath,
@@ -413,15 +408,15 @@ Namespace InventorTorbeNoCore
                                         ProjectTypeAsInt.ToString()}
 
 
-            Dim proc1 As New Process()
-            proc1.StartInfo.FileName = EldeVoDesignCopyExist
-            proc1.StartInfo.UseShellExecute = False
-            proc1.EnableRaisingEvents = True
+            Dim proc As New Process()
+            proc.StartInfo.FileName = EldeVoDesignCopyPath
+            proc.StartInfo.UseShellExecute = False
+            proc.EnableRaisingEvents = True
             ' The arguments are positional, so reordering argList changes which value the tool
             ' receives in each slot. Each value is quoted by MakeArg.
-            proc1.StartInfo.Arguments = String.Join(" ", argList.Select(AddressOf MakeArg))
-            AddHandler proc1.Exited, AddressOf Proc_Exited
-            proc1.Start()
+            proc.StartInfo.Arguments = String.Join(" ", argList.Select(AddressOf MakeArg))
+            AddHandler proc.Exited, AddressOf Proc_Exited
+            proc.Start()
 
         End Sub
 
@@ -446,8 +441,7 @@ Namespace InventorTorbeNoCore
         End Sub
 
         Private Sub m_TorbeNoButton_OnHelp(Context As NameValueMap, ByRef HandlingCode As HandlingCodeEnum) Handles m_TorbeNoButton.OnHelp
-            Dim url As String = "https://vendor.example"
-            Dim psi As New ProcessStartInfo(url) With {
+            Dim psi As New ProcessStartInfo("https://vendor.example") With {
                 .UseShellExecute = True
             }
             Process.Start(psi)
@@ -456,8 +450,7 @@ Namespace InventorTorbeNoCore
         End Sub
 
         Private Sub m_EldeVoCDAboutButton_OnHelp(Context As NameValueMap, ByRef HandlingCode As HandlingCodeEnum) Handles m_EldeVoCDAboutButton.OnHelp
-            Dim url As String = "https://vendor.example"
-            Dim psi As New ProcessStartInfo(url) With {
+            Dim psi As New ProcessStartInfo("https://vendor.example") With {
                 .UseShellExecute = True
             }
             Process.Start(psi)
@@ -470,15 +463,15 @@ Namespace InventorTorbeNoCore
         ''' </summary>
         Function MigratedFiles() As Integer
             If gi_EldeVoMigration Is Nothing Then
-                Dim assembly = Reflection.Assembly.Load(IO.File.ReadAllBytes(EldeVoMigrationExist))
+                Dim assembly = Reflection.Assembly.Load(IO.File.ReadAllBytes(EldeVoMigrationPath))
                 gi_EldeVoMigration = assembly.CreateInstance("MatPropMigration.MigrationManager")
             End If
 
             gi_EldeVoMigration.IV = g_inventorApplication
             gi_EldeVoMigration.CommonFilesPath = commonDir
-            Dim count As Integer = gi_EldeVoMigration.CheckMigration
+            Dim migrationState As Integer = gi_EldeVoMigration.CheckMigration
             ignoreList = gi_EldeVoMigration.ignoreList
-            Return count
+            Return migrationState
 
         End Function
 
@@ -488,13 +481,12 @@ Namespace InventorTorbeNoCore
                 ' reported when the migration object does not exist.
                 Return Nothing
             End If
-            Dim count As Integer = gi_EldeVoMigration.CheckSuppressing
-            Return count
+            Return gi_EldeVoMigration.CheckSuppressing
         End Function
 
         Sub RenameBrowserNodes()
             If gi_BrowserNodes Is Nothing Then
-                Dim assembly = Reflection.Assembly.Load(IO.File.ReadAllBytes(EldeVoMigrationExist))
+                Dim assembly = Reflection.Assembly.Load(IO.File.ReadAllBytes(EldeVoMigrationPath))
                 gi_BrowserNodes = assembly.CreateInstance("MatPropMigration.BrowserNodes")
             End If
             gi_BrowserNodes.IV = g_inventorApplication
@@ -553,7 +545,7 @@ Namespace InventorTorbeNoCore
             Return Nothing
         End Function
 
-        Public Function registerApprentice(ByVal SV As String, ByVal SV2 As String)
+        Public Function registerApprentice(ByVal SV As String, ByVal regSvrPath As String)
             Dim prodKey As RegistryKey = Registry.ClassesRoot.OpenSubKey("CLSID\{C343ED84-A129-11d3-B799-0060B0F159EF}\InprocServer32")
 
             If prodKey IsNot Nothing Then
@@ -561,14 +553,13 @@ Namespace InventorTorbeNoCore
                 ' start with the Apprentice Server folder prefix. The registrar then runs elevated
                 ' through the "runas" verb.
                 If Not (prodKey.GetValue(Nothing).ToString().StartsWith("C:\Program Files\Autodesk\Inventor Apprentice Server")) Then
-                    Dim tempResult As DialogResult = MessageBox.Show("Apprentice Server " & SV & " is not registered" & vbCrLf & "Click YES to register.", "Copy Design Tool", MessageBoxButtons.YesNo, MessageBoxIcon.Warning)
-                    If tempResult = DialogResult.Yes Then
-                        Dim proc1_1 As Process = Process.Start(New ProcessStartInfo() With {
-                          .FileName = SV2,
+                    If MessageBox.Show("Apprentice Server " & SV & " is not registered" & vbCrLf & "Click YES to register.", "Copy Design Tool", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = DialogResult.Yes Then
+                        Dim proc As Process = Process.Start(New ProcessStartInfo() With {
+                          .FileName = regSvrPath,
                           .Arguments = "/install",
                           .Verb = "runas"})
-                        If proc1_1 IsNot Nothing Then proc1_1.WaitForExit()
-                        If proc1_1.ExitCode <> 0 Then
+                        If proc IsNot Nothing Then proc.WaitForExit()
+                        If proc.ExitCode <> 0 Then
                             MessageBox.Show("Registering has failed!" & vbCrLf & "Contact support@vendor.example for help.", "Copy Design Tool", MessageBoxButtons.OKCancel, MessageBoxIcon.Warning)
                         End If
                     End If
@@ -594,9 +585,8 @@ Namespace InventorTorbeNoCore
         ''' The Exited event handler runs off the UI thread. Only exit code 1 produces a message.
         ''' </summary>
         Private Sub Proc_Exited(ByVal sender As Object, ByVal e As EventArgs)
-            Dim pp As Process = CType(sender, Process)
-            Dim exitC As Integer = pp.ExitCode
-            Select Case exitC
+            Dim proc As Process = CType(sender, Process)
+            Select Case proc.ExitCode
                 Case 1
                     MsgBox("Error in string")
                 Case Else
@@ -651,8 +641,7 @@ Namespace InventorTorbeNoCore
                                     _keepListening = False
                                     Exit While
                                 Case line.Equals("GET_SCHEMES", StringComparison.OrdinalIgnoreCase)
-                                    Dim numberedSchemes As String = getNumberingSchemes()
-                                    writer.WriteLine(numberedSchemes)
+                                    writer.WriteLine(getNumberingSchemes())
                                 Case line.StartsWith("GET_NUMBERS", StringComparison.OrdinalIgnoreCase)
                                     ' The expected form is GET_NUMBERS;scheme;count;argument. For
                                     ' example, "GET_NUMBERS;S;3;X" calls getNumbers("S", 3, "X").
@@ -663,8 +652,7 @@ Namespace InventorTorbeNoCore
                                     If splittedLine.Length < 4 OrElse Not Integer.TryParse(splittedLine(2), requestedCount) Then
                                         writer.WriteLine(CType(Nothing, String))
                                     Else
-                                        Dim numberedPartNums As String = getNumbers(splittedLine(1), requestedCount, splittedLine(3))
-                                        writer.WriteLine(numberedPartNums)
+                                        writer.WriteLine(getNumbers(splittedLine(1), requestedCount, splittedLine(3)))
                                     End If
                                 Case Else
                                     ' Any other command gets this fixed reply, and the connection
