@@ -1,5 +1,4 @@
 Imports Inventor
-Imports MatPropWait
 Imports stdole
 Imports System.Drawing.Imaging
 Imports System.Runtime.InteropServices
