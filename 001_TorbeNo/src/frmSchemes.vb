@@ -4,7 +4,7 @@ Public Class frmSchemes
     Private CSVfileSchemes As String = Nothing
     Private CSVfileWorkCentersFolder As String = Nothing
 
-   Private Sub FfrmSchemes_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+   Private Sub frmSchemes_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Me.Text = My.Resources.strAppName & " [Schemes]"
 
         btnDelete.Image = My.Resources.Delete.ToBitmap
@@ -147,7 +147,7 @@ Public Class frmSchemes
     ''' <summary>
     ''' These defaults fill the new row when the user starts typing in it.
     ''' </summary>
-    Private Sub ddvgSchemes_DefaultValuesNeeded(sender As Object, e As DataGridViewRowEventArgs) Handles dvgSchemes.DefaultValuesNeeded
+    Private Sub dvgSchemes_DefaultValuesNeeded(sender As Object, e As DataGridViewRowEventArgs) Handles dvgSchemes.DefaultValuesNeeded
         Dim row As DataGridViewRow = e.Row
         row.Cells(2).Value = "-"
         row.Cells(4).Value = "0"
