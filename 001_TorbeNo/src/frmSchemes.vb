@@ -2,7 +2,7 @@ Imports System.IO
 
 Public Class frmSchemes
     Private CSVfileSchemes As String = Nothing
-    Private CSVfileWorkCentersFolder As String = Nothing
+    Private CSVfileSchemesFolder As String = Nothing
 
    Private Sub frmSchemes_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Me.Text = My.Resources.strAppName & " [Schemes]"
@@ -13,7 +13,7 @@ Public Class frmSchemes
         ' Tag must hold the full path of the schemes file before the form is shown. Its folder is
         ' created on save if missing.
         CSVfileSchemes = Me.Tag.ToString
-        CSVfileWorkCentersFolder = Path.GetDirectoryName(CSVfileSchemes)
+        CSVfileSchemesFolder = Path.GetDirectoryName(CSVfileSchemes)
 
         grpSchemes.Text = CSVfileSchemes
 
@@ -83,8 +83,8 @@ Public Class frmSchemes
         Try
             ' If the folder can't be created, only a message is shown and the write below is still
             ' attempted.
-            If Not Directory.Exists(Me.CSVfileWorkCentersFolder) Then
-                Directory.CreateDirectory(Me.CSVfileWorkCentersFolder)
+            If Not Directory.Exists(Me.CSVfileSchemesFolder) Then
+                Directory.CreateDirectory(Me.CSVfileSchemesFolder)
             End If
         Catch ex As Exception
             MessageBox.Show("Unable to create Matprop folder" & vbCrLf & "Create a folder 'Matprop' by hand in your 'Design Data' folder", My.Resources.strAppName, MessageBoxButtons.OK, MessageBoxIcon.Error)
