@@ -38,8 +38,8 @@ Partial Class frmDrawings
         Me.txtFindPrefix = New System.Windows.Forms.TextBox()
         Me.btnRename = New System.Windows.Forms.Button()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
-        Me.rbn1 = New System.Windows.Forms.RadioButton()
-        Me.rbn2 = New System.Windows.Forms.RadioButton()
+        Me.rbnPrefixSuffix = New System.Windows.Forms.RadioButton()
+        Me.rbnFindReplace = New System.Windows.Forms.RadioButton()
         Me.btnUndo = New System.Windows.Forms.Button()
         Me.grpDrawings.SuspendLayout()
         CType(Me.dvgDrawings, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -193,8 +193,8 @@ Partial Class frmDrawings
         'GroupBox1
         '
         Me.GroupBox1.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.GroupBox1.Controls.Add(Me.rbn1)
-        Me.GroupBox1.Controls.Add(Me.rbn2)
+        Me.GroupBox1.Controls.Add(Me.rbnPrefixSuffix)
+        Me.GroupBox1.Controls.Add(Me.rbnFindReplace)
         Me.GroupBox1.Controls.Add(Me.btnUndo)
         Me.GroupBox1.Controls.Add(Me.txtFindPrefix)
         Me.GroupBox1.Controls.Add(Me.btnRename)
@@ -208,27 +208,27 @@ Partial Class frmDrawings
         Me.GroupBox1.TabStop = False
         Me.GroupBox1.Text = "Renaming Options"
         '
-        'rbn1
+        'rbnPrefixSuffix
         '
-        Me.rbn1.AutoSize = True
-        Me.rbn1.Checked = True
-        Me.rbn1.Location = New System.Drawing.Point(8, 20)
-        Me.rbn1.Name = "rbn1"
-        Me.rbn1.Size = New System.Drawing.Size(101, 17)
-        Me.rbn1.TabIndex = 37
-        Me.rbn1.TabStop = True
-        Me.rbn1.Text = "Prefix and Suffix"
-        Me.rbn1.UseVisualStyleBackColor = True
+        Me.rbnPrefixSuffix.AutoSize = True
+        Me.rbnPrefixSuffix.Checked = True
+        Me.rbnPrefixSuffix.Location = New System.Drawing.Point(8, 20)
+        Me.rbnPrefixSuffix.Name = "rbnPrefixSuffix"
+        Me.rbnPrefixSuffix.Size = New System.Drawing.Size(101, 17)
+        Me.rbnPrefixSuffix.TabIndex = 37
+        Me.rbnPrefixSuffix.TabStop = True
+        Me.rbnPrefixSuffix.Text = "Prefix and Suffix"
+        Me.rbnPrefixSuffix.UseVisualStyleBackColor = True
         '
-        'rbn2
+        'rbnFindReplace
         '
-        Me.rbn2.AutoSize = True
-        Me.rbn2.Location = New System.Drawing.Point(8, 42)
-        Me.rbn2.Name = "rbn2"
-        Me.rbn2.Size = New System.Drawing.Size(109, 17)
-        Me.rbn2.TabIndex = 38
-        Me.rbn2.Text = "Find and Replace"
-        Me.rbn2.UseVisualStyleBackColor = True
+        Me.rbnFindReplace.AutoSize = True
+        Me.rbnFindReplace.Location = New System.Drawing.Point(8, 42)
+        Me.rbnFindReplace.Name = "rbnFindReplace"
+        Me.rbnFindReplace.Size = New System.Drawing.Size(109, 17)
+        Me.rbnFindReplace.TabIndex = 38
+        Me.rbnFindReplace.Text = "Find and Replace"
+        Me.rbnFindReplace.UseVisualStyleBackColor = True
         '
         'btnUndo
         '
@@ -283,6 +283,6 @@ Partial Class frmDrawings
     Friend WithEvents btnRename As Button
     Friend WithEvents GroupBox1 As GroupBox
     Friend WithEvents btnUndo As Button
-    Friend WithEvents rbn1 As RadioButton
-    Friend WithEvents rbn2 As RadioButton
+    Friend WithEvents rbnPrefixSuffix As RadioButton
+    Friend WithEvents rbnFindReplace As RadioButton
 End Class

@@ -44,7 +44,7 @@ Public Class frmDrawings
     End Sub
     Public Sub SetHandlers()
         AddHandler dvgDrawings.CellMouseClick, Sub() setButtons()
-        AddHandler rbn1.CheckedChanged, Sub() SetButtons2()
+        AddHandler rbnPrefixSuffix.CheckedChanged, Sub() SetButtons2()
         AddHandler txtFindPrefix.TextChanged, Sub() SetButtons3()
         AddHandler txtReplaceSuffix.TextChanged, Sub() SetButtons3()
     End Sub
@@ -59,14 +59,14 @@ Public Class frmDrawings
 
     End Sub
     Public Sub SetButtons2()
-        If rbn1.Checked Then
+        If rbnPrefixSuffix.Checked Then
             btnRename.Enabled = False
             lblFindPrefix.Text = "Prefix:"
             lblReplaceSuffix.Text = "Suffix:"
             txtFindPrefix.Clear()
             txtReplaceSuffix.Clear()
         End If
-        If rbn2.Checked Then
+        If rbnFindReplace.Checked Then
             btnRename.Enabled = False
             lblFindPrefix.Text = "Find text:"
             lblReplaceSuffix.Text = "Replace with:"
@@ -223,11 +223,11 @@ Public Class frmDrawings
 
                 dvgDrawings.Rows(iRows).Cells(2).Style.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
                 cName = dvgDrawings.Rows(iRows).Cells(2).Value
-                If rbn1.Checked Then
+                If rbnPrefixSuffix.Checked Then
                     ' The prefix and suffix wrap the current new name, so they stack. Renaming "A"
                     ' twice with prefix "X_" gives "X_X_A".
                     dvgDrawings.Rows(iRows).Cells(2).Value = fPrefix & dvgDrawings.Rows(iRows).Cells(2).Value & rSuffix
-                ElseIf rbn2.Checked AndAlso fPrefix <> "" Then
+                ElseIf rbnFindReplace.Checked AndAlso fPrefix <> "" Then
                     ' An empty find text finds nothing.
                     dvgDrawings.Rows(iRows).Cells(2).Value = cName.Replace(fPrefix, rSuffix)
                 End If
