@@ -44,9 +44,9 @@ Public Class frmDrawings
     End Sub
     Public Sub SetHandlers()
         AddHandler dvgDrawings.CellMouseClick, Sub() setButtons()
-        AddHandler rbnPrefixSuffix.CheckedChanged, Sub() SetButtons2()
-        AddHandler txtFindPrefix.TextChanged, Sub() SetButtons3()
-        AddHandler txtReplaceSuffix.TextChanged, Sub() SetButtons3()
+        AddHandler rbnPrefixSuffix.CheckedChanged, Sub() SetRenameOption()
+        AddHandler txtFindPrefix.TextChanged, Sub() CheckRenameTexts()
+        AddHandler txtReplaceSuffix.TextChanged, Sub() CheckRenameTexts()
     End Sub
     Public Sub setButtons()
         If dvgDrawings.SelectedCells.Count > 1 Then
@@ -58,7 +58,7 @@ Public Class frmDrawings
         ShowThumbnail(strCurrentRow)
 
     End Sub
-    Public Sub SetButtons2()
+    Public Sub SetRenameOption()
         If rbnPrefixSuffix.Checked Then
             btnRename.Enabled = False
             lblFindPrefix.Text = "Prefix:"
@@ -75,7 +75,7 @@ Public Class frmDrawings
         End If
 
     End Sub
-    Public Sub SetButtons3()
+    Public Sub CheckRenameTexts()
         ' Rename is enabled only when neither box holds an illegal character. The second check can
         ' only disable it. Empty boxes count as valid. OK follows, once drawings were found.
         If CheckChars(txtFindPrefix) Then
