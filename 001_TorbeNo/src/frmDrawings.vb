@@ -54,8 +54,7 @@ Public Class frmDrawings
         Else
             btnRename.Text = "Rename"
         End If
-        Dim strCurrentRow As String = dvgDrawings.Rows(dvgDrawings.CurrentRow.Index).Cells(1).Tag
-        ShowThumbnail(strCurrentRow)
+        ShowThumbnail(dvgDrawings.Rows(dvgDrawings.CurrentRow.Index).Cells(1).Tag)
 
     End Sub
     Public Sub SetRenameOption()
@@ -134,8 +133,7 @@ Public Class frmDrawings
 
         Dim iCRow As Integer = dvgDrawings.CurrentRow.Index
         If dvgDrawings.IsCurrentCellDirty Then
-            Dim iCColum As Integer = dvgDrawings.CurrentCell.ColumnIndex
-            Select Case iCColum
+            Select Case dvgDrawings.CurrentCell.ColumnIndex
                 Case 0
                     ' ChangeRowState runs before CommitEdit, so it reads the check box value from
                     ' before the click. True there means the row is being unchecked.

@@ -8,7 +8,6 @@ Public Class frmHistory
         Dim iCount As Integer
         Dim DesignCount As String = Nothing
         Dim Design As String = Nothing
-        Dim strDesign As String
         Dim arDesign() As String
         Dim objItem As ListViewItem
         Try
@@ -27,9 +26,8 @@ Public Class frmHistory
                 lvwHistory.Items.Remove(objItem)
                 Exit For
             End Try
-            strDesign = Design
             ' Entries are split on ";"; field 0 is skipped, and fields 1 to 4 must exist.
-            arDesign = strDesign.Split(CChar(";"))
+            arDesign = Design.Split(CChar(";"))
             objItem.SubItems.Add(arDesign(1))
             objItem.SubItems.Add(arDesign(2))
             objItem.SubItems.Add(arDesign(3))

@@ -190,8 +190,6 @@ Public Class frmSchemes
         btnNew.Enabled = True
 
         Dim zeros As String = Nothing
-        Dim strpart As String
-        Dim strassy As String
 
         ' The digit count is the length of the Digits text, not its value. For project "2017",
         ' separator "-", prefixes "P"/"A" and "####", the example shows "2017-P0000" and
@@ -199,10 +197,8 @@ Public Class frmSchemes
         For i = 1 To CStr(dvgSchemes.Rows(iCurRow).Cells(7).Value).Length
             zeros &= "0"
         Next
-        strpart = dvgSchemes.Rows(iCurRow).Cells(1).Value & dvgSchemes.Rows(iCurRow).Cells(2).Value & dvgSchemes.Rows(iCurRow).Cells(3).Value & zeros
-        strassy = dvgSchemes.Rows(iCurRow).Cells(1).Value & dvgSchemes.Rows(iCurRow).Cells(2).Value & dvgSchemes.Rows(iCurRow).Cells(5).Value & zeros
-        txtExamplePart.Text = strpart
-        txtExampleAssy.Text = strassy
+        txtExamplePart.Text = dvgSchemes.Rows(iCurRow).Cells(1).Value & dvgSchemes.Rows(iCurRow).Cells(2).Value & dvgSchemes.Rows(iCurRow).Cells(3).Value & zeros
+        txtExampleAssy.Text = dvgSchemes.Rows(iCurRow).Cells(1).Value & dvgSchemes.Rows(iCurRow).Cells(2).Value & dvgSchemes.Rows(iCurRow).Cells(5).Value & zeros
         grpExample.Text = "Example: " & dvgSchemes.Rows(iCurRow).Cells(0).Value
     End Sub
 
