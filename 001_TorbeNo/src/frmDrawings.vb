@@ -1,5 +1,4 @@
 Imports Inventor
-Imports MatPropWait
 Imports stdole
 Imports System.Drawing.Imaging
 Imports System.Runtime.InteropServices
@@ -45,9 +44,9 @@ Public Class frmDrawings
     End Sub
     Public Sub SetHandlers()
         AddHandler dvgDrawings.CellMouseClick, Sub() setButtons()
-        AddHandler rbn1.CheckedChanged, Sub() SetButtons2()
-        AddHandler txtFindPrefix.TextChanged, Sub() SetButtons3()
-        AddHandler txtReplaceSuffix.TextChanged, Sub() SetButtons3()
+        AddHandler rbnPrefixSuffix.CheckedChanged, Sub() SetRenameOption()
+        AddHandler txtFindPrefix.TextChanged, Sub() CheckRenameTexts()
+        AddHandler txtReplaceSuffix.TextChanged, Sub() CheckRenameTexts()
     End Sub
     Public Sub setButtons()
         If dvgDrawings.SelectedCells.Count > 1 Then
@@ -55,19 +54,18 @@ Public Class frmDrawings
         Else
             btnRename.Text = "Rename"
         End If
-        Dim strCurrentRow As String = dvgDrawings.Rows(dvgDrawings.CurrentRow.Index).Cells(1).Tag
-        ShowThumbnail(strCurrentRow)
+        ShowThumbnail(dvgDrawings.Rows(dvgDrawings.CurrentRow.Index).Cells(1).Tag)
 
     End Sub
-    Public Sub SetButtons2()
-        If rbn1.Checked Then
+    Public Sub SetRenameOption()
+        If rbnPrefixSuffix.Checked Then
             btnRename.Enabled = False
             lblFindPrefix.Text = "Prefix:"
             lblReplaceSuffix.Text = "Suffix:"
             txtFindPrefix.Clear()
             txtReplaceSuffix.Clear()
         End If
-        If rbn2.Checked Then
+        If rbnFindReplace.Checked Then
             btnRename.Enabled = False
             lblFindPrefix.Text = "Find text:"
             lblReplaceSuffix.Text = "Replace with:"
@@ -76,7 +74,7 @@ Public Class frmDrawings
         End If
 
     End Sub
-    Public Sub SetButtons3()
+    Public Sub CheckRenameTexts()
         ' Rename is enabled only when neither box holds an illegal character. The second check can
         ' only disable it. Empty boxes count as valid. OK follows, once drawings were found.
         If CheckChars(txtFindPrefix) Then
@@ -135,8 +133,7 @@ Public Class frmDrawings
 
         Dim iCRow As Integer = dvgDrawings.CurrentRow.Index
         If dvgDrawings.IsCurrentCellDirty Then
-            Dim iCColum As Integer = dvgDrawings.CurrentCell.ColumnIndex
-            Select Case iCColum
+            Select Case dvgDrawings.CurrentCell.ColumnIndex
                 Case 0
                     ' ChangeRowState runs before CommitEdit, so it reads the check box value from
                     ' before the click. True there means the row is being unchecked.
@@ -224,11 +221,11 @@ Public Class frmDrawings
 
                 dvgDrawings.Rows(iRows).Cells(2).Style.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
                 cName = dvgDrawings.Rows(iRows).Cells(2).Value
-                If rbn1.Checked Then
+                If rbnPrefixSuffix.Checked Then
                     ' The prefix and suffix wrap the current new name, so they stack. Renaming "A"
                     ' twice with prefix "X_" gives "X_X_A".
                     dvgDrawings.Rows(iRows).Cells(2).Value = fPrefix & dvgDrawings.Rows(iRows).Cells(2).Value & rSuffix
-                ElseIf rbn2.Checked AndAlso fPrefix <> "" Then
+                ElseIf rbnFindReplace.Checked AndAlso fPrefix <> "" Then
                     ' An empty find text finds nothing.
                     dvgDrawings.Rows(iRows).Cells(2).Value = cName.Replace(fPrefix, rSuffix)
                 End If

@@ -2,9 +2,9 @@ Imports System.IO
 
 Public Class frmSchemes
     Private CSVfileSchemes As String = Nothing
-    Private CSVfileWorkCentersFolder As String = Nothing
+    Private CSVfileSchemesFolder As String = Nothing
 
-   Private Sub FfrmSchemes_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+   Private Sub frmSchemes_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Me.Text = My.Resources.strAppName & " [Schemes]"
 
         btnDelete.Image = My.Resources.Delete.ToBitmap
@@ -13,7 +13,7 @@ Public Class frmSchemes
         ' Tag must hold the full path of the schemes file before the form is shown. Its folder is
         ' created on save if missing.
         CSVfileSchemes = Me.Tag.ToString
-        CSVfileWorkCentersFolder = Path.GetDirectoryName(CSVfileSchemes)
+        CSVfileSchemesFolder = Path.GetDirectoryName(CSVfileSchemes)
 
         grpSchemes.Text = CSVfileSchemes
 
@@ -83,8 +83,8 @@ Public Class frmSchemes
         Try
             ' If the folder can't be created, only a message is shown and the write below is still
             ' attempted.
-            If Not Directory.Exists(Me.CSVfileWorkCentersFolder) Then
-                Directory.CreateDirectory(Me.CSVfileWorkCentersFolder)
+            If Not Directory.Exists(Me.CSVfileSchemesFolder) Then
+                Directory.CreateDirectory(Me.CSVfileSchemesFolder)
             End If
         Catch ex As Exception
             MessageBox.Show("Unable to create Matprop folder" & vbCrLf & "Create a folder 'Matprop' by hand in your 'Design Data' folder", My.Resources.strAppName, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -147,7 +147,7 @@ Public Class frmSchemes
     ''' <summary>
     ''' These defaults fill the new row when the user starts typing in it.
     ''' </summary>
-    Private Sub ddvgSchemes_DefaultValuesNeeded(sender As Object, e As DataGridViewRowEventArgs) Handles dvgSchemes.DefaultValuesNeeded
+    Private Sub dvgSchemes_DefaultValuesNeeded(sender As Object, e As DataGridViewRowEventArgs) Handles dvgSchemes.DefaultValuesNeeded
         Dim row As DataGridViewRow = e.Row
         row.Cells(2).Value = "-"
         row.Cells(4).Value = "0"
@@ -190,8 +190,6 @@ Public Class frmSchemes
         btnNew.Enabled = True
 
         Dim zeros As String = Nothing
-        Dim strpart As String
-        Dim strassy As String
 
         ' The digit count is the length of the Digits text, not its value. For project "2017",
         ' separator "-", prefixes "P"/"A" and "####", the example shows "2017-P0000" and
@@ -199,10 +197,8 @@ Public Class frmSchemes
         For i = 1 To CStr(dvgSchemes.Rows(iCurRow).Cells(7).Value).Length
             zeros &= "0"
         Next
-        strpart = dvgSchemes.Rows(iCurRow).Cells(1).Value & dvgSchemes.Rows(iCurRow).Cells(2).Value & dvgSchemes.Rows(iCurRow).Cells(3).Value & zeros
-        strassy = dvgSchemes.Rows(iCurRow).Cells(1).Value & dvgSchemes.Rows(iCurRow).Cells(2).Value & dvgSchemes.Rows(iCurRow).Cells(5).Value & zeros
-        txtExamplePart.Text = strpart
-        txtExampleAssy.Text = strassy
+        txtExamplePart.Text = dvgSchemes.Rows(iCurRow).Cells(1).Value & dvgSchemes.Rows(iCurRow).Cells(2).Value & dvgSchemes.Rows(iCurRow).Cells(3).Value & zeros
+        txtExampleAssy.Text = dvgSchemes.Rows(iCurRow).Cells(1).Value & dvgSchemes.Rows(iCurRow).Cells(2).Value & dvgSchemes.Rows(iCurRow).Cells(5).Value & zeros
         grpExample.Text = "Example: " & dvgSchemes.Rows(iCurRow).Cells(0).Value
     End Sub
 
