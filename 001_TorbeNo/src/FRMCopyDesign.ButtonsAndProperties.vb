@@ -1,5 +1,4 @@
 Imports System.IO
-Imports EldeVoDialogs
 Imports System.Security.Cryptography
 
 Partial Public Class FRMCopyDesign

@@ -5,7 +5,6 @@ Imports System.Runtime.InteropServices
 Imports Microsoft.Win32
 Imports stdole
 Imports System
-Imports EldeVoWait.Waitmessage
 Imports System.Collections.Generic
 Imports System.ComponentModel
 Imports System.Threading
