@@ -155,9 +155,8 @@ Partial Public Class FRMCopyDesign
             btnEditSchemes.Enabled = True
             pnlScheme.Visible = True
             pnlReplace.Visible = True
-            Dim oCheck As Boolean = True
             ' Select Case True runs the first branch whose radio button is checked.
-            Select Case oCheck
+            Select Case True
                 Case rbn1.Checked
                     btnRename.Enabled = False
                     lblFindPrefix.Text = "Prefix:"

@@ -649,9 +649,8 @@ Partial Public Class FRMCopyDesign
         Dim sCodeNummer As String = Path.GetFileName(sTarget1)
 
         Dim iFind As Integer
-        Dim iCase As Integer = oWelke
 
-        Select Case iCase
+        Select Case oWelke
 
             Case 1
                 sCodeNummer = sOldString & sCodeNummer & sNewString

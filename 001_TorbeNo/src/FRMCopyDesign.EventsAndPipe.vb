@@ -50,7 +50,7 @@ Partial Public Class FRMCopyDesign
                 If args.Name.Substring(0, args.Name.IndexOf(",")) = "EldevoDialogs" Then
                     structfolderpath = My.Application.Info.DirectoryPath & "\"
                 Else
-                    structfolderpath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString & "\GalroroMD\Assemblies\"
+                    structfolderpath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\GalroroMD\Assemblies\"
                 End If
                 Return System.Reflection.Assembly.LoadFrom(structfolderpath + args.Name.Substring(0, args.Name.IndexOf(",")) + ".dll")
             End If
@@ -71,7 +71,7 @@ Partial Public Class FRMCopyDesign
             Dim hti As DataGridView.HitTestInfo = DataGridView1.HitTest(e.X, e.Y)
             If hti.Type = DataGridViewHitTestType.Cell Then
                 ' The context menu is offered only on column 3, the new-name cells.
-                If hti.ColumnIndex.ToString = 3 Then
+                If hti.ColumnIndex = 3 Then
                     DataGridView1.ContextMenuStrip = cms1
                 Else
                     DataGridView1.ContextMenuStrip = Nothing
@@ -321,8 +321,7 @@ Partial Public Class FRMCopyDesign
                         NewPath.Add(sPart)
                     Next
                     If NewPath.Count > 0 Then
-                        Dim NewDirectory As String = String.Join("\", NewPath)
-                        DataGridView1.Rows(i).Cells(6).Value = NewDirectory
+                        DataGridView1.Rows(i).Cells(6).Value = String.Join("\", NewPath)
                     End If
                     NewPath = Nothing
                 End If

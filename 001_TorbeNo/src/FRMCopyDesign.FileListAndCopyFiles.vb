@@ -235,7 +235,6 @@ Partial Public Class FRMCopyDesign
     End Sub
 
     Public Function findTarget(oSource As String) As String
-        Dim targetPath As String
         Dim targetFile As String = txtDirectoryPath.Text & "\" & txtNewName.Text & ".iam"
         ' One is added to also cut the separator after the workspace. "D:\WS" is 5 characters, so
         ' the cut is 6 and "D:\WS\Sub\a.ipt" becomes "Sub\a.ipt". It is cut only from sources inside
@@ -369,10 +368,7 @@ Partial Public Class FRMCopyDesign
             End If
         End If
 
-        targetPath = targetFile
-
-
-        Return targetPath
+        Return targetFile
 
     End Function
 
@@ -398,8 +394,7 @@ Partial Public Class FRMCopyDesign
             isCustomPart = False
         End Try
 
-        Dim bIsCustomPart As Boolean = isCustomPart
-        Return bIsCustomPart
+        Return isCustomPart
     End Function
 
     ''' <summary>

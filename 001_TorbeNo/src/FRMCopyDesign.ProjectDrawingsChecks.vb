@@ -88,8 +88,7 @@ Partial Public Class FRMCopyDesign
 
     Public Function FindDrawingInWSP() As String   'find drawingfilename in workspacepath 
 
-        Dim DrgPathName As String = Nothing
-        Return DrgPathName
+        Return Nothing
     End Function
 
     ''' <summary>

@@ -106,19 +106,17 @@ Partial Public Class FRMCopyDesign
 
         Dim strSchemePrefix As String = Nothing
         Dim strSchemeSuffix As String = Nothing
-        Dim oPartNrNew As String
         Dim oName As String
 
         If rbn1.Checked = True Then
             ' Option 1 wraps the old number, e.g. "A-" & "100" & "-B" gives "A-100-B".
-            oName = CType(Me.txtFindText.Text, String) & CType(oPartNrOld, String) & CType(Me.txtReplaceText.Text, String)
+            oName = Me.txtFindText.Text & oPartNrOld & Me.txtReplaceText.Text
         ElseIf rbn2.Checked = True Then
-            strSchemePrefix = CType(Me.txtFindText.Text, String)
-            strSchemeSuffix = CType(Me.txtReplaceText.Text, String)
+            strSchemePrefix = Me.txtFindText.Text
+            strSchemeSuffix = Me.txtReplaceText.Text
             ' Option 2 replaces text inside the number, e.g. "100-X" with "X" to "Y" gives
             ' "100-Y". An empty find text makes Replace throw.
-            oPartNrNew = oPartNrOld.Replace(strSchemePrefix, strSchemeSuffix)
-            oName = oPartNrNew
+            oName = oPartNrOld.Replace(strSchemePrefix, strSchemeSuffix)
         Else
             oName = oPartNrOld
         End If
@@ -293,7 +291,7 @@ Partial Public Class FRMCopyDesign
         For i = 0 To intRows - 1
             'remove trimchar for non default utf-8
             If i > 0 Then
-                Arr(i, 0) = Arr(i, 0).ToString.Remove(0, 1)
+                Arr(i, 0) = Arr(i, 0).Remove(0, 1)
             End If
             ' Column 0 holds the scheme name; columns 4 and 6 of the first matching row take the
             ' new part and assembly counters.

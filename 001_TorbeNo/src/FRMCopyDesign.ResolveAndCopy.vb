@@ -597,7 +597,7 @@ Partial Public Class FRMCopyDesign
                             Else
                                 For r As Integer = 0 To DataGridView1.RowCount - 1
                                     If Path.GetFileName(oIdrawDes.ReferencedFileDescriptor.FullFileName) = DataGridView1.Rows(r).Cells(2).Value Then
-                                        oFile = CStr(CStr(CStr(DataGridView1.Rows(r).Cells(6).Value) + "\" + CStr(DataGridView1.Rows(r).Cells(3).Value) + Path.GetExtension(oIdrawDes.ReferencedFileDescriptor.FullFileName)))
+                                        oFile = CStr(DataGridView1.Rows(r).Cells(6).Value) + "\" + CStr(DataGridView1.Rows(r).Cells(3).Value) + Path.GetExtension(oIdrawDes.ReferencedFileDescriptor.FullFileName)
                                         oIdrawDes.ReferencedFileDescriptor.ReplaceReference(oFile)
                                         Exit For
                                     End If

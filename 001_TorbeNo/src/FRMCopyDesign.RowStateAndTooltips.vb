@@ -334,10 +334,9 @@ Partial Public Class FRMCopyDesign
         End If
     End Sub
 
-    Public Sub iAssembliesResolveRefs(strProjectFile9 As String)
+    Public Sub iAssembliesResolveRefs(strProjectFile As String)
 
         Dim iAssembly As Inventor.ApprenticeServerDocument = Nothing
-        Dim strProjectFile As String = strProjectFile9
         Dim designProj As Inventor.DesignProject
         designProj = apprenticeServer.DesignProjectManager.DesignProjects.ItemByName(strProjectFile)
         Try

@@ -82,10 +82,9 @@ Partial Public Class FRMCopyDesign
 
         If File.Exists(Path.Combine(My.Application.Info.DirectoryPath, "EldevoDialogs.dll")) Then oDialogExist = True
 
-        Dim i As Integer = Size.Height
         ' The label sits 57 pixels above the bottom edge of the form, so a height of 600 puts it
         ' at y 543.
-        lblProgressExport.Location = New Point(450, i - 57)
+        lblProgressExport.Location = New Point(450, Size.Height - 57)
         lblProgressExport.Text = "Loading..."
 
         btnBrowse.Image = My.Resources.SearchFolder16.ToBitmap
@@ -193,8 +192,7 @@ Partial Public Class FRMCopyDesign
             ' window is never shown.
             oADoc = apprenticeServer.Open(oAssyFile)
         Catch ex As Exception
-            Dim oVer As String = apprenticeServer.SoftwareVersion.DisplayVersion
-            MessageBox.Show("Installed Apprentice Server version: " & oVer & vbCrLf &
+            MessageBox.Show("Installed Apprentice Server version: " & apprenticeServer.SoftwareVersion.DisplayVersion & vbCrLf &
                             "Build: " & apprenticeServer.SoftwareVersion.BuildIdentifier & vbCrLf & vbCrLf &
                             ex.ToString, strAppName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
