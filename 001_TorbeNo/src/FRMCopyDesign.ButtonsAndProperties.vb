@@ -452,14 +452,14 @@ Partial Public Class FRMCopyDesign
             ' values, the old file name and the browser node flag are written only to the assembly
             ' and the grid files.
             If My.Settings.UpdatePartNumber = True Then
-                FlushToDocument(oAssy, oPropsIDSummary, 5, Nothing)
+                FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
             End If
             If My.Settings.ResetRevision = True Then
                 FlushToDocument(oAssy, oPropsIDString, 9, oRevisionNumber)
                 FlushToDocument(oAssy, oPropsIDSummary, 17, oRevisionStatus)
                 FlushToDocument(oAssy, oPropsIDSummary, 40, oRevisionDesignState.ToString)
                 If My.Settings.NewCreationDate = True Then
-                    FlushToDocument(oAssy, oPropsIDSummary, 4, Nothing)
+                    FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                 End If
             End If
 
@@ -494,11 +494,11 @@ Partial Public Class FRMCopyDesign
             If File.Exists(oFileNewDrawing) Then
                 oAssy = apprenticeServer.Open(oFileNewDrawing)
                 If My.Settings.UpdatePartNumber = True Then
-                    FlushToDocument(oAssy, oPropsIDSummary, 5, Nothing)
+                    FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
                 End If
                 If My.Settings.ResetRevision = True Then
                     If My.Settings.NewCreationDate = True Then
-                        FlushToDocument(oAssy, oPropsIDSummary, 4, Nothing)
+                        FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                     End If
                 End If
                 Try
@@ -525,14 +525,14 @@ Partial Public Class FRMCopyDesign
                     oAssy = apprenticeServer.Open(DataGridView1.Rows(i).Cells(3).Tag)
                     Try
                         If My.Settings.UpdatePartNumber = True Then
-                            FlushToDocument(oAssy, oPropsIDSummary, 5, Nothing)
+                            FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
                         End If
                         If My.Settings.ResetRevision = True Then
                             FlushToDocument(oAssy, oPropsIDString, 9, oRevisionNumber)
                             FlushToDocument(oAssy, oPropsIDSummary, 17, oRevisionStatus)
                             FlushToDocument(oAssy, oPropsIDSummary, 40, oRevisionDesignState.ToString)
                             If My.Settings.NewCreationDate = True Then
-                                FlushToDocument(oAssy, oPropsIDSummary, 4, Nothing)
+                                FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                             End If
                         End If
 
@@ -580,11 +580,11 @@ Partial Public Class FRMCopyDesign
                             Continue For
                         Else
                             If My.Settings.UpdatePartNumber = True Then
-                                FlushToDocument(oAssy, oPropsIDSummary, 5, Nothing)
+                                FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
                             End If
                             If My.Settings.ResetRevision = True Then
                                 If My.Settings.NewCreationDate = True Then
-                                    FlushToDocument(oAssy, oPropsIDSummary, 4, Nothing)
+                                    FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                                 End If
                             End If
                         End If
@@ -616,11 +616,11 @@ Partial Public Class FRMCopyDesign
             oAssy = apprenticeServer.Open(oFileLink)
             Try
                 If My.Settings.UpdatePartNumber = True Then
-                    FlushToDocument(oAssy, oPropsIDSummary, 5, Nothing)
+                    FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
                 End If
                 If My.Settings.ResetRevision = True Then
                     If My.Settings.NewCreationDate = True Then
-                        FlushToDocument(oAssy, oPropsIDSummary, 4, Nothing)
+                        FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                     End If
                 End If
             Catch ex As Exception

@@ -215,8 +215,7 @@ Partial Public Class FRMCopyDesign
         If My.Settings.FindAD Then
             Dim mssg As DialogResult = MessageBox.Show(FindDrawingList.Count & " drawings need to be searched. This can take a long time." & vbCrLf & "Click 'OK' to proceed or 'CANCEL' to quit the operation." & vbCrLf & "(Uncheck 'Find Accompanying Drawings' in the Settings dialog)", strAppName, MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
 
-            ' 1 is DialogResult.OK.
-            If mssg = 1 Then
+            If mssg = DialogResult.OK Then
                 Dim frm As New WaitWnd.WaitWndFun
                 frm.Show()
 

@@ -24,12 +24,12 @@ Partial Public Class FRMCopyDesign
         ' Values 997, 998 and 999 are not property IDs; they select named custom properties. Any
         ' other value returns Nothing.
         Select Case strPropID
-            Case 4
+            Case Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties
                 oProperty = oCustPropSet.ItemByPropId(strPropID)
                 ' Short date in the current culture, the same format written to "Copied on".
                 oProperty.Value = Date.Now.ToString("d")
 
-            Case 5
+            Case Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties
                 oProperty = oCustPropSet.ItemByPropId(strPropID)
                 If My.Settings.UseFileNames Then
                     oProperty.Value = Path.GetFileNameWithoutExtension(oPropertiesDoc.FullFileName)
@@ -515,7 +515,7 @@ Partial Public Class FRMCopyDesign
 
         oPropPartNr = oPartDoc.PropertySets.Item("{32853F0F-3444-11D1-9E93-0060B03C1CA6}")
 
-        oPartNrOld = oPropPartNr.ItemByPropId(29).Value
+        oPartNrOld = oPropPartNr.ItemByPropId(Inventor.PropertiesForDesignTrackingPropertiesEnum.kDescriptionDesignTrackingProperties).Value
 
         ' An empty property shows the placeholder text.
         If oPartNrOld = Nothing Then
