@@ -346,7 +346,7 @@ Partial Public Class FRMCopyDesign
 
     End Sub
 
-    Private Sub btnRename_Click_1(sender As System.Object, e As System.EventArgs) Handles btnRename.Click
+    Private Sub btnRename_Click(sender As System.Object, e As System.EventArgs) Handles btnRename.Click
         TargetFiles()
         Dim orignalString As String = Nothing
         Dim oldString As String = Nothing

@@ -58,7 +58,7 @@ Partial Public Class FRMCopyDesign
         Return Nothing
     End Function
 
-    Private Sub frmSheetMetalExport_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frmCopyDesign_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         My.Settings.FormPositionMain = (New Point(Location.X, Location.Y))
         My.Settings.Save()
@@ -254,7 +254,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Runs on mouse click. The toggle button is shown only when the Tag holds a file path.
     ''' </summary>
-    Private Sub txtNewName_TextChanged(sender As Object, e As EventArgs) Handles txtNewName.MouseClick
+    Private Sub txtNewName_MouseClick(sender As Object, e As EventArgs) Handles txtNewName.MouseClick
 
         If txtNewName.Tag = Nothing Then
             btnToggle.Visible = False

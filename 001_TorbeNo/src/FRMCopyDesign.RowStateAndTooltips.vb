@@ -265,13 +265,13 @@ Partial Public Class FRMCopyDesign
             tt1.SetToolTip(picWarning, ttMessage1 & vbCrLf & vbCrLf & ttMessage2)
         End If
     End Sub
-    Private Sub btnUndo_MouseHoversender(SEnder As Object, e As System.EventArgs) Handles btnUndo.MouseHover
+    Private Sub btnUndo_MouseHover(sender As Object, e As System.EventArgs) Handles btnUndo.MouseHover
         tt1.ToolTipTitle = Nothing
         tt1.ToolTipIcon = ToolTipIcon.None
         tt1.SetToolTip(btnUndo, "Undo Renaming")
     End Sub
 
-    Private Sub btnAssembly_MouseHoversender(SEnder As Object, e As System.EventArgs) Handles btnAssembly.MouseHover
+    Private Sub btnAssembly_MouseHover(sender As Object, e As System.EventArgs) Handles btnAssembly.MouseHover
         tt1.ToolTipTitle = Nothing
         tt1.ToolTipIcon = ToolTipIcon.None
         ' Tag "0" means the assembly numbering scheme is currently off.
@@ -282,7 +282,7 @@ Partial Public Class FRMCopyDesign
         End If
 
     End Sub
-    Private Sub btnClearPath_MouseHoversender(Sender As Object, e As System.EventArgs) Handles btnClearPath.MouseHover
+    Private Sub btnClearPath_MouseHover(sender As Object, e As System.EventArgs) Handles btnClearPath.MouseHover
         tt1.ToolTipTitle = Nothing
         tt1.ToolTipIcon = ToolTipIcon.None
         ' While the text is "Source Path", no new tooltip is set, so the previous one stays.

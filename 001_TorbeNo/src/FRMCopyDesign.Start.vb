@@ -362,7 +362,7 @@ Partial Public Class FRMCopyDesign
         f.Close()
     End Sub
 
-    Private Sub frmSheetMetalExport_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmCopyDesign_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Location = New Point(My.Settings.FormPositionMain.X, My.Settings.FormPositionMain.Y)
         ' The whole form must fit inside the working area of one single screen. A form that spans
         ' two monitors is therefore centred as well.
