@@ -8,34 +8,34 @@ Partial Public Class FRMCopyDesign
     ''' Set handlers.
     ''' </summary>
     Sub SetHandlers()
-        ' SetButtons2 only saves the checkbox states to My.Settings, so these option boxes can
+        ' SetButtonsOptions only saves the checkbox states to My.Settings, so these option boxes can
         ' share one handler.
-        AddHandler txtDirectoryPath.TextChanged, AddressOf SetButtons
-        AddHandler txtNewName.TextChanged, AddressOf SetButtons1
-        AddHandler chkLibraryFiles.CheckedChanged, AddressOf SetButtons2
-        AddHandler chkKeepFolders.CheckedChanged, AddressOf SetButtons5
-        AddHandler chkUpdatePartNumber.CheckedChanged, AddressOf SetButtons2
-        AddHandler chkResetRevision.CheckedChanged, AddressOf SetButtons2
-        AddHandler chkCopyDrawings.CheckedChanged, AddressOf SetButtons2
-        AddHandler chkCopyProjectFile.CheckedChanged, AddressOf SetButtons2
-        AddHandler chkCopyLinkedFiles.CheckedChanged, AddressOf SetButtons2
-        AddHandler rbn1.CheckedChanged, AddressOf SetButtons3
-        AddHandler rbn2.CheckedChanged, AddressOf SetButtons3
-        AddHandler rbn3.CheckedChanged, AddressOf SetButtons3
-        AddHandler rbn4.CheckedChanged, AddressOf SetButtons3
-        AddHandler cboSchemes.SelectedIndexChanged, AddressOf aktie1
-        AddHandler txtFindText.TextChanged, AddressOf SetButtons4
-        AddHandler txtReplaceText.TextChanged, AddressOf SetButtons4
-        AddHandler rbn1F.CheckedChanged, AddressOf SetButtons6
-        AddHandler rbn2F.CheckedChanged, AddressOf SetButtons6
-        AddHandler txtFindTextFolder.TextChanged, AddressOf SetButtons7
-        AddHandler txtReplaceTextFolder.TextChanged, AddressOf SetButtons7
+        AddHandler txtDirectoryPath.TextChanged, AddressOf SetButtonsDirectory
+        AddHandler txtNewName.TextChanged, AddressOf SetButtonsNewName
+        AddHandler chkLibraryFiles.CheckedChanged, AddressOf SetButtonsOptions
+        AddHandler chkKeepFolders.CheckedChanged, AddressOf SetButtonsKeepFolders
+        AddHandler chkUpdatePartNumber.CheckedChanged, AddressOf SetButtonsOptions
+        AddHandler chkResetRevision.CheckedChanged, AddressOf SetButtonsOptions
+        AddHandler chkCopyDrawings.CheckedChanged, AddressOf SetButtonsOptions
+        AddHandler chkCopyProjectFile.CheckedChanged, AddressOf SetButtonsOptions
+        AddHandler chkCopyLinkedFiles.CheckedChanged, AddressOf SetButtonsOptions
+        AddHandler rbn1.CheckedChanged, AddressOf SetButtonsFileNaming
+        AddHandler rbn2.CheckedChanged, AddressOf SetButtonsFileNaming
+        AddHandler rbn3.CheckedChanged, AddressOf SetButtonsFileNaming
+        AddHandler rbn4.CheckedChanged, AddressOf SetButtonsFileNaming
+        AddHandler cboSchemes.SelectedIndexChanged, AddressOf SetSchemeTextboxes
+        AddHandler txtFindText.TextChanged, AddressOf SetButtonsReplaceText
+        AddHandler txtReplaceText.TextChanged, AddressOf SetButtonsReplaceText
+        AddHandler rbn1F.CheckedChanged, AddressOf SetButtonsFolderNaming
+        AddHandler rbn2F.CheckedChanged, AddressOf SetButtonsFolderNaming
+        AddHandler txtFindTextFolder.TextChanged, AddressOf SetButtonsReplaceTextFolder
+        AddHandler txtReplaceTextFolder.TextChanged, AddressOf SetButtonsReplaceTextFolder
     End Sub
 
     ''' <summary>
     ''' Set buttons "Directory".
     ''' </summary>
-    Sub SetButtons()
+    Sub SetButtonsDirectory()
         ' Assigning the "Source Path" placeholder below raises TextChanged again. Setting bSP
         ' first makes that nested call do nothing; it is cleared again right after.
         If bSP = False Then
@@ -84,7 +84,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set buttons "New Name".
     ''' </summary>
-    Sub SetButtons1()
+    Sub SetButtonsNewName()
         ' In migration mode "2", txtNewName.Tag holds the drawing path. bTotalID makes sure TotalD
         ' drops by only one while the new name differs from the drawing name, and goes back up by
         ' one when the name matches again. For example, TotalD = 3 shows "Copy Drawings (2)" after
@@ -130,7 +130,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set buttons options.
     ''' </summary>
-    Sub SetButtons2()
+    Sub SetButtonsOptions()
         My.Settings.CopyLibraryFiles = chkLibraryFiles.Checked
         My.Settings.UpdatePartNumber = chkUpdatePartNumber.Checked
         My.Settings.CopyDrawings = chkCopyDrawings.Checked
@@ -148,7 +148,7 @@ Partial Public Class FRMCopyDesign
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
-    Sub SetButtons3(sender As Object, e As EventArgs)
+    Sub SetButtonsFileNaming(sender As Object, e As EventArgs)
         'Only use the CheckedChanged event when checking a RadioButton, not when unchecking
         '(otherwise it gets called twice, once by the one losing the check and once by the one gaining the check)
         If sender Is Nothing OrElse DirectCast(sender, RadioButton).Checked = True Then
@@ -214,7 +214,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set buttons "Replace text".
     ''' </summary>
-    Sub SetButtons4()
+    Sub SetButtonsReplaceText()
         If CheckChars(txtFindText) Then
             btnRename.Enabled = False
         Else
@@ -227,7 +227,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set buttons "Keep Folders".
     ''' </summary>
-    Sub SetButtons5()
+    Sub SetButtonsKeepFolders()
         ' The wait window covers the TargetFiles rescan, which runs with the new KeepFolders
         ' value.
         Dim oWait As New WaitWnd.WaitWndFun
@@ -235,7 +235,7 @@ Partial Public Class FRMCopyDesign
 
         My.Settings.KeepFolders = chkKeepFolders.Checked
         ' The setting is saved at once, before TargetFiles reads it. Its errors are swallowed, as
-        ' in SetButtons, so the wait window still closes.
+        ' in SetButtonsDirectory, so the wait window still closes.
         My.Settings.Save()
         Try
             TargetFiles()
@@ -256,7 +256,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set buttons "Folder prefix/suffix".
     ''' </summary>
-    Sub SetButtons6()
+    Sub SetButtonsFolderNaming()
         If rbn1F.Checked = True Then
             btnRenameFolder.Enabled = False
             lblFindPrefixFolder.Text = "Prefix:"
@@ -275,7 +275,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set buttons "Replace text Folder".
     ''' </summary>
-    Sub SetButtons7()
+    Sub SetButtonsReplaceTextFolder()
         If CheckChars(txtFindTextFolder) Then
             btnRenameFolder.Enabled = False
         Else
@@ -289,7 +289,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set Textboxes based on Scheme selection
     ''' </summary>
-    Sub aktie1()
+    Sub SetSchemeTextboxes()
         ' Scheme file line: fields split by ";" and each may be wrapped in quotes. Field 0 is the
         ' name. The part boxes take fields 1, 2, 3, 7 and 4, in that order. The assembly boxes
         ' take fields 1, 2, 5, 7 and 6.
@@ -343,7 +343,7 @@ Partial Public Class FRMCopyDesign
                         oTempSchemes = oSchemes(0).Trim(""""c)
                     End If
                 Next
-                ' Changing the selection raises SelectedIndexChanged, which runs aktie1 and fills
+                ' Changing the selection raises SelectedIndexChanged, which runs SetSchemeTextboxes and fills
                 ' the scheme boxes.
                 cboSchemes.SelectedItem = oTempSchemes
                 oLines.Clear()

@@ -537,7 +537,7 @@ Partial Public Class FRMCopyDesign
             btnAssembly.Tag = "1"
             My.Settings.AssemblyTag = "1"
 
-            aktie1()
+            SetSchemeTextboxes()
         Else
             btnAssembly.Image = My.Resources.InventorAssemblyEnabled16.ToBitmap
             txtScheme1a.Text = ""

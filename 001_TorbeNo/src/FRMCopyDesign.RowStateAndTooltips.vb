@@ -314,7 +314,7 @@ Partial Public Class FRMCopyDesign
         If txtDirectoryPath.Text = "Source Path" Or Not sMigration = "2" Then
             txtDirectoryPath.Text = ""
             txtDirectoryPath.ForeColor = Color.Gray
-            SetButtons()
+            SetButtonsDirectory()
         End If
     End Sub
 

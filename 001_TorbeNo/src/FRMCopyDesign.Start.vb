@@ -175,7 +175,7 @@ Partial Public Class FRMCopyDesign
         rbn2.Checked = My.Settings.FileNameReplace
         rbn3.Checked = My.Settings.FileNameScheme
 
-        SetButtons3(Nothing, Nothing)
+        SetButtonsFileNaming(Nothing, Nothing)
 
         If My.Settings.FindAD Then btnFindDrawings.Visible = True
 
