@@ -398,23 +398,23 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Create Properties
     ''' </summary>
-    ''' <param name="oAccList1"></param>
+    ''' <param name="oAccList"></param>
     ''' <returns>Integer.</returns>
     ''' <history>
     ''' 2023-04-16 Handle copy drawings and remove API.
     ''' </history>
-    Function CreateProps(oAccList1 As List(Of String)) As Integer
+    Function CreateProps(oAccList As List(Of String)) As Integer
         ' Returns the number of files whose properties were flushed. The main assembly and its
         ' drawing come first, then the yellow-marked grid rows with their drawings, then the files
-        ' in oAccList1.
+        ' in oAccList.
         Dim oUpdatedFiles As Integer = 0
         Dim oAssy As Inventor.ApprenticeServerDocument = Nothing
         Dim oFileNew As String = Nothing
         Dim oFileNewDrawing As String = Nothing
         ' The three set identifiers passed to FlushToDocument.
-        Dim oPropsIDString = "F29F85E0-4FF9-1068-AB91-08002B27B3D9"
-        Dim oPropsIDSummary = "32853F0F-3444-11D1-9E93-0060B03C1CA6"
-        Dim oPropsSet8 = "D5CDD505-2E9C-101B-9397-08002B2CF9AE"
+        Dim oPropsIDSummaryInformation = "F29F85E0-4FF9-1068-AB91-08002B27B3D9"
+        Dim oPropsIDDesignTracking = "32853F0F-3444-11D1-9E93-0060B03C1CA6"
+        Dim oPropsIDUserDefined = "D5CDD505-2E9C-101B-9397-08002B2CF9AE"
         Dim oSubFile As String = Nothing
         Dim oRevisionNumber As String = My.Settings.NewRevision
         Dim oRevisionStatus As String = My.Settings.NewRevisionStatus
@@ -452,23 +452,23 @@ Partial Public Class FRMCopyDesign
             ' values, the old file name and the browser node flag are written only to the assembly
             ' and the grid files.
             If My.Settings.UpdatePartNumber = True Then
-                FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
+                FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
             End If
             If My.Settings.ResetRevision = True Then
-                FlushToDocument(oAssy, oPropsIDString, 9, oRevisionNumber)
-                FlushToDocument(oAssy, oPropsIDSummary, 17, oRevisionStatus)
-                FlushToDocument(oAssy, oPropsIDSummary, 40, oRevisionDesignState.ToString)
+                FlushToDocument(oAssy, oPropsIDSummaryInformation, 9, oRevisionNumber)
+                FlushToDocument(oAssy, oPropsIDDesignTracking, 17, oRevisionStatus)
+                FlushToDocument(oAssy, oPropsIDDesignTracking, 40, oRevisionDesignState.ToString)
                 If My.Settings.NewCreationDate = True Then
-                    FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
+                    FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                 End If
             End If
 
             If My.Settings.StoreOldFileName = True Then
-                FlushToDocument(oAssy, oPropsSet8, 999, oAssyFile)
+                FlushToDocument(oAssy, oPropsIDUserDefined, 999, oAssyFile)
             End If
 
             If My.Settings.RenameBrowserNodes = True Then
-                FlushToDocument(oAssy, oPropsSet8, 997, "True")
+                FlushToDocument(oAssy, oPropsIDUserDefined, 997, "True")
             End If
         Catch ex As Exception
             CreateLogFile("    -- 0 error:  " & oFileNew, LogFile)
@@ -494,11 +494,11 @@ Partial Public Class FRMCopyDesign
             If File.Exists(oFileNewDrawing) Then
                 oAssy = apprenticeServer.Open(oFileNewDrawing)
                 If My.Settings.UpdatePartNumber = True Then
-                    FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
+                    FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
                 End If
                 If My.Settings.ResetRevision = True Then
                     If My.Settings.NewCreationDate = True Then
-                        FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
+                        FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                     End If
                 End If
                 Try
@@ -525,23 +525,23 @@ Partial Public Class FRMCopyDesign
                     oAssy = apprenticeServer.Open(DataGridView1.Rows(i).Cells(3).Tag)
                     Try
                         If My.Settings.UpdatePartNumber = True Then
-                            FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
+                            FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
                         End If
                         If My.Settings.ResetRevision = True Then
-                            FlushToDocument(oAssy, oPropsIDString, 9, oRevisionNumber)
-                            FlushToDocument(oAssy, oPropsIDSummary, 17, oRevisionStatus)
-                            FlushToDocument(oAssy, oPropsIDSummary, 40, oRevisionDesignState.ToString)
+                            FlushToDocument(oAssy, oPropsIDSummaryInformation, 9, oRevisionNumber)
+                            FlushToDocument(oAssy, oPropsIDDesignTracking, 17, oRevisionStatus)
+                            FlushToDocument(oAssy, oPropsIDDesignTracking, 40, oRevisionDesignState.ToString)
                             If My.Settings.NewCreationDate = True Then
-                                FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
+                                FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                             End If
                         End If
 
                         If My.Settings.StoreOldFileName = True Then
-                            FlushToDocument(oAssy, oPropsSet8, 999, DataGridView1.Rows(i).Cells(2).Tag)
+                            FlushToDocument(oAssy, oPropsIDUserDefined, 999, DataGridView1.Rows(i).Cells(2).Tag)
                         End If
 
                         If My.Settings.RenameBrowserNodes = True Then
-                            FlushToDocument(oAssy, oPropsSet8, 997, "True")
+                            FlushToDocument(oAssy, oPropsIDUserDefined, 997, "True")
                         End If
                     Catch ex As Exception
                         CreateLogFile("    -- 2 error:  " & DataGridView1.Rows(i).Cells(3).Tag, LogFile)
@@ -580,11 +580,11 @@ Partial Public Class FRMCopyDesign
                             Continue For
                         Else
                             If My.Settings.UpdatePartNumber = True Then
-                                FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
+                                FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
                             End If
                             If My.Settings.ResetRevision = True Then
                                 If My.Settings.NewCreationDate = True Then
-                                    FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
+                                    FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                                 End If
                             End If
                         End If
@@ -608,19 +608,19 @@ Partial Public Class FRMCopyDesign
         Next
 
         ' With no linked-file list, the count so far is returned.
-        If oAccList1 Is Nothing Then
+        If oAccList Is Nothing Then
             CreateProps = oUpdatedFiles
             Exit Function
         End If
-        For Each oFileLink As String In oAccList1
+        For Each oFileLink As String In oAccList
             oAssy = apprenticeServer.Open(oFileLink)
             Try
                 If My.Settings.UpdatePartNumber = True Then
-                    FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
+                    FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
                 End If
                 If My.Settings.ResetRevision = True Then
                     If My.Settings.NewCreationDate = True Then
-                        FlushToDocument(oAssy, oPropsIDSummary, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
+                        FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                     End If
                 End If
             Catch ex As Exception

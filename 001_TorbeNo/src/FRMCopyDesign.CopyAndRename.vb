@@ -213,8 +213,8 @@ Partial Public Class FRMCopyDesign
         lblProgressExport.Refresh()
         lblProgressExport.Text = "Resolving derived part references..."
 
-        Dim ioopied As Integer = ResolveDerivedPart()
-        CreateLogFile("Resolved derived parts: " & " " & ioopied, Me.LogFile)
+        Dim iCopiedDerived As Integer = ResolveDerivedPart()
+        CreateLogFile("Resolved derived parts: " & " " & iCopiedDerived, Me.LogFile)
 
 
         Dim oListDrawingAccomp As List(Of String) = Nothing
@@ -561,7 +561,7 @@ Partial Public Class FRMCopyDesign
 
         If rbn3.Checked = True Then
 
-            Dim msgExportiParts As Integer
+            Dim msgReserveNumbers As Integer
             ' Shows the range from the start value to the last number handed out. Example: start
             ' 41 with three parts renamed gives "[41 to 44]".
             Dim msgchoice As String = "Reserve the numbers for:" & vbNewLine & vbNewLine &
@@ -570,8 +570,8 @@ Partial Public Class FRMCopyDesign
                                         "Assemblies: " & " " & "[" &
                                         txtScheme5a.Text & " to " & assyNumber & "]"
 
-            msgExportiParts = MessageBox.Show(msgchoice, "Reserve Numbers", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-            If msgExportiParts = vbYes Then
+            msgReserveNumbers = MessageBox.Show(msgchoice, "Reserve Numbers", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            If msgReserveNumbers = vbYes Then
 
 
                 ' Undo does not touch fileNameSchemes, so numbers reserved here stay reserved
@@ -643,10 +643,10 @@ Partial Public Class FRMCopyDesign
     ''' text, and 3 returns the path unchanged. Example: "C:\Lib\Bolt" with 1, "A-" and "-B" gives
     ''' "C:\Lib\A-Bolt-B".
     ''' </summary>
-    Function iPartFolderNames(ByVal sTarget1 As String, ByVal sOldString As String, ByVal sNewString As String, ByVal oWelke As Integer) As String
+    Function iPartFolderNames(ByVal sTarget As String, ByVal sOldString As String, ByVal sNewString As String, ByVal oWelke As Integer) As String
 
 
-        Dim sCodeNummer As String = Path.GetFileName(sTarget1)
+        Dim sCodeNummer As String = Path.GetFileName(sTarget)
 
         Dim iFind As Integer
 
@@ -660,19 +660,19 @@ Partial Public Class FRMCopyDesign
 
             Case 3
 
-                Return sTarget1
+                Return sTarget
         End Select
 
         ' Removes part of sTarget after the last occurance of "\"
-        iFind = sTarget1.LastIndexOf("\"c)
+        iFind = sTarget.LastIndexOf("\"c)
         ' With no "\" in the path, iFind is -1 and the result is the new name alone.
-        sTarget1 = sTarget1.Remove((iFind + 1))
+        sTarget = sTarget.Remove((iFind + 1))
 
         ' Add the new filename to create the full path.
-        sTarget1 = sTarget1 & sCodeNummer
+        sTarget = sTarget & sCodeNummer
 
         'Return the new full path.
-        Return sTarget1
+        Return sTarget
 
     End Function
 

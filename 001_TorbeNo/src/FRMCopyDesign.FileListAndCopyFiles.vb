@@ -509,10 +509,10 @@ Partial Public Class FRMCopyDesign
 
         Try
             asyDoc = apprenticeServer.Open(rTarget)
-            Dim oAsmCompDef2 As AssemblyComponentDefinition
-            oAsmCompDef2 = asyDoc.ComponentDefinition
+            Dim oAsmCompDef As AssemblyComponentDefinition
+            oAsmCompDef = asyDoc.ComponentDefinition
             ' iAssembly factories go into iAssemblyList, the main copy included.
-            If oAsmCompDef2.IsiAssemblyFactory Then iAssemblyList.Add(rTarget)
+            If oAsmCompDef.IsiAssemblyFactory Then iAssemblyList.Add(rTarget)
         Catch ex As Exception
             CreateLogFile("    100-open new copied main assembly failed:  " & rTarget, LogFile)
         End Try

@@ -20,11 +20,11 @@ Partial Public Class FRMCopyDesign
                 ' The trailing "\" makes the last split element empty, so the loop below creates
                 ' every folder level; "C:\A\B" gives {"C:","A","B",""} and creates C:\A and then
                 ' C:\A\B.
-                Dim dXX() = (DrgPathName & "\").Split("\")
-                If dXX.Length > 1 Then
-                    Dim strNewPath As String = dXX(0)
-                    For j = 1 To dXX.Length - 2 'last slash doesn't hv to be created -> "-2"
-                        strNewPath = strNewPath & "\" & dXX(j)
+                Dim pathParts() = (DrgPathName & "\").Split("\")
+                If pathParts.Length > 1 Then
+                    Dim strNewPath As String = pathParts(0)
+                    For j = 1 To pathParts.Length - 2 'last slash doesn't hv to be created -> "-2"
+                        strNewPath = strNewPath & "\" & pathParts(j)
                         If Directory.Exists(strNewPath) = False Then
                             Try
                                 Directory.CreateDirectory(strNewPath)
@@ -96,9 +96,9 @@ Partial Public Class FRMCopyDesign
     ''' checked row, only its .iam file name is returned, and Nothing if the presentation references
     ''' no .iam.
     ''' </summary>
-    Function FindAssyInPresentation(x As String)
+    Function FindAssyInPresentation(oPresentationFile As String)
 
-        Dim oDoc As Inventor.ApprenticeServerDocument = apprenticeServer.Open(x)
+        Dim oDoc As Inventor.ApprenticeServerDocument = apprenticeServer.Open(oPresentationFile)
         Dim assyName As String = Nothing
 
         Dim oRefDocs As Inventor.DocumentDescriptors
@@ -165,7 +165,7 @@ Partial Public Class FRMCopyDesign
         Const IPJ_EXTENSION = ".ipj"
 
         Dim FilePath As String = Path.Combine(txtDirectoryPath.Text, txtNewName.Text & IPJ_EXTENSION)
-        strProjectFile999 = FilePath
+        strNewProjectFile = FilePath
         ' An existing project file must go first; if it cannot be deleted, nothing is created and
         ' only the log records it.
         If File.Exists(FilePath) Then
@@ -478,11 +478,11 @@ Partial Public Class FRMCopyDesign
         Return DrgPathName
     End Function
 
-    Sub CopyLocationCheck(DirectoryPath1 As String)
-        If DirectoryPath1 <> "Source Path" Then txtDirectoryPath.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
+    Sub CopyLocationCheck(DirectoryPath As String)
+        If DirectoryPath <> "Source Path" Then txtDirectoryPath.ForeColor = Color.FromKnownColor(KnownColor.WindowText)
         ' The workspace test is a case-sensitive prefix match; "Source Path" is the box's
         ' placeholder text.
-        If DirectoryPath1.StartsWith(WorkSpacePath) = True Or DirectoryPath1 = "Source Path" Then
+        If DirectoryPath.StartsWith(WorkSpacePath) = True Or DirectoryPath = "Source Path" Then
             If sMigration = "2" Then btnCopy.Enabled = False
 
             ' A Tag of "1" keeps whatever image is already shown.

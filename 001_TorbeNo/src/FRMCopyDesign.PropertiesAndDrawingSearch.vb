@@ -8,7 +8,7 @@ Imports System.Runtime.InteropServices
 Partial Public Class FRMCopyDesign
     Inherits System.Windows.Forms.Form
 
-    Function FlushToDocument(ByVal oPropertiesDoc As Inventor.ApprenticeServerDocument, ByVal strPropSet As String, ByVal strPropID As Integer, ByVal oValue As String) As Inventor.Property
+    Function FlushToDocument(ByVal oPropertiesDoc As Inventor.ApprenticeServerDocument, ByVal strPropSet As String, ByVal iPropID As Integer, ByVal oValue As String) As Inventor.Property
 
         Dim oProperty As Inventor.Property
         Dim oCustPropSet As Inventor.PropertySet
@@ -23,14 +23,14 @@ Partial Public Class FRMCopyDesign
 
         ' Values 997, 998 and 999 are not property IDs; they select named custom properties. Any
         ' other value returns Nothing.
-        Select Case strPropID
+        Select Case iPropID
             Case Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties
-                oProperty = oCustPropSet.ItemByPropId(strPropID)
+                oProperty = oCustPropSet.ItemByPropId(iPropID)
                 ' Short date in the current culture, the same format written to "Copied on".
                 oProperty.Value = Date.Now.ToString("d")
 
             Case Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties
-                oProperty = oCustPropSet.ItemByPropId(strPropID)
+                oProperty = oCustPropSet.ItemByPropId(iPropID)
                 If My.Settings.UseFileNames Then
                     oProperty.Value = Path.GetFileNameWithoutExtension(oPropertiesDoc.FullFileName)
                 Else
@@ -38,15 +38,15 @@ Partial Public Class FRMCopyDesign
                 End If
 
             Case 9
-                oProperty = oCustPropSet.ItemByPropId(strPropID)
+                oProperty = oCustPropSet.ItemByPropId(iPropID)
                 oProperty.Value = oValue
 
             Case 17
-                oProperty = oCustPropSet.ItemByPropId(strPropID)
+                oProperty = oCustPropSet.ItemByPropId(iPropID)
                 oProperty.Value = oValue
 
             Case 40
-                oProperty = oCustPropSet.ItemByPropId(strPropID)
+                oProperty = oCustPropSet.ItemByPropId(iPropID)
                 ' A non-numeric oValue throws here.
                 oProperty.Value = CType(oValue, Integer)
 
@@ -172,7 +172,7 @@ Partial Public Class FRMCopyDesign
         ResolveDerivedPart = oCount 'return the counter to know the total number of changed parts
     End Function
 
-    Function CopyOLEfiles(ByVal oCount2 As Integer) As Integer
+    Function CopyOLEfiles(ByVal oCount As Integer) As Integer
         Dim TargetFolder As String = Me.txtDirectoryPath.Text
 
         ' Comparing a String to Nothing also treats an empty string as Nothing, so an empty
@@ -243,7 +243,7 @@ Partial Public Class FRMCopyDesign
 
                         ' Both counters rise even when the copy failed.
                         TotalCopiedFiles += 1
-                        oCount2 += 1
+                        oCount += 1
                         Try 'change the reference 
                             oFile.FileDescriptor.ReplaceReference(OleHoldingPath & Path.GetFileName(oFile.FullFileName))
                             apprenticeServer.FileSaveAs.AddFileToSave(oPartDoc, oPartDoc.FullFileName)
@@ -261,7 +261,7 @@ Partial Public Class FRMCopyDesign
 
         Next
 
-        CopyOLEfiles = oCount2
+        CopyOLEfiles = oCount
 
     End Function
 
@@ -273,16 +273,16 @@ Partial Public Class FRMCopyDesign
         Dim intRows As Long = arrLines.GetUpperBound(0)
         arrRow = arrLines(0).Split(CChar(";"))
         Dim intColumns As Long = arrRow.GetUpperBound(0)
-        ReDim Arr(intRows, intColumns)
+        ReDim arrSchemes(intRows, intColumns)
         Dim i, ii As Integer
         ' Only elements 0 to intRows - 1 are read, so the last piece of the split never reaches
-        ' Arr; writeFile uses the same bound.
+        ' arrSchemes; writeFile uses the same bound.
         For i = 0 To intRows - 1
             arrRow = arrLines(i).Split(CChar(";"))
             For ii = 0 To intColumns
                 ' Each line must have at least as many fields as the first line, or arrRow(ii)
                 ' throws; extra fields are dropped.
-                Arr(i, ii) = arrRow(ii)
+                arrSchemes(i, ii) = arrRow(ii)
             Next
         Next
         objReader.Close()
@@ -291,30 +291,30 @@ Partial Public Class FRMCopyDesign
         For i = 0 To intRows - 1
             'remove trimchar for non default utf-8
             If i > 0 Then
-                Arr(i, 0) = Arr(i, 0).Remove(0, 1)
+                arrSchemes(i, 0) = arrSchemes(i, 0).Remove(0, 1)
             End If
             ' Column 0 holds the scheme name; columns 4 and 6 of the first matching row take the
             ' new part and assembly counters.
-            If Arr(i, 0) = cboSchemes.SelectedItem Then
-                Arr(i, 4) = CType(iPart, String)
-                Arr(i, 6) = CType(iAssy, String)
+            If arrSchemes(i, 0) = cboSchemes.SelectedItem Then
+                arrSchemes(i, 4) = CType(iPart, String)
+                arrSchemes(i, 6) = CType(iAssy, String)
                 Exit For
             End If
         Next
     End Sub
 
     Private Sub writeFile(ByVal varFileName As String)
-        ' Append is False, so the whole scheme file is rewritten from Arr.
+        ' Append is False, so the whole scheme file is rewritten from arrSchemes.
         Dim objWriter As New IO.StreamWriter(varFileName, False)
         Dim strLine As String()
-        Dim intRows As Long = Arr.GetUpperBound(0)
-        Dim intColumns As Long = Arr.GetUpperBound(1)
+        Dim intRows As Long = arrSchemes.GetUpperBound(0)
+        Dim intColumns As Long = arrSchemes.GetUpperBound(1)
         ReDim strLine(intRows)
         Dim i, ii As Integer
         For i = 0 To intRows - 1
             Dim oLine As String = Nothing
             For ii = 0 To intColumns
-                oLine = oLine + Arr(i, ii) + ";"
+                oLine = oLine + arrSchemes(i, ii) + ";"
             Next
             ' Removes the trailing ";" so a row of "A", "1", "2" is written as "A;1;2".
             oLine = oLine.Remove(oLine.Length - 1)
@@ -342,7 +342,7 @@ Partial Public Class FRMCopyDesign
         End If
     End Sub
 
-    Sub CreateLogFile(ByVal intLogStart As String, ByVal strLogFile As String)
+    Sub CreateLogFile(ByVal strLogText As String, ByVal strLogFile As String)
 
         Dim FILE_NAME As String
         Dim objWriter As StreamWriter
@@ -357,12 +357,12 @@ Partial Public Class FRMCopyDesign
                 objWriter = New StreamWriter(FILE_NAME, True)
                 ' The line break goes before each new entry, so the log never ends with an empty
                 ' line.
-                objWriter.Write(ControlChars.NewLine & intLogStart)
+                objWriter.Write(ControlChars.NewLine & strLogText)
                 objWriter.Close()
             Else
 
                 objWriter = New StreamWriter(FILE_NAME, False)
-                objWriter.Write(intLogStart)
+                objWriter.Write(strLogText)
                 objWriter.Close()
             End If
         End If
@@ -478,9 +478,9 @@ Partial Public Class FRMCopyDesign
 
             oDoc = apprenticeServer.Open(lines)
 
-            For Each oDoc2 As Inventor.DocumentDescriptor In oDoc.ReferencedDocumentDescriptors
+            For Each oDocDes As Inventor.DocumentDescriptor In oDoc.ReferencedDocumentDescriptors
 
-                If CheckReferencedFileList.Contains(oDoc2.ReferencedFileDescriptor.FullFileName) Then
+                If CheckReferencedFileList.Contains(oDocDes.ReferencedFileDescriptor.FullFileName) Then
 
                     ' One reference to a checked file is enough to list the drawing.
                     AccompDrawingFiles.Add(lines)
@@ -497,14 +497,14 @@ Partial Public Class FRMCopyDesign
         Return AccompDrawingFiles
     End Function
 
-    Public Sub ShowThumbnail(ByVal currentrow As String)
+    Public Sub ShowThumbnail(ByVal fullFilename As String)
         Dim oPartDoc As Inventor.ApprenticeServerDocument
         Dim oPicDisp As Inventor.IPictureDisp
         Dim oPropPartNr As Inventor.PropertySet
-        Dim oPartNrOld As String
+        Dim oDescription As String
         Dim FileName As String
 
-        oPartDoc = apprenticeServer.Open(currentrow) ' path
+        oPartDoc = apprenticeServer.Open(fullFilename) ' path
 
         oPicDisp = oPartDoc.PropertySets("{F29F85E0-4FF9-1068-AB91-08002B27B3D9}").ItemByPropId(17).Value ' if an thumbnail is saved the value of it will be saved with Apprentice
         ' The same temp file is overwritten for every preview.
@@ -515,13 +515,13 @@ Partial Public Class FRMCopyDesign
 
         oPropPartNr = oPartDoc.PropertySets.Item("{32853F0F-3444-11D1-9E93-0060B03C1CA6}")
 
-        oPartNrOld = oPropPartNr.ItemByPropId(Inventor.PropertiesForDesignTrackingPropertiesEnum.kDescriptionDesignTrackingProperties).Value
+        oDescription = oPropPartNr.ItemByPropId(Inventor.PropertiesForDesignTrackingPropertiesEnum.kDescriptionDesignTrackingProperties).Value
 
         ' An empty property shows the placeholder text.
-        If oPartNrOld = Nothing Then
+        If oDescription = Nothing Then
             lblDescription.Text = "<Description>"
         Else
-            lblDescription.Text = oPartNrOld
+            lblDescription.Text = oDescription
         End If
 
     End Sub

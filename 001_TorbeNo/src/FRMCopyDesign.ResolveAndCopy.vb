@@ -340,7 +340,7 @@ Partial Public Class FRMCopyDesign
     ''' Copies the main drawing first, then one drawing per checked grid row, and repoints their
     ''' references. Drawings that need migrating are copied but not saved, and only logged.
     ''' </summary>
-    Public Function CopyDrawings(ByVal SourcePath1 As Boolean) As Integer
+    Public Function CopyDrawings(ByVal bCopyToSourceFolder As Boolean) As Integer
 
 
         Dim bNoMigration As Boolean
@@ -361,7 +361,7 @@ Partial Public Class FRMCopyDesign
                 If Not btnMainDrawing.Tag <> "1" Then
 
                     Dim sPath As String = Nothing 'needed for copying to maindrawing
-                    If SourcePath1 Then
+                    If bCopyToSourceFolder Then
                         sPath = Path.GetDirectoryName(oAssyFile)
                     Else
                         sPath = txtDirectoryPath.Text

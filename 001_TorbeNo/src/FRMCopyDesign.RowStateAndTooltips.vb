@@ -158,7 +158,7 @@ Partial Public Class FRMCopyDesign
     End Sub
 
 
-    Public Function CountRefDocs(sRefDoc9 As String, MainAssy As String)
+    Public Function CountRefDocs(sRefDoc As String, MainAssy As String)
         Dim RefDocs As Inventor.ApprenticeServerDocuments
         Dim iCountRefDocs As Integer
         Dim RefDoc As Inventor.ApprenticeServerDocument
@@ -166,7 +166,7 @@ Partial Public Class FRMCopyDesign
         DRefDoc = apprenticeServer.Open(MainAssy)
         RefDocs = DRefDoc.AllReferencedDocuments
         For Each RefDoc In RefDocs
-            If RefDoc.FullDocumentName = sRefDoc9 Then
+            If RefDoc.FullDocumentName = sRefDoc Then
                 ' Counts occurrences at every depth of MainAssy. The result stays 0 when the file
                 ' is not referenced.
                 iCountRefDocs = DRefDoc.ComponentDefinition.Occurrences.AllReferencedOccurrences(RefDoc).Count
@@ -177,12 +177,12 @@ Partial Public Class FRMCopyDesign
     End Function
 
     ''' <summary>
-    ''' strExt holds the type tag from Cells(1).Tag. Tags ending in "1" share the icon of their base
+    ''' strType holds the type tag from Cells(1).Tag. Tags ending in "1" share the icon of their base
     ''' type. An unknown tag or drawing extension leaves the cell unchanged.
     ''' </summary>
-    Public Sub IconsToCell(strExt As String, strDrawingExist As String, iRij As Integer, bCheckOn1 As Boolean)
-        If bCheckOn1 Then
-            Select Case strExt
+    Public Sub IconsToCell(strType As String, strDrawing As String, iRij As Integer, bCheckOn As Boolean)
+        If bCheckOn Then
+            Select Case strType
                 Case "assembly"
                     DataGridView1.Rows(iRij).Cells(1).Value = My.Resources.InventorAssemblyEnabled16.ToBitmap
                 Case "assembly1"
@@ -207,9 +207,9 @@ Partial Public Class FRMCopyDesign
                     DataGridView1.Rows(iRij).Cells(1).Value = My.Resources.InventorWeldmentEnabled16.ToBitmap
             End Select
             ' Nothing or an empty string means the row has no drawing, so cell 4 is left as is.
-            If strDrawingExist <> Nothing Then
-                strDrawingExist = IO.Path.GetExtension(strDrawingExist)
-                Select Case strDrawingExist
+            If strDrawing <> Nothing Then
+                strDrawing = IO.Path.GetExtension(strDrawing)
+                Select Case strDrawing
                     Case ".idw"
                         DataGridView1.Rows(iRij).Cells(4).Value = My.Resources.InventorIDWenabled.ToBitmap
                     Case ".dwg"
@@ -218,7 +218,7 @@ Partial Public Class FRMCopyDesign
 
             End If
         Else
-            Select Case strExt
+            Select Case strType
                 Case "assembly"
                     DataGridView1.Rows(iRij).Cells(1).Value = My.Resources.InventorAssembly16.ToBitmap
                 Case "assembly1"
@@ -242,9 +242,9 @@ Partial Public Class FRMCopyDesign
                 Case "weldment1"
                     DataGridView1.Rows(iRij).Cells(1).Value = My.Resources.InventorWeldment16.ToBitmap
             End Select
-            If strDrawingExist <> Nothing Then
-                strDrawingExist = IO.Path.GetExtension(strDrawingExist)
-                Select Case strDrawingExist
+            If strDrawing <> Nothing Then
+                strDrawing = IO.Path.GetExtension(strDrawing)
+                Select Case strDrawing
                     Case ".idw"
                         DataGridView1.Rows(iRij).Cells(4).Value = My.Resources.InventorIDW.ToBitmap
                     Case ".dwg"

@@ -20,7 +20,7 @@ Partial Public Class FRMCopyDesign
     Private libraryList As New List(Of (String, String))
     Private workgroupList As New List(Of (wgName As String, wgPath As String))
     Private oContenCenterLibs As New ArrayList
-    Private Arr(1, 1) As String
+    Private arrSchemes(1, 1) As String
     Private bUpdateNewDesign As Boolean = True
     Private TotalCopiedFiles As Integer = 0
     Private FindDrawingList As New ArrayList

@@ -38,11 +38,11 @@ Partial Public Class FRMCopyDesign
 
     'for choice to find drawings of parts
     Private oDialogExist As Boolean
-    Private strProjectFile999 As String
+    Private strNewProjectFile As String
     Private ipjProblem As Boolean
 
     ''' <summary>
-    ''' Like Arr, this stays Nothing until it is dimensioned, so code reading it must run after
+    ''' Like arrSchemes, this stays Nothing until it is dimensioned, so code reading it must run after
     ''' that.
     ''' </summary>
     Dim oDrawingListCompare(,) As String
