@@ -376,8 +376,8 @@ Partial Public Class FRMCopyDesign
 
             If bUpdateNewDesign = True Then
 
-                ' The old design name is kept in PicBox2.Tag so Undo can restore it.
-                Me.PicBox2.Tag = (txtNewName.Text)
+                ' The old design name is kept in picDesignIcon.Tag so Undo can restore it.
+                Me.picDesignIcon.Tag = (txtNewName.Text)
                 txtNewName.Text = oldString & txtNewName.Text & newString
             End If
         End If
@@ -388,7 +388,7 @@ Partial Public Class FRMCopyDesign
 
             If bUpdateNewDesign = True Then
 
-                Me.PicBox2.Tag = (txtNewName.Text)
+                Me.picDesignIcon.Tag = (txtNewName.Text)
                 ' An empty find text finds nothing (String.Replace would throw).
                 If oldString <> "" Then txtNewName.Text = txtNewName.Text.Replace(oldString, newString)
             End If
@@ -415,7 +415,7 @@ Partial Public Class FRMCopyDesign
 
             If bUpdateNewDesign = True Then
 
-                Me.PicBox2.Tag = (txtNewName.Text)
+                Me.picDesignIcon.Tag = (txtNewName.Text)
 
                 Dim addString As String = Nothing
 
@@ -453,7 +453,7 @@ Partial Public Class FRMCopyDesign
 
             If bUpdateNewDesign = True Then
 
-                Me.PicBox2.Tag = (txtNewName.Text)
+                Me.picDesignIcon.Tag = (txtNewName.Text)
                 txtNewName.Text = demoStrings(0)
                 ' Rows start at entry 1 only when the design name took entry 0; otherwise they
                 ' start at entry 0.
@@ -601,7 +601,7 @@ Partial Public Class FRMCopyDesign
         Next
 
         ' Restores the design name saved by Rename or RenameCPY.
-        txtNewName.Text = Me.PicBox2.Tag
+        txtNewName.Text = Me.picDesignIcon.Tag
 
         ' The next rename changes the design name again.
         bUpdateNewDesign = True
@@ -620,7 +620,7 @@ Partial Public Class FRMCopyDesign
     Public Sub RenameCPY()
 
         txtReplaceText.Text = "_CPY"
-        Me.PicBox2.Tag = (txtNewName.Text)
+        Me.picDesignIcon.Tag = (txtNewName.Text)
         txtNewName.Text = (txtNewName.Text & txtReplaceText.Text)
 
         For i As Integer = 0 To Me.DataGridView1.RowCount - 1

@@ -11,7 +11,7 @@ Partial Class FRMCopyDesign
         Me.cms1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.tsmSelect = New System.Windows.Forms.ToolStripMenuItem()
         Me.grpDesignFile = New System.Windows.Forms.GroupBox()
-        Me.PicBox2 = New System.Windows.Forms.PictureBox()
+        Me.picDesignIcon = New System.Windows.Forms.PictureBox()
         Me.lblNewDesignPath = New System.Windows.Forms.Label()
         Me.txtNewName = New System.Windows.Forms.TextBox()
         Me.btnMainDrawing = New System.Windows.Forms.Button()
@@ -20,10 +20,10 @@ Partial Class FRMCopyDesign
         Me.btnBrowse = New System.Windows.Forms.Button()
         Me.btnClearPath = New System.Windows.Forms.Button()
         Me.picWarning = New System.Windows.Forms.PictureBox()
-        Me.Label2 = New System.Windows.Forms.Label()
+        Me.lblResetHint = New System.Windows.Forms.Label()
         Me.grpRenaming = New System.Windows.Forms.GroupBox()
-        Me.TabControl1 = New System.Windows.Forms.TabControl()
-        Me.TabPage1 = New System.Windows.Forms.TabPage()
+        Me.tabRenaming = New System.Windows.Forms.TabControl()
+        Me.tabFiles = New System.Windows.Forms.TabPage()
         Me.grpRenamingFiles = New System.Windows.Forms.GroupBox()
         Me.rbn1 = New System.Windows.Forms.RadioButton()
         Me.rbn2 = New System.Windows.Forms.RadioButton()
@@ -35,7 +35,7 @@ Partial Class FRMCopyDesign
         Me.lblReplaceSuffix = New System.Windows.Forms.Label()
         Me.txtReplaceText = New System.Windows.Forms.TextBox()
         Me.pnlScheme = New System.Windows.Forms.Panel()
-        Me.Label4 = New System.Windows.Forms.Label()
+        Me.lblScheme = New System.Windows.Forms.Label()
         Me.cboSchemes = New System.Windows.Forms.ComboBox()
         Me.btnEditSchemes = New System.Windows.Forms.Button()
         Me.btnPart = New System.Windows.Forms.Button()
@@ -52,7 +52,7 @@ Partial Class FRMCopyDesign
         Me.txtScheme5a = New System.Windows.Forms.TextBox()
         Me.btnRename = New System.Windows.Forms.Button()
         Me.btnUndo = New System.Windows.Forms.Button()
-        Me.TabPage2 = New System.Windows.Forms.TabPage()
+        Me.tabFolders = New System.Windows.Forms.TabPage()
         Me.grpRenamingFolder = New System.Windows.Forms.GroupBox()
         Me.rbn1F = New System.Windows.Forms.RadioButton()
         Me.rbn2F = New System.Windows.Forms.RadioButton()
@@ -62,7 +62,7 @@ Partial Class FRMCopyDesign
         Me.txtReplaceTextFolder = New System.Windows.Forms.TextBox()
         Me.btnRenameFolder = New System.Windows.Forms.Button()
         Me.btnUndoFolder = New System.Windows.Forms.Button()
-        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.grpOptions = New System.Windows.Forms.GroupBox()
         Me.chkLibraryFiles = New System.Windows.Forms.CheckBox()
         Me.chkCopyDrawings = New System.Windows.Forms.CheckBox()
         Me.chkCopyLinkedFiles = New System.Windows.Forms.CheckBox()
@@ -71,7 +71,7 @@ Partial Class FRMCopyDesign
         Me.chkUpdatePartNumber = New System.Windows.Forms.CheckBox()
         Me.chkResetRevision = New System.Windows.Forms.CheckBox()
         Me.btnFindDrawings = New System.Windows.Forms.Button()
-        Me.Panel1 = New System.Windows.Forms.Panel()
+        Me.pnlPreview = New System.Windows.Forms.Panel()
         Me.picPreview = New System.Windows.Forms.PictureBox()
         Me.btnToggle = New System.Windows.Forms.Button()
         Me.lblDescription = New System.Windows.Forms.TextBox()
@@ -98,18 +98,18 @@ Partial Class FRMCopyDesign
         Me.TSProgressBar1 = New System.Windows.Forms.ToolStripProgressBar()
         Me.cms1.SuspendLayout()
         Me.grpDesignFile.SuspendLayout()
-        CType(Me.PicBox2, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.picDesignIcon, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.picWarning, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.grpRenaming.SuspendLayout()
-        Me.TabControl1.SuspendLayout()
-        Me.TabPage1.SuspendLayout()
+        Me.tabRenaming.SuspendLayout()
+        Me.tabFiles.SuspendLayout()
         Me.grpRenamingFiles.SuspendLayout()
         Me.pnlReplace.SuspendLayout()
         Me.pnlScheme.SuspendLayout()
-        Me.TabPage2.SuspendLayout()
+        Me.tabFolders.SuspendLayout()
         Me.grpRenamingFolder.SuspendLayout()
-        Me.GroupBox1.SuspendLayout()
-        Me.Panel1.SuspendLayout()
+        Me.grpOptions.SuspendLayout()
+        Me.pnlPreview.SuspendLayout()
         CType(Me.picPreview, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.pnlDatagridview.SuspendLayout()
         CType(Me.DataGridView1, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -135,7 +135,7 @@ Partial Class FRMCopyDesign
         '
         'grpDesignFile
         '
-        Me.grpDesignFile.Controls.Add(Me.PicBox2)
+        Me.grpDesignFile.Controls.Add(Me.picDesignIcon)
         Me.grpDesignFile.Controls.Add(Me.lblNewDesignPath)
         Me.grpDesignFile.Controls.Add(Me.txtNewName)
         Me.grpDesignFile.Controls.Add(Me.btnMainDrawing)
@@ -144,7 +144,7 @@ Partial Class FRMCopyDesign
         Me.grpDesignFile.Controls.Add(Me.btnBrowse)
         Me.grpDesignFile.Controls.Add(Me.btnClearPath)
         Me.grpDesignFile.Controls.Add(Me.picWarning)
-        Me.grpDesignFile.Controls.Add(Me.Label2)
+        Me.grpDesignFile.Controls.Add(Me.lblResetHint)
         Me.grpDesignFile.Location = New System.Drawing.Point(8, 6)
         Me.grpDesignFile.Name = "grpDesignFile"
         Me.grpDesignFile.Size = New System.Drawing.Size(500, 100)
@@ -152,13 +152,13 @@ Partial Class FRMCopyDesign
         Me.grpDesignFile.TabStop = False
         Me.grpDesignFile.Text = "Project:"
         '
-        'PicBox2
+        'picDesignIcon
         '
-        Me.PicBox2.Location = New System.Drawing.Point(10, 26)
-        Me.PicBox2.Name = "PicBox2"
-        Me.PicBox2.Size = New System.Drawing.Size(16, 16)
-        Me.PicBox2.TabIndex = 0
-        Me.PicBox2.TabStop = False
+        Me.picDesignIcon.Location = New System.Drawing.Point(10, 26)
+        Me.picDesignIcon.Name = "picDesignIcon"
+        Me.picDesignIcon.Size = New System.Drawing.Size(16, 16)
+        Me.picDesignIcon.TabIndex = 0
+        Me.picDesignIcon.TabStop = False
         '
         'lblNewDesignPath
         '
@@ -227,19 +227,19 @@ Partial Class FRMCopyDesign
         Me.picWarning.TabIndex = 8
         Me.picWarning.TabStop = False
         '
-        'Label2
+        'lblResetHint
         '
-        Me.Label2.AutoSize = True
-        Me.Label2.ForeColor = System.Drawing.Color.Gray
-        Me.Label2.Location = New System.Drawing.Point(30, 80)
-        Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(180, 13)
-        Me.Label2.TabIndex = 9
-        Me.Label2.Text = "Right-click a new name to reset it."
+        Me.lblResetHint.AutoSize = True
+        Me.lblResetHint.ForeColor = System.Drawing.Color.Gray
+        Me.lblResetHint.Location = New System.Drawing.Point(30, 80)
+        Me.lblResetHint.Name = "lblResetHint"
+        Me.lblResetHint.Size = New System.Drawing.Size(180, 13)
+        Me.lblResetHint.TabIndex = 9
+        Me.lblResetHint.Text = "Right-click a new name to reset it."
         '
         'grpRenaming
         '
-        Me.grpRenaming.Controls.Add(Me.TabControl1)
+        Me.grpRenaming.Controls.Add(Me.tabRenaming)
         Me.grpRenaming.Location = New System.Drawing.Point(8, 110)
         Me.grpRenaming.Name = "grpRenaming"
         Me.grpRenaming.Size = New System.Drawing.Size(500, 160)
@@ -247,27 +247,27 @@ Partial Class FRMCopyDesign
         Me.grpRenaming.TabStop = False
         Me.grpRenaming.Text = "Renaming"
         '
-        'TabControl1
+        'tabRenaming
         '
-        Me.TabControl1.Controls.Add(Me.TabPage1)
-        Me.TabControl1.Controls.Add(Me.TabPage2)
-        Me.TabControl1.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TabControl1.Location = New System.Drawing.Point(3, 16)
-        Me.TabControl1.Name = "TabControl1"
-        Me.TabControl1.SelectedIndex = 0
-        Me.TabControl1.Size = New System.Drawing.Size(494, 141)
-        Me.TabControl1.TabIndex = 0
+        Me.tabRenaming.Controls.Add(Me.tabFiles)
+        Me.tabRenaming.Controls.Add(Me.tabFolders)
+        Me.tabRenaming.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tabRenaming.Location = New System.Drawing.Point(3, 16)
+        Me.tabRenaming.Name = "tabRenaming"
+        Me.tabRenaming.SelectedIndex = 0
+        Me.tabRenaming.Size = New System.Drawing.Size(494, 141)
+        Me.tabRenaming.TabIndex = 0
         '
-        'TabPage1
+        'tabFiles
         '
-        Me.TabPage1.Controls.Add(Me.grpRenamingFiles)
-        Me.TabPage1.Location = New System.Drawing.Point(4, 22)
-        Me.TabPage1.Name = "TabPage1"
-        Me.TabPage1.Padding = New System.Windows.Forms.Padding(3)
-        Me.TabPage1.Size = New System.Drawing.Size(486, 115)
-        Me.TabPage1.TabIndex = 0
-        Me.TabPage1.Text = "Files"
-        Me.TabPage1.UseVisualStyleBackColor = True
+        Me.tabFiles.Controls.Add(Me.grpRenamingFiles)
+        Me.tabFiles.Location = New System.Drawing.Point(4, 22)
+        Me.tabFiles.Name = "tabFiles"
+        Me.tabFiles.Padding = New System.Windows.Forms.Padding(3)
+        Me.tabFiles.Size = New System.Drawing.Size(486, 115)
+        Me.tabFiles.TabIndex = 0
+        Me.tabFiles.Text = "Files"
+        Me.tabFiles.UseVisualStyleBackColor = True
         '
         'grpRenamingFiles
         '
@@ -375,7 +375,7 @@ Partial Class FRMCopyDesign
         '
         'pnlScheme
         '
-        Me.pnlScheme.Controls.Add(Me.Label4)
+        Me.pnlScheme.Controls.Add(Me.lblScheme)
         Me.pnlScheme.Controls.Add(Me.cboSchemes)
         Me.pnlScheme.Controls.Add(Me.btnEditSchemes)
         Me.pnlScheme.Controls.Add(Me.btnPart)
@@ -395,14 +395,14 @@ Partial Class FRMCopyDesign
         Me.pnlScheme.Size = New System.Drawing.Size(250, 84)
         Me.pnlScheme.TabIndex = 5
         '
-        'Label4
+        'lblScheme
         '
-        Me.Label4.AutoSize = True
-        Me.Label4.Location = New System.Drawing.Point(0, 5)
-        Me.Label4.Name = "Label4"
-        Me.Label4.Size = New System.Drawing.Size(49, 13)
-        Me.Label4.TabIndex = 0
-        Me.Label4.Text = "Scheme:"
+        Me.lblScheme.AutoSize = True
+        Me.lblScheme.Location = New System.Drawing.Point(0, 5)
+        Me.lblScheme.Name = "lblScheme"
+        Me.lblScheme.Size = New System.Drawing.Size(49, 13)
+        Me.lblScheme.TabIndex = 0
+        Me.lblScheme.Text = "Scheme:"
         '
         'cboSchemes
         '
@@ -537,16 +537,16 @@ Partial Class FRMCopyDesign
         Me.btnUndo.TabIndex = 7
         Me.btnUndo.UseVisualStyleBackColor = True
         '
-        'TabPage2
+        'tabFolders
         '
-        Me.TabPage2.Controls.Add(Me.grpRenamingFolder)
-        Me.TabPage2.Location = New System.Drawing.Point(4, 22)
-        Me.TabPage2.Name = "TabPage2"
-        Me.TabPage2.Padding = New System.Windows.Forms.Padding(3)
-        Me.TabPage2.Size = New System.Drawing.Size(486, 115)
-        Me.TabPage2.TabIndex = 1
-        Me.TabPage2.Text = "Folders"
-        Me.TabPage2.UseVisualStyleBackColor = True
+        Me.tabFolders.Controls.Add(Me.grpRenamingFolder)
+        Me.tabFolders.Location = New System.Drawing.Point(4, 22)
+        Me.tabFolders.Name = "tabFolders"
+        Me.tabFolders.Padding = New System.Windows.Forms.Padding(3)
+        Me.tabFolders.Size = New System.Drawing.Size(486, 115)
+        Me.tabFolders.TabIndex = 1
+        Me.tabFolders.Text = "Folders"
+        Me.tabFolders.UseVisualStyleBackColor = True
         '
         'grpRenamingFolder
         '
@@ -640,22 +640,22 @@ Partial Class FRMCopyDesign
         Me.tt1.SetToolTip(Me.btnUndoFolder, "Undo folder renaming")
         Me.btnUndoFolder.UseVisualStyleBackColor = True
         '
-        'GroupBox1
+        'grpOptions
         '
-        Me.GroupBox1.Controls.Add(Me.chkLibraryFiles)
-        Me.GroupBox1.Controls.Add(Me.chkCopyDrawings)
-        Me.GroupBox1.Controls.Add(Me.chkCopyLinkedFiles)
-        Me.GroupBox1.Controls.Add(Me.chkCopyProjectFile)
-        Me.GroupBox1.Controls.Add(Me.chkKeepFolders)
-        Me.GroupBox1.Controls.Add(Me.chkUpdatePartNumber)
-        Me.GroupBox1.Controls.Add(Me.chkResetRevision)
-        Me.GroupBox1.Controls.Add(Me.btnFindDrawings)
-        Me.GroupBox1.Location = New System.Drawing.Point(516, 6)
-        Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(220, 264)
-        Me.GroupBox1.TabIndex = 2
-        Me.GroupBox1.TabStop = False
-        Me.GroupBox1.Text = "Options"
+        Me.grpOptions.Controls.Add(Me.chkLibraryFiles)
+        Me.grpOptions.Controls.Add(Me.chkCopyDrawings)
+        Me.grpOptions.Controls.Add(Me.chkCopyLinkedFiles)
+        Me.grpOptions.Controls.Add(Me.chkCopyProjectFile)
+        Me.grpOptions.Controls.Add(Me.chkKeepFolders)
+        Me.grpOptions.Controls.Add(Me.chkUpdatePartNumber)
+        Me.grpOptions.Controls.Add(Me.chkResetRevision)
+        Me.grpOptions.Controls.Add(Me.btnFindDrawings)
+        Me.grpOptions.Location = New System.Drawing.Point(516, 6)
+        Me.grpOptions.Name = "grpOptions"
+        Me.grpOptions.Size = New System.Drawing.Size(220, 264)
+        Me.grpOptions.TabIndex = 2
+        Me.grpOptions.TabStop = False
+        Me.grpOptions.Text = "Options"
         '
         'chkLibraryFiles
         '
@@ -737,17 +737,17 @@ Partial Class FRMCopyDesign
         Me.btnFindDrawings.UseVisualStyleBackColor = True
         Me.btnFindDrawings.Visible = False
         '
-        'Panel1
+        'pnlPreview
         '
-        Me.Panel1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.pnlPreview.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Panel1.Controls.Add(Me.btnToggle)
-        Me.Panel1.Controls.Add(Me.picPreview)
-        Me.Panel1.Controls.Add(Me.lblDescription)
-        Me.Panel1.Location = New System.Drawing.Point(744, 10)
-        Me.Panel1.Name = "Panel1"
-        Me.Panel1.Size = New System.Drawing.Size(332, 260)
-        Me.Panel1.TabIndex = 3
+        Me.pnlPreview.Controls.Add(Me.btnToggle)
+        Me.pnlPreview.Controls.Add(Me.picPreview)
+        Me.pnlPreview.Controls.Add(Me.lblDescription)
+        Me.pnlPreview.Location = New System.Drawing.Point(744, 10)
+        Me.pnlPreview.Name = "pnlPreview"
+        Me.pnlPreview.Size = New System.Drawing.Size(332, 260)
+        Me.pnlPreview.TabIndex = 3
         '
         'picPreview
         '
@@ -974,8 +974,8 @@ Partial Class FRMCopyDesign
         Me.Controls.Add(Me.lblProgressExport)
         Me.Controls.Add(Me.grpDesignFile)
         Me.Controls.Add(Me.grpRenaming)
-        Me.Controls.Add(Me.GroupBox1)
-        Me.Controls.Add(Me.Panel1)
+        Me.Controls.Add(Me.grpOptions)
+        Me.Controls.Add(Me.pnlPreview)
         Me.Controls.Add(Me.pnlDatagridview)
         Me.Controls.Add(Me.lblDiskSpace)
         Me.Controls.Add(Me.lblDaysRemaining)
@@ -992,24 +992,24 @@ Partial Class FRMCopyDesign
         Me.cms1.ResumeLayout(False)
         Me.grpDesignFile.ResumeLayout(False)
         Me.grpDesignFile.PerformLayout()
-        CType(Me.PicBox2, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.picDesignIcon, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.picWarning, System.ComponentModel.ISupportInitialize).EndInit()
         Me.grpRenaming.ResumeLayout(False)
-        Me.TabControl1.ResumeLayout(False)
-        Me.TabPage1.ResumeLayout(False)
+        Me.tabRenaming.ResumeLayout(False)
+        Me.tabFiles.ResumeLayout(False)
         Me.grpRenamingFiles.ResumeLayout(False)
         Me.grpRenamingFiles.PerformLayout()
         Me.pnlReplace.ResumeLayout(False)
         Me.pnlReplace.PerformLayout()
         Me.pnlScheme.ResumeLayout(False)
         Me.pnlScheme.PerformLayout()
-        Me.TabPage2.ResumeLayout(False)
+        Me.tabFolders.ResumeLayout(False)
         Me.grpRenamingFolder.ResumeLayout(False)
         Me.grpRenamingFolder.PerformLayout()
-        Me.GroupBox1.ResumeLayout(False)
-        Me.GroupBox1.PerformLayout()
-        Me.Panel1.ResumeLayout(False)
-        Me.Panel1.PerformLayout()
+        Me.grpOptions.ResumeLayout(False)
+        Me.grpOptions.PerformLayout()
+        Me.pnlPreview.ResumeLayout(False)
+        Me.pnlPreview.PerformLayout()
         CType(Me.picPreview, System.ComponentModel.ISupportInitialize).EndInit()
         Me.pnlDatagridview.ResumeLayout(False)
         CType(Me.DataGridView1, System.ComponentModel.ISupportInitialize).EndInit()

@@ -7,9 +7,9 @@ Partial Class FRMCopyDesign
     Friend WithEvents btnHistory As Button
     Friend WithEvents btnToggle As Button
     Friend WithEvents btnFindDrawings As Button
-    Friend WithEvents TabControl1 As TabControl
-    Friend WithEvents TabPage1 As TabPage
-    Friend WithEvents TabPage2 As TabPage
+    Friend WithEvents tabRenaming As TabControl
+    Friend WithEvents tabFiles As TabPage
+    Friend WithEvents tabFolders As TabPage
     Friend WithEvents rbn1F As RadioButton
     Friend WithEvents rbn2F As RadioButton
     Friend WithEvents grpRenaming As GroupBox

@@ -6,7 +6,7 @@ Partial Class FRMCopyDesign
     Friend WithEvents txtDirectoryPath As System.Windows.Forms.TextBox
     Friend WithEvents lblDirectoryPath As System.Windows.Forms.Label
     Friend WithEvents txtNewName As System.Windows.Forms.TextBox
-    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents lblResetHint As System.Windows.Forms.Label
     Friend WithEvents lblNewDesignPath As System.Windows.Forms.Label
     Friend WithEvents btnCancel As System.Windows.Forms.Button
     Friend WithEvents DataGridView1 As System.Windows.Forms.DataGridView
@@ -26,7 +26,7 @@ Partial Class FRMCopyDesign
     Friend WithEvents chkCopyProjectFile As System.Windows.Forms.CheckBox
     Friend WithEvents chkUpdatePartNumber As System.Windows.Forms.CheckBox
     Friend WithEvents cboSchemes As System.Windows.Forms.ComboBox
-    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents lblScheme As System.Windows.Forms.Label
     Friend WithEvents txtScheme1 As System.Windows.Forms.TextBox
     Friend WithEvents txtScheme2 As System.Windows.Forms.TextBox
     Friend WithEvents txtScheme4 As System.Windows.Forms.TextBox
@@ -50,18 +50,18 @@ Partial Class FRMCopyDesign
     Friend WithEvents txtScheme3a As System.Windows.Forms.TextBox
     Friend WithEvents txtScheme2a As System.Windows.Forms.TextBox
     Friend WithEvents txtScheme5a As System.Windows.Forms.TextBox
-    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents grpOptions As System.Windows.Forms.GroupBox
     Friend WithEvents lblProgressExport As System.Windows.Forms.Label
     Friend WithEvents ToolStripStatusLabel1 As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents picWarning As System.Windows.Forms.PictureBox
     Friend WithEvents tt1 As System.Windows.Forms.ToolTip
     Friend WithEvents btnUndo As System.Windows.Forms.Button
-    Friend WithEvents PicBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents picDesignIcon As System.Windows.Forms.PictureBox
     Friend WithEvents chkResetRevision As System.Windows.Forms.CheckBox
     Friend WithEvents btnClearPath As System.Windows.Forms.Button
     Friend WithEvents pnlDatagridview As System.Windows.Forms.Panel
     Friend WithEvents picPreview As Windows.Forms.PictureBox
-    Friend WithEvents Panel1 As Windows.Forms.Panel
+    Friend WithEvents pnlPreview As Windows.Forms.Panel
     Friend WithEvents lblDescription As Windows.Forms.TextBox
     Friend WithEvents btnSettings As Windows.Forms.Button
 End Class

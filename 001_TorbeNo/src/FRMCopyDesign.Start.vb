@@ -220,7 +220,7 @@ Partial Public Class FRMCopyDesign
             End If
         End If
 
-        PicBox2.Image = My.Resources.InventorAssembly16.ToBitmap
+        picDesignIcon.Image = My.Resources.InventorAssembly16.ToBitmap
 
         FillList(oADoc)
         FindDoubleDocs()
