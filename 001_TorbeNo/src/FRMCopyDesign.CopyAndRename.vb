@@ -441,23 +441,23 @@ Partial Public Class FRMCopyDesign
             End If
         End If
 
-        Dim demoStrings() As String = Nothing
-        Dim demoStringsCounter As Integer = 0
+        Dim vaultNumbers() As String = Nothing
+        Dim vaultNumbersCounter As Integer = 0
         If rbn4.Checked = True Then
             Dim strSelectedSchemeName As String = "AA"
 
-            Dim trackingNumber As Integer = DataGridView1.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow AndAlso r.Cells(0).Value IsNot Nothing AndAlso Convert.ToBoolean(r.Cells(0).Value)).Count()
+            Dim checkedRowCount As Integer = DataGridView1.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow AndAlso r.Cells(0).Value IsNot Nothing AndAlso Convert.ToBoolean(r.Cells(0).Value)).Count()
             ' Asks for one number per checked row plus one for the design name. The reply is split
             ' on ";".
-            demoStrings = InventorPipe("GET_NUMBERS" & ";" & cboSchemes.SelectedItem & ";" & (trackingNumber + 1) & ";" & strSelectedSchemeName).Split(";"c)
+            vaultNumbers = InventorPipe("GET_NUMBERS" & ";" & cboSchemes.SelectedItem & ";" & (checkedRowCount + 1) & ";" & strSelectedSchemeName).Split(";"c)
 
             If bUpdateNewDesign = True Then
 
                 Me.picDesignIcon.Tag = (txtNewName.Text)
-                txtNewName.Text = demoStrings(0)
+                txtNewName.Text = vaultNumbers(0)
                 ' Rows start at entry 1 only when the design name took entry 0; otherwise they
                 ' start at entry 0.
-                demoStringsCounter = 1
+                vaultNumbersCounter = 1
             End If
 
         End If
@@ -539,10 +539,10 @@ Partial Public Class FRMCopyDesign
 
                         End If
 
-                        If rbn4.Checked = True AndAlso demoStringsCounter <= demoStrings.Count Then
+                        If rbn4.Checked = True AndAlso vaultNumbersCounter <= vaultNumbers.Count Then
                             Me.DataGridView1.Rows(i).Cells(3).Style.BackColor = Color.Yellow
-                            Me.DataGridView1.Rows(i).Cells(3).Value = demoStrings(demoStringsCounter)
-                            demoStringsCounter = demoStringsCounter + 1
+                            Me.DataGridView1.Rows(i).Cells(3).Value = vaultNumbers(vaultNumbersCounter)
+                            vaultNumbersCounter = vaultNumbersCounter + 1
                         End If
 
 

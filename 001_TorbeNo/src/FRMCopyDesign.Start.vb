@@ -382,9 +382,9 @@ Partial Public Class FRMCopyDesign
 
     Private Sub frmCopyDesign_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         ' The sort is saved only when the grid is sorted; otherwise the earlier settings are kept.
-        Dim oList As DataGridViewColumn = DataGridView1.SortedColumn
-        If oList IsNot Nothing Then
-            My.Settings.SortingColumn = oList.Name
+        Dim oSortedColumn As DataGridViewColumn = DataGridView1.SortedColumn
+        If oSortedColumn IsNot Nothing Then
+            My.Settings.SortingColumn = oSortedColumn.Name
             My.Settings.SortingDirection = DataGridView1.SortOrder.ToString()
             My.Settings.Save()
         End If
