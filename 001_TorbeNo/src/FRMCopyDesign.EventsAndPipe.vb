@@ -50,7 +50,7 @@ Partial Public Class FRMCopyDesign
                 If args.Name.Substring(0, args.Name.IndexOf(",")) = "EldevoDialogs" Then
                     structfolderpath = My.Application.Info.DirectoryPath & "\"
                 Else
-                    structfolderpath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString & "\GalroroMD\Assemblies\"
+                    structfolderpath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\GalroroMD\Assemblies\"
                 End If
                 Return System.Reflection.Assembly.LoadFrom(structfolderpath + args.Name.Substring(0, args.Name.IndexOf(",")) + ".dll")
             End If
@@ -58,7 +58,7 @@ Partial Public Class FRMCopyDesign
         Return Nothing
     End Function
 
-    Private Sub frmSheetMetalExport_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frmCopyDesign_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
 
         My.Settings.FormPositionMain = (New Point(Location.X, Location.Y))
         My.Settings.Save()
@@ -71,7 +71,7 @@ Partial Public Class FRMCopyDesign
             Dim hti As DataGridView.HitTestInfo = DataGridView1.HitTest(e.X, e.Y)
             If hti.Type = DataGridViewHitTestType.Cell Then
                 ' The context menu is offered only on column 3, the new-name cells.
-                If hti.ColumnIndex.ToString = 3 Then
+                If hti.ColumnIndex = 3 Then
                     DataGridView1.ContextMenuStrip = cms1
                 Else
                     DataGridView1.ContextMenuStrip = Nothing
@@ -215,8 +215,7 @@ Partial Public Class FRMCopyDesign
         If My.Settings.FindAD Then
             Dim mssg As DialogResult = MessageBox.Show(FindDrawingList.Count & " drawings need to be searched. This can take a long time." & vbCrLf & "Click 'OK' to proceed or 'CANCEL' to quit the operation." & vbCrLf & "(Uncheck 'Find Accompanying Drawings' in the Settings dialog)", strAppName, MessageBoxButtons.OKCancel, MessageBoxIcon.Information)
 
-            ' 1 is DialogResult.OK.
-            If mssg = 1 Then
+            If mssg = DialogResult.OK Then
                 Dim frm As New WaitWnd.WaitWndFun
                 frm.Show()
 
@@ -255,7 +254,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Runs on mouse click. The toggle button is shown only when the Tag holds a file path.
     ''' </summary>
-    Private Sub txtNewName_TextChanged(sender As Object, e As EventArgs) Handles txtNewName.MouseClick
+    Private Sub txtNewName_MouseClick(sender As Object, e As EventArgs) Handles txtNewName.MouseClick
 
         If txtNewName.Tag = Nothing Then
             btnToggle.Visible = False
@@ -321,8 +320,7 @@ Partial Public Class FRMCopyDesign
                         NewPath.Add(sPart)
                     Next
                     If NewPath.Count > 0 Then
-                        Dim NewDirectory As String = String.Join("\", NewPath)
-                        DataGridView1.Rows(i).Cells(6).Value = NewDirectory
+                        DataGridView1.Rows(i).Cells(6).Value = String.Join("\", NewPath)
                     End If
                     NewPath = Nothing
                 End If

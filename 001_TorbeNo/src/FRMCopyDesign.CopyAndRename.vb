@@ -213,8 +213,8 @@ Partial Public Class FRMCopyDesign
         lblProgressExport.Refresh()
         lblProgressExport.Text = "Resolving derived part references..."
 
-        Dim ioopied As Integer = ResolveDerivedPart()
-        CreateLogFile("Resolved derived parts: " & " " & ioopied, Me.LogFile)
+        Dim iCopiedDerived As Integer = ResolveDerivedPart()
+        CreateLogFile("Resolved derived parts: " & " " & iCopiedDerived, Me.LogFile)
 
 
         Dim oListDrawingAccomp As List(Of String) = Nothing
@@ -346,7 +346,7 @@ Partial Public Class FRMCopyDesign
 
     End Sub
 
-    Private Sub btnRename_Click_1(sender As System.Object, e As System.EventArgs) Handles btnRename.Click
+    Private Sub btnRename_Click(sender As System.Object, e As System.EventArgs) Handles btnRename.Click
         TargetFiles()
         Dim orignalString As String = Nothing
         Dim oldString As String = Nothing
@@ -376,8 +376,8 @@ Partial Public Class FRMCopyDesign
 
             If bUpdateNewDesign = True Then
 
-                ' The old design name is kept in PicBox2.Tag so Undo can restore it.
-                Me.PicBox2.Tag = (txtNewName.Text)
+                ' The old design name is kept in picDesignIcon.Tag so Undo can restore it.
+                Me.picDesignIcon.Tag = (txtNewName.Text)
                 txtNewName.Text = oldString & txtNewName.Text & newString
             End If
         End If
@@ -388,7 +388,7 @@ Partial Public Class FRMCopyDesign
 
             If bUpdateNewDesign = True Then
 
-                Me.PicBox2.Tag = (txtNewName.Text)
+                Me.picDesignIcon.Tag = (txtNewName.Text)
                 ' An empty find text finds nothing (String.Replace would throw).
                 If oldString <> "" Then txtNewName.Text = txtNewName.Text.Replace(oldString, newString)
             End If
@@ -415,7 +415,7 @@ Partial Public Class FRMCopyDesign
 
             If bUpdateNewDesign = True Then
 
-                Me.PicBox2.Tag = (txtNewName.Text)
+                Me.picDesignIcon.Tag = (txtNewName.Text)
 
                 Dim addString As String = Nothing
 
@@ -441,23 +441,23 @@ Partial Public Class FRMCopyDesign
             End If
         End If
 
-        Dim demoStrings() As String = Nothing
-        Dim demoStringsCounter As Integer = 0
+        Dim vaultNumbers() As String = Nothing
+        Dim vaultNumbersCounter As Integer = 0
         If rbn4.Checked = True Then
             Dim strSelectedSchemeName As String = "AA"
 
-            Dim trackingNumber As Integer = DataGridView1.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow AndAlso r.Cells(0).Value IsNot Nothing AndAlso Convert.ToBoolean(r.Cells(0).Value)).Count()
+            Dim checkedRowCount As Integer = DataGridView1.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow AndAlso r.Cells(0).Value IsNot Nothing AndAlso Convert.ToBoolean(r.Cells(0).Value)).Count()
             ' Asks for one number per checked row plus one for the design name. The reply is split
             ' on ";".
-            demoStrings = InventorPipe("GET_NUMBERS" & ";" & cboSchemes.SelectedItem & ";" & (trackingNumber + 1) & ";" & strSelectedSchemeName).Split(";"c)
+            vaultNumbers = InventorPipe("GET_NUMBERS" & ";" & cboSchemes.SelectedItem & ";" & (checkedRowCount + 1) & ";" & strSelectedSchemeName).Split(";"c)
 
             If bUpdateNewDesign = True Then
 
-                Me.PicBox2.Tag = (txtNewName.Text)
-                txtNewName.Text = demoStrings(0)
+                Me.picDesignIcon.Tag = (txtNewName.Text)
+                txtNewName.Text = vaultNumbers(0)
                 ' Rows start at entry 1 only when the design name took entry 0; otherwise they
                 ' start at entry 0.
-                demoStringsCounter = 1
+                vaultNumbersCounter = 1
             End If
 
         End If
@@ -539,10 +539,10 @@ Partial Public Class FRMCopyDesign
 
                         End If
 
-                        If rbn4.Checked = True AndAlso demoStringsCounter <= demoStrings.Count Then
+                        If rbn4.Checked = True AndAlso vaultNumbersCounter <= vaultNumbers.Count Then
                             Me.DataGridView1.Rows(i).Cells(3).Style.BackColor = Color.Yellow
-                            Me.DataGridView1.Rows(i).Cells(3).Value = demoStrings(demoStringsCounter)
-                            demoStringsCounter = demoStringsCounter + 1
+                            Me.DataGridView1.Rows(i).Cells(3).Value = vaultNumbers(vaultNumbersCounter)
+                            vaultNumbersCounter = vaultNumbersCounter + 1
                         End If
 
 
@@ -561,7 +561,7 @@ Partial Public Class FRMCopyDesign
 
         If rbn3.Checked = True Then
 
-            Dim msgExportiParts As Integer
+            Dim msgReserveNumbers As Integer
             ' Shows the range from the start value to the last number handed out. Example: start
             ' 41 with three parts renamed gives "[41 to 44]".
             Dim msgchoice As String = "Reserve the numbers for:" & vbNewLine & vbNewLine &
@@ -570,8 +570,8 @@ Partial Public Class FRMCopyDesign
                                         "Assemblies: " & " " & "[" &
                                         txtScheme5a.Text & " to " & assyNumber & "]"
 
-            msgExportiParts = MessageBox.Show(msgchoice, "Reserve Numbers", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-            If msgExportiParts = vbYes Then
+            msgReserveNumbers = MessageBox.Show(msgchoice, "Reserve Numbers", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            If msgReserveNumbers = vbYes Then
 
 
                 ' Undo does not touch fileNameSchemes, so numbers reserved here stay reserved
@@ -601,7 +601,7 @@ Partial Public Class FRMCopyDesign
         Next
 
         ' Restores the design name saved by Rename or RenameCPY.
-        txtNewName.Text = Me.PicBox2.Tag
+        txtNewName.Text = Me.picDesignIcon.Tag
 
         ' The next rename changes the design name again.
         bUpdateNewDesign = True
@@ -620,7 +620,7 @@ Partial Public Class FRMCopyDesign
     Public Sub RenameCPY()
 
         txtReplaceText.Text = "_CPY"
-        Me.PicBox2.Tag = (txtNewName.Text)
+        Me.picDesignIcon.Tag = (txtNewName.Text)
         txtNewName.Text = (txtNewName.Text & txtReplaceText.Text)
 
         For i As Integer = 0 To Me.DataGridView1.RowCount - 1
@@ -643,15 +643,14 @@ Partial Public Class FRMCopyDesign
     ''' text, and 3 returns the path unchanged. Example: "C:\Lib\Bolt" with 1, "A-" and "-B" gives
     ''' "C:\Lib\A-Bolt-B".
     ''' </summary>
-    Function iPartFolderNames(ByVal sTarget1 As String, ByVal sOldString As String, ByVal sNewString As String, ByVal oWelke As Integer) As String
+    Function iPartFolderNames(ByVal sTarget As String, ByVal sOldString As String, ByVal sNewString As String, ByVal oWelke As Integer) As String
 
 
-        Dim sCodeNummer As String = Path.GetFileName(sTarget1)
+        Dim sCodeNummer As String = Path.GetFileName(sTarget)
 
         Dim iFind As Integer
-        Dim iCase As Integer = oWelke
 
-        Select Case iCase
+        Select Case oWelke
 
             Case 1
                 sCodeNummer = sOldString & sCodeNummer & sNewString
@@ -661,19 +660,19 @@ Partial Public Class FRMCopyDesign
 
             Case 3
 
-                Return sTarget1
+                Return sTarget
         End Select
 
         ' Removes part of sTarget after the last occurance of "\"
-        iFind = sTarget1.LastIndexOf("\"c)
+        iFind = sTarget.LastIndexOf("\"c)
         ' With no "\" in the path, iFind is -1 and the result is the new name alone.
-        sTarget1 = sTarget1.Remove((iFind + 1))
+        sTarget = sTarget.Remove((iFind + 1))
 
         ' Add the new filename to create the full path.
-        sTarget1 = sTarget1 & sCodeNummer
+        sTarget = sTarget & sCodeNummer
 
         'Return the new full path.
-        Return sTarget1
+        Return sTarget
 
     End Function
 

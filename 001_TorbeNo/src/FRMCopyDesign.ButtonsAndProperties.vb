@@ -1,5 +1,4 @@
 Imports System.IO
-Imports EldeVoDialogs
 Imports System.Security.Cryptography
 
 Partial Public Class FRMCopyDesign
@@ -9,34 +8,34 @@ Partial Public Class FRMCopyDesign
     ''' Set handlers.
     ''' </summary>
     Sub SetHandlers()
-        ' SetButtons2 only saves the checkbox states to My.Settings, so these option boxes can
+        ' SetButtonsOptions only saves the checkbox states to My.Settings, so these option boxes can
         ' share one handler.
-        AddHandler txtDirectoryPath.TextChanged, AddressOf SetButtons
-        AddHandler txtNewName.TextChanged, AddressOf SetButtons1
-        AddHandler chkLibraryFiles.CheckedChanged, AddressOf SetButtons2
-        AddHandler chkKeepFolders.CheckedChanged, AddressOf SetButtons5
-        AddHandler chkUpdatePartNumber.CheckedChanged, AddressOf SetButtons2
-        AddHandler chkResetRevision.CheckedChanged, AddressOf SetButtons2
-        AddHandler chkCopyDrawings.CheckedChanged, AddressOf SetButtons2
-        AddHandler chkCopyProjectFile.CheckedChanged, AddressOf SetButtons2
-        AddHandler chkCopyLinkedFiles.CheckedChanged, AddressOf SetButtons2
-        AddHandler rbn1.CheckedChanged, AddressOf SetButtons3
-        AddHandler rbn2.CheckedChanged, AddressOf SetButtons3
-        AddHandler rbn3.CheckedChanged, AddressOf SetButtons3
-        AddHandler rbn4.CheckedChanged, AddressOf SetButtons3
-        AddHandler cboSchemes.SelectedIndexChanged, AddressOf aktie1
-        AddHandler txtFindText.TextChanged, AddressOf SetButtons4
-        AddHandler txtReplaceText.TextChanged, AddressOf SetButtons4
-        AddHandler rbn1F.CheckedChanged, AddressOf SetButtons6
-        AddHandler rbn2F.CheckedChanged, AddressOf SetButtons6
-        AddHandler txtFindTextFolder.TextChanged, AddressOf SetButtons7
-        AddHandler txtReplaceTextFolder.TextChanged, AddressOf SetButtons7
+        AddHandler txtDirectoryPath.TextChanged, AddressOf SetButtonsDirectory
+        AddHandler txtNewName.TextChanged, AddressOf SetButtonsNewName
+        AddHandler chkLibraryFiles.CheckedChanged, AddressOf SetButtonsOptions
+        AddHandler chkKeepFolders.CheckedChanged, AddressOf SetButtonsKeepFolders
+        AddHandler chkUpdatePartNumber.CheckedChanged, AddressOf SetButtonsOptions
+        AddHandler chkResetRevision.CheckedChanged, AddressOf SetButtonsOptions
+        AddHandler chkCopyDrawings.CheckedChanged, AddressOf SetButtonsOptions
+        AddHandler chkCopyProjectFile.CheckedChanged, AddressOf SetButtonsOptions
+        AddHandler chkCopyLinkedFiles.CheckedChanged, AddressOf SetButtonsOptions
+        AddHandler rbn1.CheckedChanged, AddressOf SetButtonsFileNaming
+        AddHandler rbn2.CheckedChanged, AddressOf SetButtonsFileNaming
+        AddHandler rbn3.CheckedChanged, AddressOf SetButtonsFileNaming
+        AddHandler rbn4.CheckedChanged, AddressOf SetButtonsFileNaming
+        AddHandler cboSchemes.SelectedIndexChanged, AddressOf SetSchemeTextboxes
+        AddHandler txtFindText.TextChanged, AddressOf SetButtonsReplaceText
+        AddHandler txtReplaceText.TextChanged, AddressOf SetButtonsReplaceText
+        AddHandler rbn1F.CheckedChanged, AddressOf SetButtonsFolderNaming
+        AddHandler rbn2F.CheckedChanged, AddressOf SetButtonsFolderNaming
+        AddHandler txtFindTextFolder.TextChanged, AddressOf SetButtonsReplaceTextFolder
+        AddHandler txtReplaceTextFolder.TextChanged, AddressOf SetButtonsReplaceTextFolder
     End Sub
 
     ''' <summary>
     ''' Set buttons "Directory".
     ''' </summary>
-    Sub SetButtons()
+    Sub SetButtonsDirectory()
         ' Assigning the "Source Path" placeholder below raises TextChanged again. Setting bSP
         ' first makes that nested call do nothing; it is cleared again right after.
         If bSP = False Then
@@ -85,7 +84,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set buttons "New Name".
     ''' </summary>
-    Sub SetButtons1()
+    Sub SetButtonsNewName()
         ' In migration mode "2", txtNewName.Tag holds the drawing path. bTotalID makes sure TotalD
         ' drops by only one while the new name differs from the drawing name, and goes back up by
         ' one when the name matches again. For example, TotalD = 3 shows "Copy Drawings (2)" after
@@ -131,7 +130,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set buttons options.
     ''' </summary>
-    Sub SetButtons2()
+    Sub SetButtonsOptions()
         My.Settings.CopyLibraryFiles = chkLibraryFiles.Checked
         My.Settings.UpdatePartNumber = chkUpdatePartNumber.Checked
         My.Settings.CopyDrawings = chkCopyDrawings.Checked
@@ -149,16 +148,15 @@ Partial Public Class FRMCopyDesign
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
-    Sub SetButtons3(sender As Object, e As EventArgs)
+    Sub SetButtonsFileNaming(sender As Object, e As EventArgs)
         'Only use the CheckedChanged event when checking a RadioButton, not when unchecking
         '(otherwise it gets called twice, once by the one losing the check and once by the one gaining the check)
         If sender Is Nothing OrElse DirectCast(sender, RadioButton).Checked = True Then
             btnEditSchemes.Enabled = True
             pnlScheme.Visible = True
             pnlReplace.Visible = True
-            Dim oCheck As Boolean = True
             ' Select Case True runs the first branch whose radio button is checked.
-            Select Case oCheck
+            Select Case True
                 Case rbn1.Checked
                     btnRename.Enabled = False
                     lblFindPrefix.Text = "Prefix:"
@@ -216,7 +214,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set buttons "Replace text".
     ''' </summary>
-    Sub SetButtons4()
+    Sub SetButtonsReplaceText()
         If CheckChars(txtFindText) Then
             btnRename.Enabled = False
         Else
@@ -229,7 +227,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set buttons "Keep Folders".
     ''' </summary>
-    Sub SetButtons5()
+    Sub SetButtonsKeepFolders()
         ' The wait window covers the TargetFiles rescan, which runs with the new KeepFolders
         ' value.
         Dim oWait As New WaitWnd.WaitWndFun
@@ -237,7 +235,7 @@ Partial Public Class FRMCopyDesign
 
         My.Settings.KeepFolders = chkKeepFolders.Checked
         ' The setting is saved at once, before TargetFiles reads it. Its errors are swallowed, as
-        ' in SetButtons, so the wait window still closes.
+        ' in SetButtonsDirectory, so the wait window still closes.
         My.Settings.Save()
         Try
             TargetFiles()
@@ -258,7 +256,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set buttons "Folder prefix/suffix".
     ''' </summary>
-    Sub SetButtons6()
+    Sub SetButtonsFolderNaming()
         If rbn1F.Checked = True Then
             btnRenameFolder.Enabled = False
             lblFindPrefixFolder.Text = "Prefix:"
@@ -277,7 +275,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set buttons "Replace text Folder".
     ''' </summary>
-    Sub SetButtons7()
+    Sub SetButtonsReplaceTextFolder()
         If CheckChars(txtFindTextFolder) Then
             btnRenameFolder.Enabled = False
         Else
@@ -291,7 +289,7 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Set Textboxes based on Scheme selection
     ''' </summary>
-    Sub aktie1()
+    Sub SetSchemeTextboxes()
         ' Scheme file line: fields split by ";" and each may be wrapped in quotes. Field 0 is the
         ' name. The part boxes take fields 1, 2, 3, 7 and 4, in that order. The assembly boxes
         ' take fields 1, 2, 5, 7 and 6.
@@ -345,7 +343,7 @@ Partial Public Class FRMCopyDesign
                         oTempSchemes = oSchemes(0).Trim(""""c)
                     End If
                 Next
-                ' Changing the selection raises SelectedIndexChanged, which runs aktie1 and fills
+                ' Changing the selection raises SelectedIndexChanged, which runs SetSchemeTextboxes and fills
                 ' the scheme boxes.
                 cboSchemes.SelectedItem = oTempSchemes
                 oLines.Clear()
@@ -400,23 +398,23 @@ Partial Public Class FRMCopyDesign
     ''' <summary>
     ''' Create Properties
     ''' </summary>
-    ''' <param name="oAccList1"></param>
+    ''' <param name="oAccList"></param>
     ''' <returns>Integer.</returns>
     ''' <history>
     ''' 2023-04-16 Handle copy drawings and remove API.
     ''' </history>
-    Function CreateProps(oAccList1 As List(Of String)) As Integer
+    Function CreateProps(oAccList As List(Of String)) As Integer
         ' Returns the number of files whose properties were flushed. The main assembly and its
         ' drawing come first, then the yellow-marked grid rows with their drawings, then the files
-        ' in oAccList1.
+        ' in oAccList.
         Dim oUpdatedFiles As Integer = 0
         Dim oAssy As Inventor.ApprenticeServerDocument = Nothing
         Dim oFileNew As String = Nothing
         Dim oFileNewDrawing As String = Nothing
         ' The three set identifiers passed to FlushToDocument.
-        Dim oPropsIDString = "F29F85E0-4FF9-1068-AB91-08002B27B3D9"
-        Dim oPropsIDSummary = "32853F0F-3444-11D1-9E93-0060B03C1CA6"
-        Dim oPropsSet8 = "D5CDD505-2E9C-101B-9397-08002B2CF9AE"
+        Dim oPropsIDSummaryInformation = "F29F85E0-4FF9-1068-AB91-08002B27B3D9"
+        Dim oPropsIDDesignTracking = "32853F0F-3444-11D1-9E93-0060B03C1CA6"
+        Dim oPropsIDUserDefined = "D5CDD505-2E9C-101B-9397-08002B2CF9AE"
         Dim oSubFile As String = Nothing
         Dim oRevisionNumber As String = My.Settings.NewRevision
         Dim oRevisionStatus As String = My.Settings.NewRevisionStatus
@@ -454,23 +452,23 @@ Partial Public Class FRMCopyDesign
             ' values, the old file name and the browser node flag are written only to the assembly
             ' and the grid files.
             If My.Settings.UpdatePartNumber = True Then
-                FlushToDocument(oAssy, oPropsIDSummary, 5, Nothing)
+                FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
             End If
             If My.Settings.ResetRevision = True Then
-                FlushToDocument(oAssy, oPropsIDString, 9, oRevisionNumber)
-                FlushToDocument(oAssy, oPropsIDSummary, 17, oRevisionStatus)
-                FlushToDocument(oAssy, oPropsIDSummary, 40, oRevisionDesignState.ToString)
+                FlushToDocument(oAssy, oPropsIDSummaryInformation, 9, oRevisionNumber)
+                FlushToDocument(oAssy, oPropsIDDesignTracking, 17, oRevisionStatus)
+                FlushToDocument(oAssy, oPropsIDDesignTracking, 40, oRevisionDesignState.ToString)
                 If My.Settings.NewCreationDate = True Then
-                    FlushToDocument(oAssy, oPropsIDSummary, 4, Nothing)
+                    FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                 End If
             End If
 
             If My.Settings.StoreOldFileName = True Then
-                FlushToDocument(oAssy, oPropsSet8, 999, oAssyFile)
+                FlushToDocument(oAssy, oPropsIDUserDefined, 999, oAssyFile)
             End If
 
             If My.Settings.RenameBrowserNodes = True Then
-                FlushToDocument(oAssy, oPropsSet8, 997, "True")
+                FlushToDocument(oAssy, oPropsIDUserDefined, 997, "True")
             End If
         Catch ex As Exception
             CreateLogFile("    -- 0 error:  " & oFileNew, LogFile)
@@ -496,11 +494,11 @@ Partial Public Class FRMCopyDesign
             If File.Exists(oFileNewDrawing) Then
                 oAssy = apprenticeServer.Open(oFileNewDrawing)
                 If My.Settings.UpdatePartNumber = True Then
-                    FlushToDocument(oAssy, oPropsIDSummary, 5, Nothing)
+                    FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
                 End If
                 If My.Settings.ResetRevision = True Then
                     If My.Settings.NewCreationDate = True Then
-                        FlushToDocument(oAssy, oPropsIDSummary, 4, Nothing)
+                        FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                     End If
                 End If
                 Try
@@ -527,23 +525,23 @@ Partial Public Class FRMCopyDesign
                     oAssy = apprenticeServer.Open(DataGridView1.Rows(i).Cells(3).Tag)
                     Try
                         If My.Settings.UpdatePartNumber = True Then
-                            FlushToDocument(oAssy, oPropsIDSummary, 5, Nothing)
+                            FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
                         End If
                         If My.Settings.ResetRevision = True Then
-                            FlushToDocument(oAssy, oPropsIDString, 9, oRevisionNumber)
-                            FlushToDocument(oAssy, oPropsIDSummary, 17, oRevisionStatus)
-                            FlushToDocument(oAssy, oPropsIDSummary, 40, oRevisionDesignState.ToString)
+                            FlushToDocument(oAssy, oPropsIDSummaryInformation, 9, oRevisionNumber)
+                            FlushToDocument(oAssy, oPropsIDDesignTracking, 17, oRevisionStatus)
+                            FlushToDocument(oAssy, oPropsIDDesignTracking, 40, oRevisionDesignState.ToString)
                             If My.Settings.NewCreationDate = True Then
-                                FlushToDocument(oAssy, oPropsIDSummary, 4, Nothing)
+                                FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                             End If
                         End If
 
                         If My.Settings.StoreOldFileName = True Then
-                            FlushToDocument(oAssy, oPropsSet8, 999, DataGridView1.Rows(i).Cells(2).Tag)
+                            FlushToDocument(oAssy, oPropsIDUserDefined, 999, DataGridView1.Rows(i).Cells(2).Tag)
                         End If
 
                         If My.Settings.RenameBrowserNodes = True Then
-                            FlushToDocument(oAssy, oPropsSet8, 997, "True")
+                            FlushToDocument(oAssy, oPropsIDUserDefined, 997, "True")
                         End If
                     Catch ex As Exception
                         CreateLogFile("    -- 2 error:  " & DataGridView1.Rows(i).Cells(3).Tag, LogFile)
@@ -582,11 +580,11 @@ Partial Public Class FRMCopyDesign
                             Continue For
                         Else
                             If My.Settings.UpdatePartNumber = True Then
-                                FlushToDocument(oAssy, oPropsIDSummary, 5, Nothing)
+                                FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
                             End If
                             If My.Settings.ResetRevision = True Then
                                 If My.Settings.NewCreationDate = True Then
-                                    FlushToDocument(oAssy, oPropsIDSummary, 4, Nothing)
+                                    FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                                 End If
                             End If
                         End If
@@ -610,19 +608,19 @@ Partial Public Class FRMCopyDesign
         Next
 
         ' With no linked-file list, the count so far is returned.
-        If oAccList1 Is Nothing Then
+        If oAccList Is Nothing Then
             CreateProps = oUpdatedFiles
             Exit Function
         End If
-        For Each oFileLink As String In oAccList1
+        For Each oFileLink As String In oAccList
             oAssy = apprenticeServer.Open(oFileLink)
             Try
                 If My.Settings.UpdatePartNumber = True Then
-                    FlushToDocument(oAssy, oPropsIDSummary, 5, Nothing)
+                    FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kPartNumberDesignTrackingProperties, Nothing)
                 End If
                 If My.Settings.ResetRevision = True Then
                     If My.Settings.NewCreationDate = True Then
-                        FlushToDocument(oAssy, oPropsIDSummary, 4, Nothing)
+                        FlushToDocument(oAssy, oPropsIDDesignTracking, Inventor.PropertiesForDesignTrackingPropertiesEnum.kCreationDateDesignTrackingProperties, Nothing)
                     End If
                 End If
             Catch ex As Exception

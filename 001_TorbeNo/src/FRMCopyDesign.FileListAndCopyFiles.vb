@@ -235,7 +235,6 @@ Partial Public Class FRMCopyDesign
     End Sub
 
     Public Function findTarget(oSource As String) As String
-        Dim targetPath As String
         Dim targetFile As String = txtDirectoryPath.Text & "\" & txtNewName.Text & ".iam"
         ' One is added to also cut the separator after the workspace. "D:\WS" is 5 characters, so
         ' the cut is 6 and "D:\WS\Sub\a.ipt" becomes "Sub\a.ipt". It is cut only from sources inside
@@ -369,10 +368,7 @@ Partial Public Class FRMCopyDesign
             End If
         End If
 
-        targetPath = targetFile
-
-
-        Return targetPath
+        Return targetFile
 
     End Function
 
@@ -398,8 +394,7 @@ Partial Public Class FRMCopyDesign
             isCustomPart = False
         End Try
 
-        Dim bIsCustomPart As Boolean = isCustomPart
-        Return bIsCustomPart
+        Return isCustomPart
     End Function
 
     ''' <summary>
@@ -514,10 +509,10 @@ Partial Public Class FRMCopyDesign
 
         Try
             asyDoc = apprenticeServer.Open(rTarget)
-            Dim oAsmCompDef2 As AssemblyComponentDefinition
-            oAsmCompDef2 = asyDoc.ComponentDefinition
+            Dim oAsmCompDef As AssemblyComponentDefinition
+            oAsmCompDef = asyDoc.ComponentDefinition
             ' iAssembly factories go into iAssemblyList, the main copy included.
-            If oAsmCompDef2.IsiAssemblyFactory Then iAssemblyList.Add(rTarget)
+            If oAsmCompDef.IsiAssemblyFactory Then iAssemblyList.Add(rTarget)
         Catch ex As Exception
             CreateLogFile("    100-open new copied main assembly failed:  " & rTarget, LogFile)
         End Try

@@ -20,7 +20,7 @@ Partial Public Class FRMCopyDesign
     Private libraryList As New List(Of (String, String))
     Private workgroupList As New List(Of (wgName As String, wgPath As String))
     Private oContenCenterLibs As New ArrayList
-    Private Arr(1, 1) As String
+    Private arrSchemes(1, 1) As String
     Private bUpdateNewDesign As Boolean = True
     Private TotalCopiedFiles As Integer = 0
     Private FindDrawingList As New ArrayList
@@ -82,10 +82,9 @@ Partial Public Class FRMCopyDesign
 
         If File.Exists(Path.Combine(My.Application.Info.DirectoryPath, "EldevoDialogs.dll")) Then oDialogExist = True
 
-        Dim i As Integer = Size.Height
         ' The label sits 57 pixels above the bottom edge of the form, so a height of 600 puts it
         ' at y 543.
-        lblProgressExport.Location = New Point(450, i - 57)
+        lblProgressExport.Location = New Point(450, Size.Height - 57)
         lblProgressExport.Text = "Loading..."
 
         btnBrowse.Image = My.Resources.SearchFolder16.ToBitmap
@@ -176,7 +175,7 @@ Partial Public Class FRMCopyDesign
         rbn2.Checked = My.Settings.FileNameReplace
         rbn3.Checked = My.Settings.FileNameScheme
 
-        SetButtons3(Nothing, Nothing)
+        SetButtonsFileNaming(Nothing, Nothing)
 
         If My.Settings.FindAD Then btnFindDrawings.Visible = True
 
@@ -193,8 +192,7 @@ Partial Public Class FRMCopyDesign
             ' window is never shown.
             oADoc = apprenticeServer.Open(oAssyFile)
         Catch ex As Exception
-            Dim oVer As String = apprenticeServer.SoftwareVersion.DisplayVersion
-            MessageBox.Show("Installed Apprentice Server version: " & oVer & vbCrLf &
+            MessageBox.Show("Installed Apprentice Server version: " & apprenticeServer.SoftwareVersion.DisplayVersion & vbCrLf &
                             "Build: " & apprenticeServer.SoftwareVersion.BuildIdentifier & vbCrLf & vbCrLf &
                             ex.ToString, strAppName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
@@ -222,7 +220,7 @@ Partial Public Class FRMCopyDesign
             End If
         End If
 
-        PicBox2.Image = My.Resources.InventorAssembly16.ToBitmap
+        picDesignIcon.Image = My.Resources.InventorAssembly16.ToBitmap
 
         FillList(oADoc)
         FindDoubleDocs()
@@ -364,7 +362,7 @@ Partial Public Class FRMCopyDesign
         f.Close()
     End Sub
 
-    Private Sub frmSheetMetalExport_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmCopyDesign_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Location = New Point(My.Settings.FormPositionMain.X, My.Settings.FormPositionMain.Y)
         ' The whole form must fit inside the working area of one single screen. A form that spans
         ' two monitors is therefore centred as well.
@@ -384,9 +382,9 @@ Partial Public Class FRMCopyDesign
 
     Private Sub frmCopyDesign_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         ' The sort is saved only when the grid is sorted; otherwise the earlier settings are kept.
-        Dim oList As DataGridViewColumn = DataGridView1.SortedColumn
-        If oList IsNot Nothing Then
-            My.Settings.SortingColumn = oList.Name
+        Dim oSortedColumn As DataGridViewColumn = DataGridView1.SortedColumn
+        If oSortedColumn IsNot Nothing Then
+            My.Settings.SortingColumn = oSortedColumn.Name
             My.Settings.SortingDirection = DataGridView1.SortOrder.ToString()
             My.Settings.Save()
         End If
