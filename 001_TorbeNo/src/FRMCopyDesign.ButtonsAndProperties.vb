@@ -19,15 +19,15 @@ Partial Public Class FRMCopyDesign
         AddHandler chkCopyDrawings.CheckedChanged, AddressOf SetButtonsOptions
         AddHandler chkCopyProjectFile.CheckedChanged, AddressOf SetButtonsOptions
         AddHandler chkCopyLinkedFiles.CheckedChanged, AddressOf SetButtonsOptions
-        AddHandler rbn1.CheckedChanged, AddressOf SetButtonsFileNaming
-        AddHandler rbn2.CheckedChanged, AddressOf SetButtonsFileNaming
-        AddHandler rbn3.CheckedChanged, AddressOf SetButtonsFileNaming
-        AddHandler rbn4.CheckedChanged, AddressOf SetButtonsFileNaming
+        AddHandler rbnPrefixSuffix.CheckedChanged, AddressOf SetButtonsFileNaming
+        AddHandler rbnFindReplace.CheckedChanged, AddressOf SetButtonsFileNaming
+        AddHandler rbnNumberingScheme.CheckedChanged, AddressOf SetButtonsFileNaming
+        AddHandler rbnVaultNumbers.CheckedChanged, AddressOf SetButtonsFileNaming
         AddHandler cboSchemes.SelectedIndexChanged, AddressOf SetSchemeTextboxes
         AddHandler txtFindText.TextChanged, AddressOf SetButtonsReplaceText
         AddHandler txtReplaceText.TextChanged, AddressOf SetButtonsReplaceText
-        AddHandler rbn1F.CheckedChanged, AddressOf SetButtonsFolderNaming
-        AddHandler rbn2F.CheckedChanged, AddressOf SetButtonsFolderNaming
+        AddHandler rbnPrefixSuffixFolder.CheckedChanged, AddressOf SetButtonsFolderNaming
+        AddHandler rbnFindReplaceFolder.CheckedChanged, AddressOf SetButtonsFolderNaming
         AddHandler txtFindTextFolder.TextChanged, AddressOf SetButtonsReplaceTextFolder
         AddHandler txtReplaceTextFolder.TextChanged, AddressOf SetButtonsReplaceTextFolder
     End Sub
@@ -157,7 +157,7 @@ Partial Public Class FRMCopyDesign
             pnlReplace.Visible = True
             ' Select Case True runs the first branch whose radio button is checked.
             Select Case True
-                Case rbn1.Checked
+                Case rbnPrefixSuffix.Checked
                     btnRename.Enabled = False
                     lblFindPrefix.Text = "Prefix:"
                     lblReplaceSuffix.Text = "Suffix:"
@@ -165,7 +165,7 @@ Partial Public Class FRMCopyDesign
                     txtReplaceText.Text = ""
                     pnlReplace.BringToFront()
 
-                Case rbn2.Checked
+                Case rbnFindReplace.Checked
                     btnRename.Enabled = False
                     lblFindPrefix.Text = "Find text:"
                     lblReplaceSuffix.Text = "Replace with:"
@@ -173,7 +173,7 @@ Partial Public Class FRMCopyDesign
                     txtReplaceText.Text = ""
                     pnlReplace.BringToFront()
 
-                Case rbn3.Checked
+                Case rbnNumberingScheme.Checked
                     loadSchemes(fileNameSchemes)
                     If cboSchemes.SelectedItem = Nothing Then
                         btnRename.Enabled = False
@@ -183,7 +183,7 @@ Partial Public Class FRMCopyDesign
                     pnlReplace.SendToBack()
                     pnlReplace.Visible = False
 
-                Case rbn4.Checked
+                Case rbnVaultNumbers.Checked
                     cboSchemes.Items.Clear()
 
                     ' The scheme list from InventorPipe is fetched once and cached in NSitems for
@@ -205,10 +205,10 @@ Partial Public Class FRMCopyDesign
                     pnlReplace.Visible = False
                     btnEditSchemes.Enabled = False
             End Select
-            ' When rbn4 is checked, all three saved flags are False.
-            My.Settings.FileNamePrefix = rbn1.Checked
-            My.Settings.FileNameReplace = rbn2.Checked
-            My.Settings.FileNameScheme = rbn3.Checked
+            ' When rbnVaultNumbers is checked, all three saved flags are False.
+            My.Settings.FileNamePrefix = rbnPrefixSuffix.Checked
+            My.Settings.FileNameReplace = rbnFindReplace.Checked
+            My.Settings.FileNameScheme = rbnNumberingScheme.Checked
         End If
     End Sub
     ''' <summary>
@@ -257,14 +257,14 @@ Partial Public Class FRMCopyDesign
     ''' Set buttons "Folder prefix/suffix".
     ''' </summary>
     Sub SetButtonsFolderNaming()
-        If rbn1F.Checked = True Then
+        If rbnPrefixSuffixFolder.Checked = True Then
             btnRenameFolder.Enabled = False
             lblFindPrefixFolder.Text = "Prefix:"
             lblReplaceSuffixFolder.Text = "Suffix:"
             txtFindTextFolder.Text = ""
             txtReplaceTextFolder.Text = ""
         End If
-        If rbn2F.Checked = True Then
+        If rbnFindReplaceFolder.Checked = True Then
             btnRenameFolder.Enabled = False
             lblFindPrefixFolder.Text = "Find text:"
             lblReplaceSuffixFolder.Text = "Replace with:"

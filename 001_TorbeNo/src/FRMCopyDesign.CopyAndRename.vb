@@ -370,7 +370,7 @@ Partial Public Class FRMCopyDesign
 
         ' The find text becomes the prefix and the replace text the suffix. Example: "A-" and
         ' "-R1" turn "Frame" into "A-Frame-R1".
-        If rbn1.Checked = True Then
+        If rbnPrefixSuffix.Checked = True Then
             oldString = txtFindText.Text
             newString = txtReplaceText.Text
 
@@ -382,7 +382,7 @@ Partial Public Class FRMCopyDesign
             End If
         End If
 
-        If rbn2.Checked = True Then
+        If rbnFindReplace.Checked = True Then
             oldString = txtFindText.Text
             newString = txtReplaceText.Text
 
@@ -398,7 +398,7 @@ Partial Public Class FRMCopyDesign
         Dim partNumber As Integer
         Dim totalLength As Integer
 
-        If rbn3.Checked = True Then
+        If rbnNumberingScheme.Checked = True Then
 
             totalLength = txtScheme4.Text.Length
             ' The start values are the last numbers used, and each name takes the next one. The
@@ -443,7 +443,7 @@ Partial Public Class FRMCopyDesign
 
         Dim vaultNumbers() As String = Nothing
         Dim vaultNumbersCounter As Integer = 0
-        If rbn4.Checked = True Then
+        If rbnVaultNumbers.Checked = True Then
             Dim strSelectedSchemeName As String = "AA"
 
             Dim checkedRowCount As Integer = DataGridView1.Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow AndAlso r.Cells(0).Value IsNot Nothing AndAlso Convert.ToBoolean(r.Cells(0).Value)).Count()
@@ -484,7 +484,7 @@ Partial Public Class FRMCopyDesign
                     orignalString = Me.DataGridView1.Rows(i).Cells(3).Value
                     Try
 
-                        If rbn1.Checked = True Then
+                        If rbnPrefixSuffix.Checked = True Then
 
                             Me.DataGridView1.Rows(i).Cells(3).Value = oldString & DataGridView1.Rows(i).Cells(3).Value & newString
 
@@ -495,7 +495,7 @@ Partial Public Class FRMCopyDesign
 
                         End If
 
-                        If Me.rbn2.Checked = True Then
+                        If Me.rbnFindReplace.Checked = True Then
                             ' String.Replace is case-sensitive and replaces every occurrence. An
                             ' empty find text makes it throw, and the Try then leaves this row
                             ' unchanged.
@@ -507,7 +507,7 @@ Partial Public Class FRMCopyDesign
                             End If
                         End If
 
-                        If Me.rbn3.Checked = True Then
+                        If Me.rbnNumberingScheme.Checked = True Then
                             Dim addString As String = Nothing
 
 
@@ -539,7 +539,7 @@ Partial Public Class FRMCopyDesign
 
                         End If
 
-                        If rbn4.Checked = True AndAlso vaultNumbersCounter <= vaultNumbers.Count Then
+                        If rbnVaultNumbers.Checked = True AndAlso vaultNumbersCounter <= vaultNumbers.Count Then
                             Me.DataGridView1.Rows(i).Cells(3).Style.BackColor = Color.Yellow
                             Me.DataGridView1.Rows(i).Cells(3).Value = vaultNumbers(vaultNumbersCounter)
                             vaultNumbersCounter = vaultNumbersCounter + 1
@@ -559,7 +559,7 @@ Partial Public Class FRMCopyDesign
 
         Next
 
-        If rbn3.Checked = True Then
+        If rbnNumberingScheme.Checked = True Then
 
             Dim msgReserveNumbers As Integer
             ' Shows the range from the start value to the last number handed out. Example: start
@@ -633,8 +633,8 @@ Partial Public Class FRMCopyDesign
 
         btnRename.Enabled = False
         btnUndo.Enabled = True
-        ' Selecting rbn1 makes the state match a suffix rename with "_CPY" as the replace text.
-        rbn1.Checked = True
+        ' Selecting rbnPrefixSuffix makes the state match a suffix rename with "_CPY" as the replace text.
+        rbnPrefixSuffix.Checked = True
 
     End Sub
 

@@ -25,10 +25,10 @@ Partial Class FRMCopyDesign
         Me.tabRenaming = New System.Windows.Forms.TabControl()
         Me.tabFiles = New System.Windows.Forms.TabPage()
         Me.grpRenamingFiles = New System.Windows.Forms.GroupBox()
-        Me.rbn1 = New System.Windows.Forms.RadioButton()
-        Me.rbn2 = New System.Windows.Forms.RadioButton()
-        Me.rbn3 = New System.Windows.Forms.RadioButton()
-        Me.rbn4 = New System.Windows.Forms.RadioButton()
+        Me.rbnPrefixSuffix = New System.Windows.Forms.RadioButton()
+        Me.rbnFindReplace = New System.Windows.Forms.RadioButton()
+        Me.rbnNumberingScheme = New System.Windows.Forms.RadioButton()
+        Me.rbnVaultNumbers = New System.Windows.Forms.RadioButton()
         Me.pnlReplace = New System.Windows.Forms.Panel()
         Me.lblFindPrefix = New System.Windows.Forms.Label()
         Me.txtFindText = New System.Windows.Forms.TextBox()
@@ -54,8 +54,8 @@ Partial Class FRMCopyDesign
         Me.btnUndo = New System.Windows.Forms.Button()
         Me.tabFolders = New System.Windows.Forms.TabPage()
         Me.grpRenamingFolder = New System.Windows.Forms.GroupBox()
-        Me.rbn1F = New System.Windows.Forms.RadioButton()
-        Me.rbn2F = New System.Windows.Forms.RadioButton()
+        Me.rbnPrefixSuffixFolder = New System.Windows.Forms.RadioButton()
+        Me.rbnFindReplaceFolder = New System.Windows.Forms.RadioButton()
         Me.lblFindPrefixFolder = New System.Windows.Forms.Label()
         Me.txtFindTextFolder = New System.Windows.Forms.TextBox()
         Me.lblReplaceSuffixFolder = New System.Windows.Forms.Label()
@@ -271,10 +271,10 @@ Partial Class FRMCopyDesign
         '
         'grpRenamingFiles
         '
-        Me.grpRenamingFiles.Controls.Add(Me.rbn1)
-        Me.grpRenamingFiles.Controls.Add(Me.rbn2)
-        Me.grpRenamingFiles.Controls.Add(Me.rbn3)
-        Me.grpRenamingFiles.Controls.Add(Me.rbn4)
+        Me.grpRenamingFiles.Controls.Add(Me.rbnPrefixSuffix)
+        Me.grpRenamingFiles.Controls.Add(Me.rbnFindReplace)
+        Me.grpRenamingFiles.Controls.Add(Me.rbnNumberingScheme)
+        Me.grpRenamingFiles.Controls.Add(Me.rbnVaultNumbers)
         Me.grpRenamingFiles.Controls.Add(Me.pnlReplace)
         Me.grpRenamingFiles.Controls.Add(Me.pnlScheme)
         Me.grpRenamingFiles.Controls.Add(Me.btnRename)
@@ -287,48 +287,48 @@ Partial Class FRMCopyDesign
         Me.grpRenamingFiles.TabStop = False
         Me.grpRenamingFiles.Text = "File names"
         '
-        'rbn1
+        'rbnPrefixSuffix
         '
-        Me.rbn1.AutoSize = True
-        Me.rbn1.Checked = True
-        Me.rbn1.Location = New System.Drawing.Point(6, 16)
-        Me.rbn1.Name = "rbn1"
-        Me.rbn1.Size = New System.Drawing.Size(92, 17)
-        Me.rbn1.TabIndex = 0
-        Me.rbn1.TabStop = True
-        Me.rbn1.Text = "Prefix/Suffix"
-        Me.rbn1.UseVisualStyleBackColor = True
+        Me.rbnPrefixSuffix.AutoSize = True
+        Me.rbnPrefixSuffix.Checked = True
+        Me.rbnPrefixSuffix.Location = New System.Drawing.Point(6, 16)
+        Me.rbnPrefixSuffix.Name = "rbnPrefixSuffix"
+        Me.rbnPrefixSuffix.Size = New System.Drawing.Size(92, 17)
+        Me.rbnPrefixSuffix.TabIndex = 0
+        Me.rbnPrefixSuffix.TabStop = True
+        Me.rbnPrefixSuffix.Text = "Prefix/Suffix"
+        Me.rbnPrefixSuffix.UseVisualStyleBackColor = True
         '
-        'rbn2
+        'rbnFindReplace
         '
-        Me.rbn2.AutoSize = True
-        Me.rbn2.Location = New System.Drawing.Point(6, 38)
-        Me.rbn2.Name = "rbn2"
-        Me.rbn2.Size = New System.Drawing.Size(92, 17)
-        Me.rbn2.TabIndex = 1
-        Me.rbn2.Text = "Find/Replace"
-        Me.rbn2.UseVisualStyleBackColor = True
+        Me.rbnFindReplace.AutoSize = True
+        Me.rbnFindReplace.Location = New System.Drawing.Point(6, 38)
+        Me.rbnFindReplace.Name = "rbnFindReplace"
+        Me.rbnFindReplace.Size = New System.Drawing.Size(92, 17)
+        Me.rbnFindReplace.TabIndex = 1
+        Me.rbnFindReplace.Text = "Find/Replace"
+        Me.rbnFindReplace.UseVisualStyleBackColor = True
         '
-        'rbn3
+        'rbnNumberingScheme
         '
-        Me.rbn3.AutoSize = True
-        Me.rbn3.Location = New System.Drawing.Point(6, 60)
-        Me.rbn3.Name = "rbn3"
-        Me.rbn3.Size = New System.Drawing.Size(114, 17)
-        Me.rbn3.TabIndex = 2
-        Me.rbn3.Text = "Numbering scheme"
-        Me.rbn3.UseVisualStyleBackColor = True
+        Me.rbnNumberingScheme.AutoSize = True
+        Me.rbnNumberingScheme.Location = New System.Drawing.Point(6, 60)
+        Me.rbnNumberingScheme.Name = "rbnNumberingScheme"
+        Me.rbnNumberingScheme.Size = New System.Drawing.Size(114, 17)
+        Me.rbnNumberingScheme.TabIndex = 2
+        Me.rbnNumberingScheme.Text = "Numbering scheme"
+        Me.rbnNumberingScheme.UseVisualStyleBackColor = True
         '
-        'rbn4
+        'rbnVaultNumbers
         '
-        Me.rbn4.AutoSize = True
-        Me.rbn4.Location = New System.Drawing.Point(6, 82)
-        Me.rbn4.Name = "rbn4"
-        Me.rbn4.Size = New System.Drawing.Size(96, 17)
-        Me.rbn4.TabIndex = 3
-        Me.rbn4.Text = "Vault numbers"
-        Me.rbn4.UseVisualStyleBackColor = True
-        Me.rbn4.Visible = False
+        Me.rbnVaultNumbers.AutoSize = True
+        Me.rbnVaultNumbers.Location = New System.Drawing.Point(6, 82)
+        Me.rbnVaultNumbers.Name = "rbnVaultNumbers"
+        Me.rbnVaultNumbers.Size = New System.Drawing.Size(96, 17)
+        Me.rbnVaultNumbers.TabIndex = 3
+        Me.rbnVaultNumbers.Text = "Vault numbers"
+        Me.rbnVaultNumbers.UseVisualStyleBackColor = True
+        Me.rbnVaultNumbers.Visible = False
         '
         'pnlReplace
         '
@@ -550,8 +550,8 @@ Partial Class FRMCopyDesign
         '
         'grpRenamingFolder
         '
-        Me.grpRenamingFolder.Controls.Add(Me.rbn1F)
-        Me.grpRenamingFolder.Controls.Add(Me.rbn2F)
+        Me.grpRenamingFolder.Controls.Add(Me.rbnPrefixSuffixFolder)
+        Me.grpRenamingFolder.Controls.Add(Me.rbnFindReplaceFolder)
         Me.grpRenamingFolder.Controls.Add(Me.lblFindPrefixFolder)
         Me.grpRenamingFolder.Controls.Add(Me.txtFindTextFolder)
         Me.grpRenamingFolder.Controls.Add(Me.lblReplaceSuffixFolder)
@@ -566,27 +566,27 @@ Partial Class FRMCopyDesign
         Me.grpRenamingFolder.TabStop = False
         Me.grpRenamingFolder.Text = "Folder names (Keep Folders)"
         '
-        'rbn1F
+        'rbnPrefixSuffixFolder
         '
-        Me.rbn1F.AutoSize = True
-        Me.rbn1F.Checked = True
-        Me.rbn1F.Location = New System.Drawing.Point(6, 16)
-        Me.rbn1F.Name = "rbn1F"
-        Me.rbn1F.Size = New System.Drawing.Size(92, 17)
-        Me.rbn1F.TabIndex = 0
-        Me.rbn1F.TabStop = True
-        Me.rbn1F.Text = "Prefix/Suffix"
-        Me.rbn1F.UseVisualStyleBackColor = True
+        Me.rbnPrefixSuffixFolder.AutoSize = True
+        Me.rbnPrefixSuffixFolder.Checked = True
+        Me.rbnPrefixSuffixFolder.Location = New System.Drawing.Point(6, 16)
+        Me.rbnPrefixSuffixFolder.Name = "rbnPrefixSuffixFolder"
+        Me.rbnPrefixSuffixFolder.Size = New System.Drawing.Size(92, 17)
+        Me.rbnPrefixSuffixFolder.TabIndex = 0
+        Me.rbnPrefixSuffixFolder.TabStop = True
+        Me.rbnPrefixSuffixFolder.Text = "Prefix/Suffix"
+        Me.rbnPrefixSuffixFolder.UseVisualStyleBackColor = True
         '
-        'rbn2F
+        'rbnFindReplaceFolder
         '
-        Me.rbn2F.AutoSize = True
-        Me.rbn2F.Location = New System.Drawing.Point(6, 38)
-        Me.rbn2F.Name = "rbn2F"
-        Me.rbn2F.Size = New System.Drawing.Size(92, 17)
-        Me.rbn2F.TabIndex = 1
-        Me.rbn2F.Text = "Find/Replace"
-        Me.rbn2F.UseVisualStyleBackColor = True
+        Me.rbnFindReplaceFolder.AutoSize = True
+        Me.rbnFindReplaceFolder.Location = New System.Drawing.Point(6, 38)
+        Me.rbnFindReplaceFolder.Name = "rbnFindReplaceFolder"
+        Me.rbnFindReplaceFolder.Size = New System.Drawing.Size(92, 17)
+        Me.rbnFindReplaceFolder.TabIndex = 1
+        Me.rbnFindReplaceFolder.Text = "Find/Replace"
+        Me.rbnFindReplaceFolder.UseVisualStyleBackColor = True
         '
         'lblFindPrefixFolder
         '

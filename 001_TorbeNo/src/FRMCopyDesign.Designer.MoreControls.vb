@@ -10,8 +10,8 @@ Partial Class FRMCopyDesign
     Friend WithEvents tabRenaming As TabControl
     Friend WithEvents tabFiles As TabPage
     Friend WithEvents tabFolders As TabPage
-    Friend WithEvents rbn1F As RadioButton
-    Friend WithEvents rbn2F As RadioButton
+    Friend WithEvents rbnPrefixSuffixFolder As RadioButton
+    Friend WithEvents rbnFindReplaceFolder As RadioButton
     Friend WithEvents grpRenaming As GroupBox
     Friend WithEvents grpRenamingFolder As GroupBox
     Friend WithEvents txtReplaceTextFolder As TextBox
@@ -28,5 +28,5 @@ Partial Class FRMCopyDesign
     Friend WithEvents Qty As DataGridViewTextBoxColumn
     Friend WithEvents FileLocationColumn As DataGridViewTextBoxColumn
     Friend WithEvents lblDaysRemaining As LinkLabel
-    Friend WithEvents rbn4 As RadioButton
+    Friend WithEvents rbnVaultNumbers As RadioButton
 End Class

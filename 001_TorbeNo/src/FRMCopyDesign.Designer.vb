@@ -30,9 +30,9 @@ Partial Class FRMCopyDesign
     Friend WithEvents txtScheme1 As System.Windows.Forms.TextBox
     Friend WithEvents txtScheme2 As System.Windows.Forms.TextBox
     Friend WithEvents txtScheme4 As System.Windows.Forms.TextBox
-    Friend WithEvents rbn1 As System.Windows.Forms.RadioButton
-    Friend WithEvents rbn2 As System.Windows.Forms.RadioButton
-    Friend WithEvents rbn3 As System.Windows.Forms.RadioButton
+    Friend WithEvents rbnPrefixSuffix As System.Windows.Forms.RadioButton
+    Friend WithEvents rbnFindReplace As System.Windows.Forms.RadioButton
+    Friend WithEvents rbnNumberingScheme As System.Windows.Forms.RadioButton
     Friend WithEvents grpRenamingFiles As System.Windows.Forms.GroupBox
     Friend WithEvents pnlScheme As System.Windows.Forms.Panel
     Friend WithEvents pnlReplace As System.Windows.Forms.Panel

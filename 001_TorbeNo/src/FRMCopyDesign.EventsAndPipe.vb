@@ -273,12 +273,12 @@ Partial Public Class FRMCopyDesign
         Dim ReplaceText As String = Nothing
         Dim FindText As String = Nothing
 
-        If rbn1F.Checked = True Then
+        If rbnPrefixSuffixFolder.Checked = True Then
             FindText = txtFindTextFolder.Text
             ReplaceText = txtReplaceTextFolder.Text
         End If
 
-        If rbn2F.Checked = True Then
+        If rbnFindReplaceFolder.Checked = True Then
             FindText = txtFindTextFolder.Text
             ReplaceText = txtReplaceTextFolder.Text
             If ReplaceText = Nothing Then
@@ -311,7 +311,7 @@ Partial Public Class FRMCopyDesign
                         If j > sTextBased.Length - 1 Then
                             ' In this mode the find text is a prefix and the replace text is a
                             ' suffix. In find/replace mode an empty find text finds nothing.
-                            If rbn1F.Checked = True Then
+                            If rbnPrefixSuffixFolder.Checked = True Then
                                 sPart = FindText & sPath(j) & ReplaceText
                             ElseIf FindText <> "" Then
                                 sPart = sPart.Replace(FindText, ReplaceText)

@@ -202,12 +202,12 @@ Partial Public Class FRMCopyDesign
         Dim sOld As String = Nothing
         Dim sNew As String = Nothing
         Dim iFindReplaceType As Integer = 3 'if radio button find and replace is selected (1 = Find and Replace All) (2 = Find and Replace Word) (3 = any other case show only subfolder)
-        If rbn1.Checked Then
+        If rbnPrefixSuffix.Checked Then
             sOld = txtFindText.Text
             sNew = txtReplaceText.Text
             iFindReplaceType = 1
         End If
-        If rbn2.Checked Then
+        If rbnFindReplace.Checked Then
             sOld = txtFindText.Text
             sNew = txtReplaceText.Text
             iFindReplaceType = 2

@@ -108,10 +108,10 @@ Partial Public Class FRMCopyDesign
         Dim strSchemeSuffix As String = Nothing
         Dim oName As String
 
-        If rbn1.Checked = True Then
+        If rbnPrefixSuffix.Checked = True Then
             ' Option 1 wraps the old number, e.g. "A-" & "100" & "-B" gives "A-100-B".
             oName = Me.txtFindText.Text & oPartNrOld & Me.txtReplaceText.Text
-        ElseIf rbn2.Checked = True Then
+        ElseIf rbnFindReplace.Checked = True Then
             strSchemePrefix = Me.txtFindText.Text
             strSchemeSuffix = Me.txtReplaceText.Text
             ' Option 2 replaces text inside the number, e.g. "100-X" with "X" to "Y" gives

@@ -142,17 +142,17 @@ Partial Public Class FRMCopyDesign
         chkLibraryFiles.Text = "Copy Libraries (" & libraryList.Count + 1 & ")"
         grpDesignFile.Text = "Project: " & ProjectName
 
-        ' VaultType 0 is a plain project and any value above 0 is a vault project. Above 1, rbn4
+        ' VaultType 0 is a plain project and any value above 0 is a vault project. Above 1, rbnVaultNumbers
         ' is shown, and at exactly 4 it is shown but disabled.
         If VaultType > 0 Then
             grpDesignFile.Text = "Vault Project: " & ProjectName
             IsVaultProject = True
         End If
         If VaultType > 1 Then
-            rbn4.Visible = True
+            rbnVaultNumbers.Visible = True
         End If
         If VaultType = 4 Then
-            rbn4.Enabled = False
+            rbnVaultNumbers.Enabled = False
         End If
 
         ' When no workspace is given, the folder of the assembly is used.
@@ -171,9 +171,9 @@ Partial Public Class FRMCopyDesign
 
         CopyLocationCheck(txtDirectoryPath.Text)
 
-        rbn1.Checked = My.Settings.FileNamePrefix
-        rbn2.Checked = My.Settings.FileNameReplace
-        rbn3.Checked = My.Settings.FileNameScheme
+        rbnPrefixSuffix.Checked = My.Settings.FileNamePrefix
+        rbnFindReplace.Checked = My.Settings.FileNameReplace
+        rbnNumberingScheme.Checked = My.Settings.FileNameScheme
 
         SetButtonsFileNaming(Nothing, Nothing)
 
@@ -322,10 +322,10 @@ Partial Public Class FRMCopyDesign
             ULicense.App = "Copy Design Tool"
             lblDaysRemaining.Text = ULicense.RemainingDays()
         Else
-            rbn1.Checked = True
-            rbn2.Enabled = False
-            rbn3.Enabled = False
-            rbn4.Enabled = False
+            rbnPrefixSuffix.Checked = True
+            rbnFindReplace.Enabled = False
+            rbnNumberingScheme.Enabled = False
+            rbnVaultNumbers.Enabled = False
             chkUpdatePartNumber.Enabled = False
             chkUpdatePartNumber.Checked = False
             chkResetRevision.Enabled = False
